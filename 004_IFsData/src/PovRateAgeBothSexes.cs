@@ -1,0 +1,9 @@
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace IFs.Data;
+
+/// <summary>
+/// Uses the PovAgeSexCtry602 age bands; renaming the class renames the table.
+/// </summary>
+[Table(nameof(PovRateAgeBothSexes))]
+public class PovRateAgeBothSexes : PovAgeSexCtry602 { }

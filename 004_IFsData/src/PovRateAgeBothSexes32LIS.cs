@@ -1,0 +1,9 @@
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace IFs.Data;
+
+/// <summary>
+/// Uses the full five-year bands of PovAgeSexCtry, unlike the non-LIS variant.
+/// </summary>
+[Table(nameof(PovRateAgeBothSexes32LIS))]
+public class PovRateAgeBothSexes32LIS : PovAgeSexCtry { }

@@ -1,0 +1,9 @@
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace IFs.Data;
+
+/// <summary>
+/// Uses the PovAgeSexCtry60 bands; the table name follows the class name.
+/// </summary>
+[Table(nameof(PovRateAgeMale55))]
+public class PovRateAgeMale55 : PovAgeSexCtry60 { }
