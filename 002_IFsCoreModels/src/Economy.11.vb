@@ -33,6 +33,7 @@ Partial Public Module Economy
 						End If
 					End If
 					If (IFUN = 4) Then
+						sszs(R, IY) = szs(R, IY)
 						szs(R, IY) = zsp(R, IY)
 					End If
 					' XC

@@ -431,7 +431,32 @@ Partial Public Module Economy
 	End Sub
 
 
+	''' <summary>
+	'''		Savings and investment aims of every year but the first (the SVUAim step named in
+	'''		ifsECOSAM4AllbutFirstYear): the final demand that the social accounting matrix steps
+	'''		of the year take further (ifsECOSAM4AllbutFirstYear splits it by sector,
+	'''		ifsECO4AllbutFirstYear invests IGCF).
+	''' </summary>
 	Public Sub ifsECOSAM2AllbutFirstYear(ByVal context As IForecastContext)
+		Dim xGovCon, xGrowth As Single
+		For R = 1 To NR
+			' Last year's values grow with GDP: SGDP still holds last year's GDP here.
+			xGrowth = GDP(R) / AMAX(0.001, SGDP(R))
+			' Government consumption is last year's spending over all categories.
+			xGovCon = 0
+			For j = 1 To NGovExp
+				xGovCon = xGovCon + sgds(R, j)
+			Next j
+			GOVCON(R) = AMAX(0.001, xGovCon * xGrowth)
+			' Household consumption follows last year's, raised by mulcon when household and firm
+			' savings ran above their aim and lowered when below; it stays at least half of the
+			' first-year share of consumption in potential GDP.
+			C(R) = sc(R) * xGrowth * mulcon(R)
+			C(R) = AMAX(C(R), 0.5 * TotalConR(R) * GDPPOT(R))
+			' Investment is what GDP leaves after consumption and last year's trade balance, never
+			' less than 5% of potential GDP.
+			IGCF(R) = AMAX(0.05 * GDPPOT(R), GDP(R) - C(R) - GOVCON(R) - SX(R) + SM(R))
+		Next R
 	End Sub
 
 End Module

@@ -410,6 +410,7 @@ Partial Public Module Economy
         For R = 1 To NR
 
             sgdpp(R) = GDPP(R)
+            SGDP(R) = GDP(R)
 
             For s = 1 To NSec
                 ' Capital lifetime falls by 0.667 percent per unit of keqshr. A keqshr of 15 gives

@@ -4,9 +4,9 @@ Partial Public Module Economy
 
     ''' <summary>
     ''' First-year social accounting matrix: the tax-rate shifts against their functions, then for
-    ''' each region the earnings of firms and of unskilled and skilled households, government
-    ''' revenue and disposable incomes from the base-year flows, and finally savings and
-    ''' investment.
+    ''' each region the earnings of firms and of unskilled and skilled households, taxes, government
+    ''' revenue and disposable incomes from the base-year flows, household consumption by type and
+    ''' the sector split of government and investment demand, and finally savings and investment.
     ''' </summary>
     Public Sub ifsECOSAM1FirstYear(ByVal context As IForecastContext)
         ReDim sLabWageS(NR, NSec, 2)
@@ -44,9 +44,19 @@ Partial Public Module Economy
         IFsEcoSAMRev1FirstYear(context)
         For R = 1 To NR
             ComputeEarnings(R, IY)
+            ComputeTaxes(R)
             AggrRev(R)
             ComputeDispInc(R, ShrUnskilledHH(R))
             ComputeHHTypeTot(R)
+            ' Household consumption by type shares C as the types share disposable income; the
+            ' government and investment demand by sector keep their first-year split.
+            For s As Integer = 1 To 2
+                consumhh(R, s) = C(R) * HHINCDIS(R, s) / AMAX(0.001, HHINCDIS(R, NSkill))
+            Next s
+            For s As Integer = 1 To NSec
+                sgspl(R, s) = GS(R, s) / GOVCON(R)
+                SISPL(R, s) = INVS(R, s) / IGCF(R)
+            Next s
         Next R
         ifsECOSAMAllYears(context)
     End Sub
@@ -58,22 +68,28 @@ Partial Public Module Economy
     ''' Government revenue and disposable incomes follow.
     ''' </summary>
     Public Sub ifsECOSAM3AllbutFirstYear(ByVal context As IForecastContext)
-        Dim incomeTot As Single
         IFsEcoSAMRev1AllbutFirstYear(context)
         For R = 1 To NR
             ComputeEarnings(R, IY)
-            For s As Integer = 1 To 2
-                HHTAX(R, s) = HHINCEARN(R, s) * HHTAXR(R, s) * hhtaxrm(R, s) / 100
-                HHGOVSS(R, s) = HHINCEARN(R, s) * SSWELTAXR(R) * ssweltaxrm(R) / 100
-            Next s
-            FIRMTAX(R) = FIRMEARN(R) * FIRMTAXR(R) * firmtaxrm(R) / 100
-            FIRMGOVSS(R) = FIRMEARN(R) * SSWELTAXR(R) * ssweltaxrm(R) / 100
-            incomeTot = FIRMEARN(R) + HHINCEARN(R, 1) + HHINCEARN(R, 2)
-            INDIRECTTAX(R) = incomeTot * INDIRECTTAXR(R) * indirecttaxrm(R) / 100
+            ComputeTaxes(R)
             AggrRev(R)
             ComputeDispInc(R, ShrUnskilledHH(R))
             ComputeHHTypeTot(R)
         Next R
+    End Sub
+
+    ''' <summary>
+    ''' Taxes and social security contributions of a region: this year's rates, times their
+    ''' multipliers, on this year's earnings.
+    ''' </summary>
+    Private Sub ComputeTaxes(ByVal R As Integer)
+        For s As Integer = 1 To 2
+            HHTAX(R, s) = HHINCEARN(R, s) * HHTAXR(R, s) * hhtaxrm(R, s) / 100
+            HHGOVSS(R, s) = HHINCEARN(R, s) * SSWELTAXR(R) * ssweltaxrm(R) / 100
+        Next s
+        FIRMTAX(R) = FIRMEARN(R) * FIRMTAXR(R) * firmtaxrm(R) / 100
+        FIRMGOVSS(R) = FIRMEARN(R) * SSWELTAXR(R) * ssweltaxrm(R) / 100
+        INDIRECTTAX(R) = (FIRMEARN(R) + HHINCEARN(R, 1) + HHINCEARN(R, 2)) * INDIRECTTAXR(R) * indirecttaxrm(R) / 100
     End Sub
 
     ''' <summary>

@@ -1964,13 +1964,11 @@ Namespace Global.IFs.Core.Models
             End If
 
             ReDim INFRAINDELECCOMPMEANI(4)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDELECCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 4) Then
-                    For Dim1 = 1 to 4
-                        INFRAINDELECCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDELECCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDELECCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 4) Then
+                For Dim1 = 1 to 4
+                    INFRAINDELECCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDELECCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
+                Next Dim1
+            End If
 
             If IFsResults("npowf").RowCount > (Year - FirstYear) * (1) Then
                 npowf = CSng(IFsResults("npowf")(getDataFrameIdxFromDims(Year, FirstYear)))
@@ -4450,22 +4448,18 @@ Namespace Global.IFs.Core.Models
             End if
 
             ReDim INFRAINDTRANCOMPMEANI(4)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDTRANCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 4) Then
-                    For Dim1 = 1 to 4
-                        INFRAINDTRANCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDTRANCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDTRANCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 4) Then
+                For Dim1 = 1 to 4
+                    INFRAINDTRANCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDTRANCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
+                Next Dim1
+            End If
 
             ReDim INFRAINDTRANCOMPSDI(4)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDTRANCOMPSDI").RowCount > (Year - FirstYear) * (1 * 4) Then
-                    For Dim1 = 1 to 4
-                        INFRAINDTRANCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDTRANCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDTRANCOMPSDI").RowCount > (Year - FirstYear) * (1 * 4) Then
+                For Dim1 = 1 to 4
+                    INFRAINDTRANCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDTRANCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
+                Next Dim1
+            End If
 
             ReDim infraindtrancompwt(4)
             If IFsResults("infraindtrancompwt").RowCount > (Year - FirstYear) * (1 * 4) Then
@@ -4484,13 +4478,11 @@ Namespace Global.IFs.Core.Models
             End if
 
             ReDim INFRAINDWATSANCOMPMEANI(3)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDWATSANCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 3) Then
-                    For Dim1 = 1 to 3
-                        INFRAINDWATSANCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDWATSANCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 3)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDWATSANCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 3) Then
+                For Dim1 = 1 to 3
+                    INFRAINDWATSANCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDWATSANCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 3)))
+                Next Dim1
+            End If
 
             ReDim ictbroadmobiltrgtval(sNR)
             If IFsResults("ictbroadmobiltrgtval").RowCount > (Year - FirstYear) * (1 * sNR) Then
@@ -4500,13 +4492,11 @@ Namespace Global.IFs.Core.Models
             End If
 
             ReDim INFRAINDWATSANCOMPSDI(3)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDWATSANCOMPSDI").RowCount > (Year - FirstYear) * (1 * 3) Then
-                    For Dim1 = 1 to 3
-                        INFRAINDWATSANCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDWATSANCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 3)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDWATSANCOMPSDI").RowCount > (Year - FirstYear) * (1 * 3) Then
+                For Dim1 = 1 to 3
+                    INFRAINDWATSANCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDWATSANCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 3)))
+                Next Dim1
+            End If
 
             ReDim goveffectsetar(sNR)
             If IFsResults("goveffectsetar").RowCount > (Year - FirstYear) * (1 * sNR) Then
@@ -6058,13 +6048,11 @@ Namespace Global.IFs.Core.Models
             End If
 
             ReDim INFRAINDELECCOMPSDI(4)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDELECCOMPSDI").RowCount > (Year - FirstYear) * (1 * 4) Then
-                    For Dim1 = 1 to 4
-                        INFRAINDELECCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDELECCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDELECCOMPSDI").RowCount > (Year - FirstYear) * (1 * 4) Then
+                For Dim1 = 1 to 4
+                    INFRAINDELECCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDELECCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
+                Next Dim1
+            End If
 
             ReDim infraindeleccompwt(4)
             If IFsResults("infraindeleccompwt").RowCount > (Year - FirstYear) * (1 * 4) Then
@@ -7873,22 +7861,18 @@ Namespace Global.IFs.Core.Models
             End if
 
             ReDim INFRAINDICTZCOMPMEANI(4)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDICTZCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 4) Then
-                    For Dim1 = 1 to 4
-                        INFRAINDICTZCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDICTZCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDICTZCOMPMEANI").RowCount > (Year - FirstYear) * (1 * 4) Then
+                For Dim1 = 1 to 4
+                    INFRAINDICTZCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDICTZCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
+                Next Dim1
+            End If
 
             ReDim INFRAINDICTZCOMPSDI(4)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDICTZCOMPSDI").RowCount > (Year - FirstYear) * (1 * 4) Then
-                    For Dim1 = 1 to 4
-                        INFRAINDICTZCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDICTZCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDICTZCOMPSDI").RowCount > (Year - FirstYear) * (1 * 4) Then
+                For Dim1 = 1 to 4
+                    INFRAINDICTZCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDICTZCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, 4)))
+                Next Dim1
+            End If
 
             ReDim infraindictzcompwt(4)
             If IFsResults("infraindictzcompwt").RowCount > (Year - FirstYear) * (1 * 4) Then
@@ -13801,22 +13785,18 @@ Namespace Global.IFs.Core.Models
             End if
 
             ReDim INFRAINDTRADCOMPMEANI(sNR)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDTRADCOMPMEANI").RowCount > (Year - FirstYear) * (1 * sNR) Then
-                    For Dim1 = 1 to sNR
-                        INFRAINDTRADCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDTRADCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, sNR)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDTRADCOMPMEANI").RowCount > (Year - FirstYear) * (1 * sNR) Then
+                For Dim1 = 1 to sNR
+                    INFRAINDTRADCOMPMEANI(Dim1) = CSng(IFsResults("INFRAINDTRADCOMPMEANI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, sNR)))
+                Next Dim1
+            End If
 
             ReDim INFRAINDTRADCOMPSDI(sNR)
-            if Year = FirstYear then
-                If IFsResults("INFRAINDTRADCOMPSDI").RowCount > (Year - FirstYear) * (1 * sNR) Then
-                    For Dim1 = 1 to sNR
-                        INFRAINDTRADCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDTRADCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, sNR)))
-                    Next Dim1
-                End If
-            End if
+            If IFsResults("INFRAINDTRADCOMPSDI").RowCount > (Year - FirstYear) * (1 * sNR) Then
+                For Dim1 = 1 to sNR
+                    INFRAINDTRADCOMPSDI(Dim1) = CSng(IFsResults("INFRAINDTRADCOMPSDI")(getDataFrameIdxFromDims(Year, FirstYear, Dim1, sNR)))
+                Next Dim1
+            End If
 
             ReDim infraindtradcompwt(sNR)
             If IFsResults("infraindtradcompwt").RowCount > (Year - FirstYear) * (1 * sNR) Then

@@ -153,20 +153,38 @@ internal static class Fill
     /// Every regression the model names: one input gives a table function of two points, several
     /// inputs an analytic function, one row per input. Each gives the constant 1, so the model's
     /// ratios to its estimates keep the history they start from; the FDI and portfolio stocks over
-    /// GDP give 0.3.
+    /// GDP give 0.3, and the tables of <see cref="Plain"/> their plain level.
     /// </summary>
     internal static void Regressions(SqliteConnection conn, DbContext[] dbs)
     {
         bool table = Exists(conn, "Tablfunc");
         double Y(string name) => name.Contains("Stock") && name.Contains("Over GDP") ? 0.3 : 1.0;
         foreach (var (name, inputs) in World.Regressions.Where(r => (r.Inputs.Length == 0) == table))
+        {
+            var (x1, y1, x2, y2) = Plain.TryGetValue(name, out var p) ? p : (0.0, Y(name), 100000.0, Y(name));
             if (table)
                 Insert(conn, "Tablfunc", ("Function Name", name), ("XVariable", "X"), ("YVariable", "Y"), ("TFuncPoints", 2),
-                    ("X1", 0.0), ("Y1", Y(name)), ("X2", 100000.0), ("Y2", Y(name)));
+                    ("X1", x1), ("Y1", y1), ("X2", x2), ("Y2", y2));
             else
                 foreach (var input in inputs.Distinct())
                     Insert(conn, "AnalFunc", ("Function Name", name), ("XVariable", input), ("YVariable", "Y"), ("a", 1.0), ("b1", 0.0));
+        }
     }
+
+    /// <summary>Tables (two points x1, y1, x2, y2) whose level the forecast takes as it is, where 1
+    /// would be out of all proportion: the sector shares of household consumption (they must leave
+    /// room for one another), capital growth in percent (halved) by the investment share of GDP,
+    /// and the informal share of GDP in percent by GDP per capita (the data set's shares).</summary>
+    static readonly Dictionary<string, (double, double, double, double)> Plain = new()
+    {
+        ["GDP/Capita (PPP 2011) Versus CS Share of C, AG (2015 Model) Log"] = (0, 0.1, 100000, 0.1),
+        ["GDP/Capita (PPP 2011) Versus CS Share of C, EN (2015 Model) Linear"] = (0, 0.04, 100000, 0.04),
+        ["GDP/Capita (PPP 2011) Versus CS Share of C, MN (2015 Model) Linear"] = (0, 0.15, 100000, 0.15),
+        ["GDP/Capita (PPP 2011) Versus CS Share of C, SR (2015 Model) Log"] = (0, 0.6, 100000, 0.6),
+        ["GDP/Capita (PPP 2011) Versus CS Share of C, IC (2015 Model) Log"] = (0, 0.05, 100000, 0.05),
+        ["Investment Ratio Versus Capital Growth Rate"] = (0.1, 0, 0.35, 20),
+        ["GDP/Capita (PPP 2011) Versus Informal Share of GDP (2015) Log"] = (5, 4, 53, 10),
+    };
 
     /// <summary>
     /// History series tables: Country (or Actor and Partner), FIPS_CODE, one column a year and

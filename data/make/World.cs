@@ -114,6 +114,25 @@ internal static class World
         return age < 15 || age > 45 ? 0 : tfr / 5 * Math.Exp(-Math.Pow((age - 27) / 9.0, 2)) / 2.2;
     }
 
+    /// <summary>Energy production by type (the series whose names start so, whatever their source)
+    /// and energy exports and imports, in billion barrels of oil equivalent a year, by country in
+    /// the order above; trade is balanced within the world.</summary>
+    static readonly Dictionary<string, double[]> Energy = new()
+    {
+        ["ENPOIL"] = new[] { 1.5, 0.3, 0.003, 0.01, 0.75, 0, 4.5 },
+        ["ENPGAS"] = new[] { 0.9, 0.2, 0.02, 0.3, 0.3, 0, 4.3 },
+        ["ENPCOAL"] = new[] { 12.0, 2.8, 0, 0, 0, 0, 3.0 },
+        ["ENPHYD"] = new[] { 0.75, 0.1, 0.05, 0, 0.005, 0.05, 0.15 },
+        ["ENPNUC"] = new[] { 0.1, 0.03, 0.03, 0.003, 0, 0.1, 0.55 },
+        ["ENPGEO"] = new[] { 0.01, 0, 0.02, 0, 0, 0, 0.02 },
+        ["ENPSOLAR"] = new[] { 0.05, 0.01, 0.03, 0.003, 0, 0, 0.02 },
+        ["ENPPHOTO"] = new[] { 0.05, 0.01, 0.03, 0.003, 0, 0, 0.02 },
+        ["ENPWIND"] = new[] { 0.1, 0.03, 0.005, 0.005, 0, 0.01, 0.1 },
+        ["ENPTIDEWAVE"] = new double[7],
+        ["ENX"] = new[] { 0.05, 0.05, 0, 0.3, 0.85, 0.05, 2.7 },
+        ["ENM"] = new[] { 0.55, 0.85, 1.85, 0.5, 0.04, 0.19, 0.02 },
+    };
+
     /// <summary>Value of a history series in a year: its 2015 level moved back by its growth rate.</summary>
     internal static double? Series(string name, Country c, int year)
     {
@@ -129,8 +148,12 @@ internal static class World
     {
         string n = name.StartsWith("Series") ? name.Substring(6) : name;
         double rich = 0.3 + c.Dev, poor = 1.3 - c.Dev, popGr = 0.004 + 0.025 * (1 - c.Dev);
+        var energy = Energy.FirstOrDefault(e => n.StartsWith(e.Key)).Value;
+        if (energy != null) return (energy[Array.IndexOf(Countries, c)], 0.01);
         switch (n)
         {
+            case "LABPARR_Male": return (72, 0);
+            case "LABPARR_Female": return (35 + 20 * c.Dev, 0.003);
             case "POP": case "ExoPOP": return (c.Pop, popGr);
             case "GDP": case "GDP2011": case "GDPMER": return (c.Gdp, 0.03);
             case "GDPPCP": case "GDP2011PCPPP": case "ExoGDPPCP": return (c.GdpPcp, 0.02);
