@@ -453,9 +453,8 @@ Partial Public Module Economy
 			' first-year share of consumption in potential GDP.
 			C(R) = sc(R) * xGrowth * mulcon(R)
 			C(R) = AMAX(C(R), 0.5 * TotalConR(R) * GDPPOT(R))
-			' Investment is what GDP leaves after consumption and last year's trade balance, never
-			' less than 5% of potential GDP.
-			IGCF(R) = AMAX(0.05 * GDPPOT(R), GDP(R) - C(R) - GOVCON(R) - SX(R) + SM(R))
+			' Investment is what GDP leaves after consumption and last year's trade balance.
+			IGCF(R) = GDP(R) - C(R) - GOVCON(R) - SX(R) + SM(R)
 		Next R
 	End Sub
 
