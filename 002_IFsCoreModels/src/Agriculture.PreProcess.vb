@@ -100,15 +100,11 @@ Partial Public Module Agriculture
             AgFishProd = FishTable(cntx, countries, yr, "SeriesAgFishProd", "FAO")
             AgFishImports = FishTable(cntx, countries, yr, "SeriesAgFishImports", "FAO")
             AgFishExports = FishTable(cntx, countries, yr, "SeriesAgFishExports", "FAO")
-            AgFishDomesticSupply = FishTable(cntx, countries, yr, "SeriesAgFishDomesticSupply", "FAO")
             AgFishtoFoodFAO = FishTable(cntx, countries, yr, "SeriesAgFishtoFood", "FAO")
             AgFishtoFeedFAO = FishTable(cntx, countries, yr, "SeriesAgFishtoFeed", "FAO")
-            AgFishtoSeedFAO = FishTable(cntx, countries, yr, "SeriesAgFishtoSeed", "FAO")
             AgFishtoOtherUtilFAO = FishTable(cntx, countries, yr, "SeriesAgFishtoOtherUtil", "FAO")
             AgFishCatchProdFSJ = FishTable(cntx, countries, yr, "SeriesAgFishCatchProd", "FSJ")
             AgFishAquaProdFSJ = FishTable(cntx, countries, yr, "SeriesAgFishAquaProd", "FSJ")
-            AgFishCatchProd = AgFishCatchProdFSJ
-            AgFishAquaProd = AgFishAquaProdFSJ
             CAGFISHCATCH = New Dictionary(Of String, Single?)
             CAQUACUL = New Dictionary(Of String, Single?)
             For Each c As String In countries
@@ -124,19 +120,13 @@ Partial Public Module Agriculture
                 End If
             Next
 
-            '--- Trade and domestic supply
+            '--- Trade
             AGMCrop = SeriesAtFirstYear(cntx, "SeriesAGCropImportsFAO")
             AGXCrop = SeriesAtFirstYear(cntx, "SeriesAGCropExportsFAO")
             AGMMeat = SeriesAtFirstYear(cntx, "SeriesAGMeatImportsFAO", "SeriesAGMeatIm")
             AGXMeat = SeriesAtFirstYear(cntx, "SeriesAGMeatExportsFAO")
             AGMFish = countries.ToDictionary(Function(c) c, Function(c) FishSum(AgFishImports, c, FishAnimalCategories))
             AGXFish = countries.ToDictionary(Function(c) c, Function(c) FishSum(AgFishExports, c, FishAnimalCategories))
-            AGMCropQuantTrade = SeriesAtFirstYear(cntx, "SeriesAGCropImportQuantityFAOTrade")
-            AGXCropQuantTrade = SeriesAtFirstYear(cntx, "SeriesAGCropExportQuantityFAOTrade")
-            AGMMeatQuantTrade = SeriesAtFirstYear(cntx, "SeriesAGMeatImportQuantityFAOTrade")
-            AGXMeatQuantTrade = SeriesAtFirstYear(cntx, "SeriesAGMeatExportQuantityFAOTrade")
-            AGMFishQuantTrade = SeriesAtFirstYear(cntx, "SeriesAgFishImportQuantityFAOTrade")
-            AGXFishQuantTrade = SeriesAtFirstYear(cntx, "SeriesAgFishExportQuantityFAOTrade")
             ' Trade values are given in percent of GDP; the tables hold them in GDP units.
             Dim ofGdp = Function(name As String) As IDictionary(Of String, Single?)
                             Dim pct = SeriesAtFirstYear(cntx, name)
@@ -148,11 +138,8 @@ Partial Public Module Agriculture
             AGXMeatValueTrade = ofGdp("SeriesAgMeatExportValueGDPFAOTrade")
             AGMFishValueTrade = ofGdp("SeriesAgFishImportValueGDPFAOTrade")
             AGXFishValueTrade = ofGdp("SeriesAgFishExportValueGDPFAOTrade")
-            CAGDOMSUPP_Crop = SeriesAtFirstYear(cntx, "SeriesAGCropDomesticSupplyFAO")
-            CAGDOMSUPP_Meat = SeriesAtFirstYear(cntx, "SeriesAGMeatDomesticSupplyFAO")
-            CAGDOMSUPP_Fish = countries.ToDictionary(Function(c) c, Function(c) FishSum(AgFishDomesticSupply, c, FishAnimalCategories))
 
-            '--- Uses of supply: food, food manufacturing, feed, other (industrial) uses, losses, seed
+            '--- Uses of supply: food, food manufacturing, feed, other (industrial) uses, losses
             CFDEM_Crop = SeriesAtFirstYear(cntx, "SeriesAGCroptoFoodFAO")
             CFDEM_Meat = SeriesAtFirstYear(cntx, "SeriesAGMeattoFoodFAO")
             CFDEM_Fish = countries.ToDictionary(Function(c) c, Function(c) FishSum(AgFishtoFoodFAO, c, FishAnimalCategories))
@@ -170,12 +157,9 @@ Partial Public Module Agriculture
             CAGLOSSTRANS_Crop = SeriesAtFirstYear(cntx, "SeriesAGCroptoWasteFAO")
             CAGLOSSTRANS_Meat = SeriesAtFirstYear(cntx, "SeriesAGMeattoWasteFAO")
             CAGLOSSTRANS_Fish = countries.ToDictionary(Function(c) c, Function(c) CType(0, Single?))
-            CSEEDDEM_Crop = SeriesAtFirstYear(cntx, "SeriesAGCroptoSeedFAO")
-            CSEEDDEM_Meat = SeriesAtFirstYear(cntx, "SeriesAGMeattoSeedFAO")
-            CSEEDDEM_Fish = countries.ToDictionary(Function(c) c, Function(c) FishSum(AgFishtoSeedFAO, c, FishAnimalCategories))
 
-            '--- Growth rates: crop land (tgrld) and crop yield (TGRYL) over about five years;
-            ' Regionalize bounds both to -0.1 .. 0.2.
+            '--- Growth rates: crop land (tgrld) and crop yield (TGRYL); Regionalize bounds both
+            ' to -0.1 .. 0.2.
             Dim hLand = FirstSeriesHistory(cntx, "LD_Crop")
             CTGRLD = HistoryGrowthAtYear(hLand, countries, yr)
             Dim hYield As New Dictionary(Of String, SortedList(Of Short, Single))
@@ -188,7 +172,6 @@ Partial Public Module Agriculture
                 hYield.Add(c, h)
             Next
             CTGRYL = HistoryGrowthAtYear(hYield, countries, yr)
-            CAGPGR = HistoryGrowthAtYear(hCropProd, countries, yr)
             ' No series gives the land share of agricultural investment; IALK stays without a
             ' value (the regional mean then counts it as 0).
             CIALK = countries.ToDictionary(Function(c) c, Function(c) CType(Nothing, Single?))
@@ -203,8 +186,6 @@ Partial Public Module Agriculture
             CCLPC_Meat = SeriesAtFirstYear(cntx, "SeriesAGMeatCalPerCapPerDayFAO")
             CPROTEINPC_Crop = SeriesAtFirstYear(cntx, "PROTEINPC_Crop")
             CPROTEINPC_Meat = SeriesAtFirstYear(cntx, "PROTEINPC_Meat")
-            CGRAMSPC_Crop = SeriesAtFirstYear(cntx, "SeriesAGCropFoodSupplyPerCapPerDayFAO")
-            CGRAMSPC_Meat = SeriesAtFirstYear(cntx, "SeriesAGMeatFoodSupplyPerCapPerDayFAO")
             ' The fish helpers add one entry per region to these, so they start empty.
             AgFishCalPerCapPerDayFAO = New Dictionary(Of String, Dictionary(Of Integer, Single?))
             AgFishProteinPerCapPerDayFAO = New Dictionary(Of String, Dictionary(Of Integer, Single?))
@@ -239,7 +220,6 @@ Partial Public Module Agriculture
                 LoadCLPCandMALNPOPPdataFromSameYear(c)
             Next
             CPROTEINPC_Tot = countries.ToDictionary(Function(c) c, Function(c) CPROTEINPC_Crop(c) + CPROTEINPC_Meat(c) + CPROTEINPC_Fish(c))
-            CGRAMSPC_Tot = countries.ToDictionary(Function(c) c, Function(c) CGRAMSPC_Crop(c) + CGRAMSPC_Meat(c) + CGRAMSPC_Fish(c))
 
             cntx.Store("CLandArea", CLandArea)
             cntx.Store("LDCrop", LDCrop)

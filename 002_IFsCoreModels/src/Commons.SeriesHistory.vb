@@ -49,46 +49,6 @@ Partial Public Module Commons
         Return result
     End Function
 
-    ''' <summary>
-    ''' The value of the year closest to year (the earlier one on a tie), or Nothing when the
-    ''' history is empty or its closest year lies more than maxDist years away.
-    ''' </summary>
-    Friend Function ValueNearYear(hist As SortedList(Of Short, Single), year As Short, Optional maxDist As Integer = 9999) As Single?
-        Dim best As Single? = Nothing
-        Dim bestDist As Integer = Integer.MaxValue
-        For Each yv In hist
-            Dim d = Math.Abs(yv.Key - year)
-            If d < bestDist Then
-                bestDist = d
-                best = yv.Value
-            End If
-        Next
-        If bestDist > maxDist Then Return Nothing
-        Return best
-    End Function
-
-    ''' <summary>
-    ''' Average annual (compound) growth rate between the last year with a value at or before year
-    ''' and the latest earlier year at least span years before it; when no year lies that far
-    ''' back, the earliest year is used. Nothing without two positive values.
-    ''' </summary>
-    Friend Function GrowthNearYear(hist As SortedList(Of Short, Single), year As Short, Optional span As Integer = 5) As Single?
-        Dim endYr As Short? = Nothing
-        For Each yv In hist
-            If yv.Key <= year AndAlso yv.Value > 0 Then endYr = yv.Key
-        Next
-        If endYr Is Nothing Then Return Nothing
-        Dim startYr As Short? = Nothing
-        For Each yv In hist
-            If yv.Key >= endYr.Value Then Exit For
-            If yv.Value <= 0 Then Continue For
-            ' The years run upward, so the last one still span years back is the latest such year.
-            If startYr Is Nothing OrElse yv.Key <= endYr.Value - span Then startYr = yv.Key
-        Next
-        If startYr Is Nothing Then Return Nothing
-        Return CSng((hist(endYr.Value) / hist(startYr.Value)) ^ (1 / (endYr.Value - startYr.Value)) - 1)
-    End Function
-
     ''' <summary>The value of a fetched table, Nothing for a country it lacks.</summary>
     Friend Function TableValue(table As IDictionary(Of String, Single?), country As String) As Single?
         Dim v As Single? = Nothing
@@ -97,24 +57,26 @@ Partial Public Module Commons
     End Function
 
     ''' <summary>
-    ''' Each country's value at year (closest year within HistDist); a country without one
-    ''' gets 0, or Nothing when zeroIfMissing is False.
+    ''' Each country's value at yr by getClosestYrVal (closest year within HistDist); a country
+    ''' without one gets 0, or Nothing when zeroIfMissing is False.
     ''' </summary>
     Friend Function HistoryAtYear(hist As Dictionary(Of String, SortedList(Of Short, Single)), countries As IEnumerable(Of String), yr As Short,
                                    Optional zeroIfMissing As Boolean = True) As IDictionary(Of String, Single?)
         Dim result As New Dictionary(Of String, Single?)
         For Each c As String In countries
             Dim v As Single? = Nothing
-            If hist.ContainsKey(c) Then v = ValueNearYear(hist(c), yr, HistDist)
+            If hist.ContainsKey(c) Then v = getClosestYrVal(New Dictionary(Of String, Single?()) From {{c, hist(c).Values.Select(Function(x) CType(x, Single?)).ToArray}},
+                                                          hist(c).Keys.ToArray, c, yr, HistDist)
             If v Is Nothing AndAlso zeroIfMissing Then v = 0
             result.Add(c, v)
         Next
         Return result
     End Function
 
-    ''' <summary>Each country's average annual growth over about five years up to yr.</summary>
+    ''' <summary>Each country's average annual growth up to yr by getAnnualGrowthRate (latest year first).</summary>
     Friend Function HistoryGrowthAtYear(hist As Dictionary(Of String, SortedList(Of Short, Single)), countries As IEnumerable(Of String), yr As Short) As IDictionary(Of String, Single?)
-        Return countries.ToDictionary(Function(c) c, Function(c) If(hist.ContainsKey(c), GrowthNearYear(hist(c), yr), Nothing))
+        Return countries.ToDictionary(Function(c) c, Function(c) If(hist.ContainsKey(c), getAnnualGrowthRate(
+            New Dictionary(Of String, Single?()) From {{c, hist(c).Values.Reverse.Select(Function(x) CType(x, Single?)).ToArray}}, hist(c).Keys.Reverse.ToArray, c, yr), Nothing))
     End Function
 
     ''' <summary>

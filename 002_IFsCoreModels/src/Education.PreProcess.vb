@@ -183,16 +183,18 @@ Partial Public Module Education
         End Sub
 
         ''' <summary>
-        ''' Extended net intake of one gender: the three age series added when all have a value,
-        ''' at most the gross intake; otherwise the net intake.
+        ''' Extended net intake of one gender by ReadEdDataExt (the three age series added), at
+        ''' most the gross intake; otherwise the net intake, as RecomputePrimaryTot_New_Init does.
         ''' </summary>
-        Private Shared Sub FillExtendedIntake(cntx As IRebuildFacade, ext As IDictionary(Of String, Single?), netIntake As IDictionary(Of String, Single?), grossIntake As IDictionary(Of String, Single?),
-                                              atAgeSeries As String, belowSeries As String, aboveSeries As String)
-            Dim atAge = SeriesAtFirstYear(cntx, atAgeSeries), below = SeriesAtFirstYear(cntx, belowSeries), above = SeriesAtFirstYear(cntx, aboveSeries)
+        Private Sub FillExtendedIntake(cntx As IRebuildFacade, ext As IDictionary(Of String, Single?), netIntake As IDictionary(Of String, Single?), grossIntake As IDictionary(Of String, Single?),
+                                       atAgeSeries As String, belowSeries As String, aboveSeries As String)
+            Dim yrsAtAge = cntx.GetYears(atAgeSeries).OrderBy(Function(y) y).ToArray, atAge = cntx.GetDice(atAgeSeries, yrsAtAge)
+            Dim yrsBelow = cntx.GetYears(belowSeries).OrderBy(Function(y) y).ToArray, below = cntx.GetDice(belowSeries, yrsBelow)
+            Dim yrsAbove = cntx.GetYears(aboveSeries).OrderBy(Function(y) y).ToArray, above = cntx.GetDice(aboveSeries, yrsAbove)
             For Each c As String In cntx.Regionalization.Keys
-                Dim v As Single? = atAge(c) + below(c) + above(c)
-                Dim gross = TableValue(grossIntake, c)
-                If v.HasValue AndAlso gross.HasValue Then v = Math.Min(v.Value, gross.Value)
+                Dim v As Single? = Nothing
+                ReadEdDataExt(atAge, yrsAtAge, c, atAgeSeries, below, yrsBelow, above, yrsAbove, v, cntx, 150, 5, 150, 5, 5, HistDist)
+                If v.HasValue Then v = Amin(TableValue(grossIntake, c), v)
                 ext(c) = If(v, TableValue(netIntake, c))
             Next
         End Sub

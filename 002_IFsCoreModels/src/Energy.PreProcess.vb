@@ -11,7 +11,7 @@ Partial Public Module Energy
         ''' fetch (CENM, CENX, ENPOIL ... ENPOthRen, AppConEn). Values are taken at the first year
         ''' in historic mode, else at the base year, from the closest year within HistDist.
         ''' Quantities are in the units of the series (IFs keeps energy in billion barrels of oil
-        ''' equivalent); missing production, reserves and resources count as zero.
+        ''' equivalent); missing production, reserves, resources and trade count as zero.
         ''' </summary>
         <ExportsAsset("CENM")>
         <ExportsAsset("CENX")>
@@ -25,10 +25,7 @@ Partial Public Module Energy
         Private Sub PreProcess(cntx As IRebuildFacade)
             If processed Then Return
 
-            CGDPPCP = cntx.Fetch(Of IDictionary(Of String, Single?))("CGDPPCP")
-            CPOP = cntx.Fetch(Of IDictionary(Of String, Single?))("CPOP")
             CGDP = cntx.Fetch(Of IDictionary(Of String, Single?))("CGDP")
-            CLANDAREA = cntx.Fetch(Of IDictionary(Of String, Single?))("CLandArea")
 
             Dim yr As Short = If(cntx.HistoricMode, cntx.FirstYear, cntx.BaseYear)
             Dim countries = cntx.Regionalization.Keys.ToList
@@ -56,16 +53,12 @@ Partial Public Module Energy
             cachedENPCoal = HistoryAtYear(hCoal, countries, yr)
             cachedENPHYD = HistoryAtYear(hHyd, countries, yr)
             cachedENPNUC = HistoryAtYear(hNuc, countries, yr)
-            cachedENPGEO = HistoryAtYear(hGeo, countries, yr)
             cachedENPOTHREN = HistoryAtYear(hOthRen, countries, yr)
-            cachedENPELEC = HistoryAtYear(FirstSeriesHistory(cntx, "SeriesEnProdElec", "ENPELEC"), countries, yr)
-            cachedENPRENEW = countries.ToDictionary(Function(c) c, Function(c) cachedENPHYD(c) + cachedENPOTHREN(c))
             cachedENPTOT = countries.ToDictionary(Function(c) c, Function(c) cachedENPOil(c) + cachedENPGas(c) + cachedENPCoal(c) +
                                                                              cachedENPHYD(c) + cachedENPNUC(c) + cachedENPOTHREN(c))
 
-            ' Growth of production over about five years before the year read; Regionalize bounds
-            ' the GDP-weighted regional mean to -0.1 .. 0.5. Without two positive values a
-            ' country gets no rate.
+            ' Growth of production up to the year read; Regionalize bounds the GDP-weighted
+            ' regional mean to -0.1 .. 0.5.
             cachedENPRROil = HistoryGrowthAtYear(hOil, countries, yr)
             cachedENPRRGas = HistoryGrowthAtYear(hGas, countries, yr)
             cachedENPRRCoal = HistoryGrowthAtYear(hCoal, countries, yr)
@@ -100,15 +93,8 @@ Partial Public Module Energy
                 FirstSeriesHistory(cntx, "RESORTIGHTGAS"),
                 FirstSeriesHistory(cntx, "RESERCBM"), FirstSeriesHistory(cntx, "RESORCBM")), countries, yr)
 
-            ' Other renewables have no resource series. Their resor is the annual production
-            ' potential the forecast divides by (QE rises as output nears it, Energy.3.vb), so it
-            ' must stay above production and above zero where production is zero. Assumed: ten
-            ' times world production, spread half by a country's own production and half by its
-            ' share of world land area.
-            Dim worldOthRen = countries.Sum(Function(c) cachedENPOTHREN(c).Value)
-            Dim worldLand = countries.Sum(Function(c) If(TableValue(CLANDAREA, c), 0))
-            ResorRenew = countries.ToDictionary(Function(c) c, Function(c) CType(10 * (0.5F * cachedENPOTHREN(c).Value +
-                                                     0.5F * worldOthRen * If(worldLand > 0, If(TableValue(CLANDAREA, c), 0) / worldLand, 0)), Single?))
+            ' Other renewables: resor is the annual production potential (Energy.3.vb).
+            ResorRenew = HistoryAtYear(FirstSeriesHistory(cntx, "RESORRENEW"), countries, yr)
 
             ' Production caps (0 means no cap, Energy.2.vb) and the economic share of
             ' unconventional oil come from CountryParameters; without a row there is no cap and
@@ -142,23 +128,9 @@ Partial Public Module Energy
             rdm_Coal = New Dictionary(Of Integer, Single?)
             rdm_Hyd = New Dictionary(Of Integer, Single?)
 
-            ' Trade: IEA imports and exports. Without data, apparent demand (the "ENM" estimator is
-            ' energy demand per PPP dollar of GDP, RebuildEnergy) times PPP GDP (GDP per head times
-            ' population) is compared with production: a shortfall is imported, a surplus exported.
-            Dim tradeIn = HistoryAtYear(FirstSeriesHistory(cntx, "ENM"), countries, yr, False)
-            Dim tradeOut = HistoryAtYear(FirstSeriesHistory(cntx, "ENX"), countries, yr, False)
-            Dim estimate As SeriesEstimator = cntx.GetEstimator("ENM")
-            cachedENM = New Dictionary(Of String, Single?)
-            cachedENX = New Dictionary(Of String, Single?)
-            For Each c As String In countries
-                Dim demand As Single? = Nothing
-                If Not tradeIn(c).HasValue OrElse Not tradeOut(c).HasValue Then
-                    Dim intensity As Single? = If(estimate Is Nothing, Nothing, estimate(c))
-                    demand = intensity * TableValue(CGDPPCP, c) * TableValue(CPOP, c)
-                End If
-                cachedENM.Add(c, If(tradeIn(c), If(demand.HasValue, Math.Max(0, demand.Value - cachedENPTOT(c).Value), CType(0, Single?))))
-                cachedENX.Add(c, If(tradeOut(c), If(demand.HasValue, Math.Max(0, cachedENPTOT(c).Value - demand.Value), CType(0, Single?))))
-            Next
+            ' Trade: IEA imports and exports.
+            cachedENM = HistoryAtYear(FirstSeriesHistory(cntx, "ENM"), countries, yr)
+            cachedENX = HistoryAtYear(FirstSeriesHistory(cntx, "ENX"), countries, yr)
 
             cntx.Store("CENM", cachedENM)
             cntx.Store("CENX", cachedENX)
@@ -168,9 +140,8 @@ Partial Public Module Energy
             cntx.Store("ENPHyd", cachedENPHYD)
             cntx.Store("ENPNUC", cachedENPNUC)
             cntx.Store("ENPOthRen", cachedENPOTHREN)
-            ' Apparent consumption: production plus imports minus exports, at least zero.
-            cntx.Store("AppConEn", countries.ToDictionary(Function(c) c,
-                Function(c) CType(Math.Max(0, cachedENPTOT(c).Value + cachedENM(c).Value - cachedENX(c).Value), Single?)))
+            ' Apparent consumption: production plus imports minus exports.
+            cntx.Store("AppConEn", countries.ToDictionary(Function(c) c, Function(c) cachedENPTOT(c) + cachedENM(c) - cachedENX(c)))
 
             processed = True
         End Sub

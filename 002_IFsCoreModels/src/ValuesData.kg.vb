@@ -7,10 +7,6 @@ Partial Public Module ValuesData
         ''' </summary>
         Private ReadOnly czl As IContext
 
-        Public Sub New(ctx As IContext)
-            czl = ctx
-        End Sub
-
         Private Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
             Return doEnumerate()
         End Function
