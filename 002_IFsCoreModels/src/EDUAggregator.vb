@@ -578,7 +578,7 @@ Partial Public Module Education
             Else
                 ' Only regions present in the base-year slice are written. Other regions keep
                 ' their earlier value.
-                For Each r In cntx.GetSlice("SeriesEdAttnShrMalePostSec15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrMalePostSec15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDTERPERTOTM(r.Key) = r.Value
                 Next
             End If
@@ -602,7 +602,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrMaleSecUppr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrMaleSecUppr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDSECUPPRPERTOTM(r.Key) = r.Value
                     ' Same rule as in historic mode: summed only when both values exist,
                     ' otherwise cleared.
@@ -633,7 +633,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrMaleSecLowr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrMaleSecLowr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDSECLOWRPERTOTM(r.Key) = r.Value
                     ' In base-year mode too, lower secondary needs both higher levels to be
                     ' present.
@@ -664,7 +664,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrMalePri15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrMalePri15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDPRIPERTOTM(r.Key) = r.Value
                     ' Primary needs all three higher levels to be present before it can become
                     ' cumulative.
@@ -685,7 +685,7 @@ Partial Public Module Education
                     CEDTERPERTOTF.Add(p, getClosestYrVal(EdAttnAge15PostSecFemTbl, hist_yrs, p, CType(cntx, IContext).FirstYear, HistDist, 0))
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrFemalePostSec15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrFemalePostSec15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDTERPERTOTF(r.Key) = r.Value
                 Next
             End If
@@ -704,7 +704,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrFemaleSecUppr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrFemaleSecUppr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDSECUPPRPERTOTF(r.Key) = r.Value
                     If Not CEDSECUPPRPERTOTF(r.Key) Is Nothing And Not CEDTERPERTOTF(r.Key) Is Nothing Then
                         CEDSECUPPRPERTOTF(r.Key) = CType(CEDSECUPPRPERTOTF(r.Key) + CEDTERPERTOTF(r.Key), Single?) 'cumulative
@@ -728,7 +728,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrFemaleSecLowr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrFemaleSecLowr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDSECLOWRPERTOTF(r.Key) = r.Value
                     If Not CEDSECLOWRPERTOTF(r.Key) Is Nothing AndAlso Not CEDTERPERTOTF(r.Key) Is Nothing AndAlso Not CEDSECUPPRPERTOTF(r.Key) Is Nothing Then
                         CEDSECLOWRPERTOTF(r.Key) = CType(CEDSECLOWRPERTOTF(r.Key) + CEDSECUPPRPERTOTF(r.Key), Single?) 'cumulative
@@ -752,7 +752,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrFemalePri15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrFemalePri15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDPRIPERTOTF(r.Key) = r.Value
                     If Not CEDPRIPERTOTF(r.Key) Is Nothing AndAlso Not CEDTERPERTOTF(r.Key) Is Nothing AndAlso Not CEDSECUPPRPERTOTF(r.Key) Is Nothing AndAlso Not CEDSECLOWRPERTOTF(r.Key) Is Nothing Then
                         CEDPRIPERTOTF(r.Key) = CType(CEDPRIPERTOTF(r.Key) + CEDSECLOWRPERTOTF(r.Key), Single?) 'cumulative
@@ -771,7 +771,7 @@ Partial Public Module Education
                     CEDTERPERTOTT.Add(p, getClosestYrVal(EdAttnAge15PostSecTotTbl, hist_yrs, p, CType(cntx, IContext).FirstYear, HistDist, 0))
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesPostSec15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesPostSec15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDTERPERTOTT(r.Key) = r.Value
                 Next
             End If
@@ -790,7 +790,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesSecUppr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesSecUppr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDSECUPPRPERTOTT(r.Key) = r.Value
                     If Not CEDSECUPPRPERTOTT(r.Key) Is Nothing AndAlso Not CEDTERPERTOTT(r.Key) Is Nothing Then
                         CEDSECUPPRPERTOTT(r.Key) = CType(CEDSECUPPRPERTOTT(r.Key) + CEDTERPERTOTT(r.Key), Single?) 'cumulative
@@ -814,7 +814,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesSecLowr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesSecLowr15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDSECLOWRPERTOTT(r.Key) = r.Value
                     If Not CEDSECLOWRPERTOTT(r.Key) Is Nothing AndAlso Not CEDTERPERTOTT(r.Key) Is Nothing AndAlso Not CEDSECUPPRPERTOTT(r.Key) Is Nothing Then
                         CEDSECLOWRPERTOTT(r.Key) = CType(CEDSECLOWRPERTOTT(r.Key) + CEDSECUPPRPERTOTT(r.Key), Single?) 'cumulative
@@ -838,7 +838,7 @@ Partial Public Module Education
                     End If
                 Next
             Else
-                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesPri15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Null).Select(Function(s) New With {Key s.Key, s.Value})
+                For Each r In cntx.GetSlice("SeriesEdAttnShrBothSexesPri15IIASASSP2", CType(cntx, IContext).BaseYear, CoalescePolicy.Omit).Select(Function(s) New With {Key s.Key, s.Value})
                     CEDPRIPERTOTT(r.Key) = r.Value
                     If Not CEDPRIPERTOTT(r.Key) Is Nothing AndAlso Not CEDTERPERTOTT(r.Key) Is Nothing AndAlso Not CEDSECUPPRPERTOTT(r.Key) Is Nothing AndAlso Not CEDSECLOWRPERTOTT(r.Key) Is Nothing Then
                         CEDPRIPERTOTT(r.Key) = CType(CEDPRIPERTOTT(r.Key) + CEDSECLOWRPERTOTT(r.Key), Single?) 'cumulative

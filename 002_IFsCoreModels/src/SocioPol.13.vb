@@ -15,7 +15,7 @@ Partial Public Module SocioPol
             Dim y As Short
             If Short.TryParse(expression.ToString(), y) Then
                 If y = byr Then
-                    coal = CoalescePolicy.Earliest 'coalesce current value with following ones
+                    coal = CoalescePolicy.Auto 'coalesce current value with following ones
                 Else
                     coal = CoalescePolicy.Null 'break instance
                 End If

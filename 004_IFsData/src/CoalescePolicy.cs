@@ -10,5 +10,9 @@ namespace IFs.Data
         Zero = 1,
         MostRecent = 2,
         Earliest = 3,
+        /// <summary>Keys without a value are left out.</summary>
+        Omit = 4,
+        /// <summary>A missing value is taken from the first later year that has one.</summary>
+        Auto = 5,
     }
 }

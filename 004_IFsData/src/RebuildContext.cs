@@ -575,6 +575,17 @@ namespace IFs.Data
                         (s, c) => new KeyValuePair<string, float?>(s.Key, (s.Value) ?? c.Value))
                     .ToDictionary(kv => kv.Key, kv => kv.Value);
 
+                case CoalescePolicy.Omit:
+                    // Keys with a null value are left out.
+                    return items.Where(s => s.Value != null).ToDictionary(kv => kv.Key, kv => kv.Value);
+
+                case CoalescePolicy.Auto:
+                    // A null takes the value of the first later year that has one.
+                    var years = dbHistSeries.GetYears(seriesName).Where(y => y > year).OrderBy(y => y)
+                        .Select(y => y.ToString()).Prepend(year.ToString()).ToArray();
+                    return dbHistSeries.DiceSeries(seriesName, years)
+                        .ToDictionary(kv => kv.Key, kv => kv.Value.FirstOrDefault(v => v != null));
+
                 case CoalescePolicy.Null:
                 default:
                     return items.ToDictionary(kv => kv.Key, kv => kv.Value);
@@ -610,6 +621,15 @@ namespace IFs.Data
                         s => s.Key, c => c.Key,
                         (s, c) => new KeyValuePair<string, float?>(s.Key, (s.Value) ?? c.Value))
                     .ToDictionary(kv => kv.Key, kv => kv.Value);
+
+                case CoalescePolicy.Omit:
+                    return items.Where(s => s.Value != null).ToDictionary(kv => kv.Key, kv => kv.Value);
+
+                case CoalescePolicy.Auto:
+                    var years = dbHistSeriesDyad.GetYearsDyad(seriesName).Where(y => y > year).OrderBy(y => y)
+                        .Select(y => y.ToString()).Prepend(year.ToString()).ToArray();
+                    return dbHistSeriesDyad.DiceSeries(seriesName, years)
+                        .ToDictionary(kv => kv.Key, kv => kv.Value.FirstOrDefault(v => v != null));
 
                 case CoalescePolicy.Null:
                 default:

@@ -1,4 +1,5 @@
 using IFs.Data;
+using Microsoft.EntityFrameworkCore;
 using System;
 using System.Diagnostics;
 using System.Linq;
@@ -56,6 +57,37 @@ public class ContextTestSuite
                     Debug.WriteLine($"{regName}: {previousData!.Value} ({second}), {recentData!.Value} ({first})");
                 }
             }
+        }
+    }
+
+    [Fact]
+    public void TestContextFacade_omit_and_auto()
+    {
+        using IContextService context = new ContextService();
+        using IRebuildContext rebuild = context.ForRebuild(ContextMode.Future);
+        using IFsHistSeriesContext hist = new();
+
+        IRebuildFacade facade = rebuild;
+        string seriesName = "SeriesPolyarchy";
+
+        // Japan's 2010 value is cleared in the run folder's copy and put back at the end.
+        float? japan = facade.GetSlice(seriesName, "2010")["Japan"];
+        hist.Database.ExecuteSqlRaw("UPDATE [SeriesPolyarchy] SET [2010] = NULL WHERE [Country] = {0}", "Japan");
+        try
+        {
+            // Omit leaves Japan out and keeps the other countries.
+            var omitted = facade.GetSlice(seriesName, 2010, CoalescePolicy.Omit);
+            Assert.False(omitted.ContainsKey("Japan"));
+            Assert.Equal(facade.Regionalization.Count - 1, omitted.Count);
+
+            // Auto fills Japan from 2011, the first later year, and keeps the values 2010 has.
+            var filled = facade.GetSlice(seriesName, 2010, CoalescePolicy.Auto);
+            Assert.Equal(facade.GetSlice(seriesName, "2011")["Japan"], filled["Japan"]);
+            Assert.Equal(facade.GetSlice(seriesName, "2010")["China"], filled["China"]);
+        }
+        finally
+        {
+            hist.Database.ExecuteSqlRaw("UPDATE [SeriesPolyarchy] SET [2010] = {0} WHERE [Country] = {1}", japan!.Value, "Japan");
         }
     }
 }
