@@ -303,18 +303,6 @@ namespace IFs.Data
                         (s, c) => new KeyValuePair<string, float?>(s.Key, s.Value ?? c.Value)).ToDictionary(
                         kv => kv.Key,
                         kv => kv.Value);
-                case CoalescePolicy.Omit:
-                    // Keys with a missing value are left out.
-                    return query_result.Where(s => s.Value != null).ToDictionary(
-                        kv => kv.Key,
-                        kv => kv.Value);
-                case CoalescePolicy.Auto:
-                    // A gap takes the value of the first later year that has one.
-                    var years = dbHistSeries.GetYears(seriesName).Where(y => y > year).OrderBy(y => y)
-                        .Select(y => y.ToString()).Prepend(year.ToString()).ToArray();
-                    return dbHistSeries.DiceSeries(seriesName, years).ToDictionary(
-                        kv => kv.Key,
-                        kv => kv.Value.FirstOrDefault(v => v != null));
                     
                 // Gaps stay null, and the default branch also covers any policy value not listed.
                 case CoalescePolicy.Null:

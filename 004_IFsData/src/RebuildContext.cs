@@ -622,15 +622,6 @@ namespace IFs.Data
                         (s, c) => new KeyValuePair<string, float?>(s.Key, (s.Value) ?? c.Value))
                     .ToDictionary(kv => kv.Key, kv => kv.Value);
 
-                case CoalescePolicy.Omit:
-                    return items.Where(s => s.Value != null).ToDictionary(kv => kv.Key, kv => kv.Value);
-
-                case CoalescePolicy.Auto:
-                    var years = dbHistSeriesDyad.GetYearsDyad(seriesName).Where(y => y > year).OrderBy(y => y)
-                        .Select(y => y.ToString()).Prepend(year.ToString()).ToArray();
-                    return dbHistSeriesDyad.DiceSeries(seriesName, years)
-                        .ToDictionary(kv => kv.Key, kv => kv.Value.FirstOrDefault(v => v != null));
-
                 case CoalescePolicy.Null:
                 default:
                     return items.ToDictionary(kv => kv.Key, kv => kv.Value);
