@@ -26,8 +26,7 @@ Partial Public Module Economy
         ''' People below a higher poverty line (LineValue dollars a day), estimated as for the low
         ''' lines. Where no estimate exists but the next lower line has poor people, the count comes
         ''' from a lognormal fit to that line's share: sigma = √2·Φ⁻¹((Gini+1)/2) and mu = ln(annual
-        ''' lower line) − sigma·Φ⁻¹(share). The count is never below the lower line's count and
-        ''' never above 90 percent of the population.
+        ''' lower line) − sigma·Φ⁻¹(share). The count is never above 90 percent of the population.
         ''' </summary>
         Private Function CalcCINCOMELTXXXMidHigh(ByVal FuncName As String, ByVal country As String, ByVal valtbl As IDictionary(Of String, Single?()), ByVal years() As Short,
                                                  ByVal tbldriver As IDictionary(Of String, Single?()), ByVal yearsDrv() As Short, ByVal estimator As SeriesEstimator,
@@ -39,7 +38,6 @@ Partial Public Module Economy
                 Dim mu As Single = CSng(Math.Log(LowerLineValue * 365) - sigma * CalcNormalInverse(share, 0, 1))
                 count = CalcLogNormalCDF(LineValue * 365, mu, sigma) * CPOP(country)
             End If
-            If LowerCount.HasValue AndAlso (count Is Nothing OrElse count < LowerCount) Then count = LowerCount
             Return Amin(CSng(0.9 * CPOP(country)), count)
         End Function
 
