@@ -98,6 +98,8 @@ Public Module Vanilla
 
       Try
         Dim parsedArgs = Arguments.Parse(args, True)
+        ' With --log, the trace goes to that file as well as to NLog, flushed when the run ends.
+        If parsedArgs.Log IsNot Nothing Then Trace.Listeners.Add(New TextWriterTraceListener(parsedArgs.Log.FullName))
         Dim runTask As Task = Nothing
 
         If parsedArgs.Mode = 6 Then                 'run batch run.  batch runs do not require a first launch
@@ -189,6 +191,8 @@ Public Module Vanilla
         Console.WriteLine(e.Message)
         _logger.Error(e, "Unexpected error during launch")
         Return Application.EX_FAILURE
+      Finally
+        Trace.Flush()
       End Try
 
       Return Application.EX_OK

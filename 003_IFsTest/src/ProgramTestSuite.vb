@@ -104,7 +104,8 @@ Public Class ProgramTestSuite
 
 	<Fact>
 	Public Sub TestMain_provinces()
-		Succeeds("5 2017 -1 false false 3")
+		Succeeds("5 2017 -1 false false 0")
+		Succeeds("5 2017 -1 false false 1")
 		Dim rows = Stored("POP").RowCount
 
 		Succeeds("9 Nigeria")
