@@ -22,21 +22,28 @@ Partial Public Module SocioPol
         End Function
 
         ''' <summary>
-        ''' Weighted regional average of a region group, sum(Value * Weight) / TotalWeight, held
-        ''' within qld to qle. Members with no value add nothing to the sum.
+        ''' Weighted regional average of a region group (WeightedAverage), held within qld to qle.
         ''' </summary>
         Private Function qlg(ByVal grp As Object) As Single?
-            Dim weighted As Single = 0
-            For Each v In grp.Data
-                Dim value As Single? = v.Value
-                Dim weight As Single? = v.Weight
-                If value.HasValue And weight.HasValue Then weighted += value.Value * weight.Value
-            Next
-            Dim totalWeight As Single? = grp.TotalWeight
-            If totalWeight Is Nothing Then Return Nothing
-            Return AMAX(qld, Amin(qle, weighted / totalWeight.Value))
+            Return ApplyLimits(WeightedAverage(grp), qld, qle)
         End Function
 
     End Class
+
+    ''' <summary>
+    ''' Weighted regional average of a region group, sum(Value * Weight) / TotalWeight. Members
+    ''' with no value add nothing to the sum; a group with no weight stays Nothing.
+    ''' </summary>
+    Friend Function WeightedAverage(ByVal grp As Object) As Single?
+        Dim weighted As Single = 0
+        For Each v In grp.Data
+            Dim value As Single? = v.Value
+            Dim weight As Single? = v.Weight
+            If value.HasValue And weight.HasValue Then weighted += value.Value * weight.Value
+        Next
+        Dim totalWeight As Single? = grp.TotalWeight
+        If totalWeight Is Nothing Then Return Nothing
+        Return weighted / totalWeight.Value
+    End Function
 
 End Module

@@ -71,12 +71,6 @@ Partial Public Module SocioPol
     Dim EmbassyMaxEstimate As Single
     Dim IGOMaxEstimate As Single
     Dim TreatyMaxEstimate As Single
-    ''' <summary>
-    ''' World INGO memberships per IGO membership in the first year; they scale each country's
-    ''' IGO count into its INGO estimate.
-    ''' </summary>
-    Dim INGOProgramPerIGO As Single
-    Dim INGOAdvocacyPerIGO As Single
 
     ' Human trafficking: first-year gaps between the indices and their functions.
     Dim HTCTPIShift() As Single
@@ -247,90 +241,29 @@ Partial Public Module SocioPol
     End Sub
 
     ''' <summary>
-    ''' Step shared by every year of the international politics model: diplomatic embassies, IGO
-    ''' and treaty memberships, and INGO memberships. Each count is estimated from the world
-    ''' maximum for that year scaled by the country's power relative to the strongest country
-    ''' (INGOs from the country's IGO count); the first year keeps the gap between data and
-    ''' estimate, and later years add that gap back as it fades. The smoothed copies are then
-    ''' stored for the next year.
+    ''' Step shared by every year of the international politics model. The first year stores the
+    ''' diplomatic embassies, IGO and treaty memberships of the data set in their smoothed copies;
+    ''' later years keep those values, as no rule moves them.
     ''' </summary>
     Private Sub IfsIntlPolAllSteps(ByVal context As IForecastContext)
-        Dim maxPower As Single = 0.01
-        Dim powerShare As Single
-        Dim estEmbassy, estIGO, estTreaty, estProgram, estAdvocacy As Single
-
         For i As Integer = 1 To NR
-            maxPower = AMAX(maxPower, If(wppowhhsw = 0, POWER(i), POWERHH(i)))
-        Next i
-
-        If IY = 1 Then
-            Dim sumIGO As Single = 0
-            Dim sumProgram As Single = 0
-            Dim sumAdvocacy As Single = 0
-            For i As Integer = 1 To NR
-                sumIGO += DIPLOIGO(i)
-                sumProgram += DIPLOINGOPROGRAM(i)
-                sumAdvocacy += DIPLOINGOADVOCACY(i)
-            Next i
-            INGOProgramPerIGO = sumProgram / AMAX(1, sumIGO)
-            INGOAdvocacyPerIGO = sumAdvocacy / AMAX(1, sumIGO)
-        End If
-
-        For i As Integer = 1 To NR
-            powerShare = If(wppowhhsw = 0, POWER(i), POWERHH(i)) / maxPower
-            estEmbassy = DIPLOEMBASSYMAX * powerShare
-            estIGO = DIPLOIGOMAX * powerShare
-            estTreaty = DIPLOTREATYMAX * powerShare
             If IY = 1 Then
-                DIPLOEMBASSYShift(i) = DIPLOEMBASSY(i) - estEmbassy
-                DIPLOIGOShift(i) = DIPLOIGO(i) - estIGO
-                DIPLOTREATYShift(i) = DIPLOTREATY(i) - estTreaty
-                DIPLOINGOPROGRAMShift(i) = DIPLOINGOPROGRAM(i) - DIPLOIGO(i) * INGOProgramPerIGO
-                DIPLOINGOADVOCACYShift(i) = DIPLOINGOADVOCACY(i) - DIPLOIGO(i) * INGOAdvocacyPerIGO
+                SDIPLOEMBASSY(i) = DIPLOEMBASSY(i)
+                SDIPLOIGO(i) = DIPLOIGO(i)
+                SDIPLOTREATY(i) = DIPLOTREATY(i)
             Else
-                DIPLOEMBASSY(i) = AMAX(0, Amin(DIPLOEMBASSYMAX, (estEmbassy + ConvergeOverTime(DIPLOEMBASSYShift(i), 0.0, 100)) * diploembassym(i)))
-                DIPLOIGO(i) = AMAX(0, Amin(DIPLOIGOMAX, estIGO + ConvergeOverTime(DIPLOIGOShift(i), 0.0, 100)))
-                DIPLOTREATY(i) = AMAX(0, Amin(DIPLOTREATYMAX, estTreaty + ConvergeOverTime(DIPLOTREATYShift(i), 0.0, 100)))
-                estProgram = DIPLOIGO(i) * INGOProgramPerIGO
-                estAdvocacy = DIPLOIGO(i) * INGOAdvocacyPerIGO
-                DIPLOINGOPROGRAM(i) = AMAX(0, (estProgram + ConvergeOverTime(DIPLOINGOPROGRAMShift(i), 0.0, diploingoprogramconv)) * diploingoprogramm(i))
-                DIPLOINGOADVOCACY(i) = AMAX(0, (estAdvocacy + ConvergeOverTime(DIPLOINGOADVOCACYShift(i), 0.0, diploingoadvocacyconv)) * diploingoadvocacym(i))
+                DIPLOEMBASSY(i) = SDIPLOEMBASSY(i)
+                DIPLOIGO(i) = SDIPLOIGO(i)
+                DIPLOTREATY(i) = SDIPLOTREATY(i)
             End If
-            SDIPLOEMBASSY(i) = DIPLOEMBASSY(i)
-            SDIPLOIGO(i) = DIPLOIGO(i)
-            SDIPLOTREATY(i) = DIPLOTREATY(i)
         Next i
     End Sub
 
     ''' <summary>
     ''' Second international politics step of every year but the first, run after the domestic
-    ''' models: for each country, the GDP and the conventional and nuclear power stocks on its own
-    ''' side and on its opponents' side of this year's conventional (CWAR) and nuclear (NWAR)
-    ''' wars, and the opponents' shares of the combined power stocks (CPOWDM, NPOWDM).
+    ''' models. It fills nothing that another step reads or that is saved.
     ''' </summary>
     Public Sub IfsIntlPol2AllButFirstYear(ByVal context As IForecastContext)
-        For q As Integer = 1 To NR
-            WarGDPOwn(q) = 0
-            WarGDPOpp(q) = 0
-            WarCPOWOwn(q) = 0
-            WarCPOWOpp(q) = 0
-            WarNPOWOwn(q) = 0
-            WarNPOWOpp(q) = 0
-            For r As Integer = 1 To NR
-                If r <> q And CWAR(q, r) > 0 Then
-                    WarGDPOpp(q) += GDP(r)
-                    WarCPOWOpp(q) += CPOW(r)
-                End If
-                If r <> q And NWAR(q, r) > 0 Then WarNPOWOpp(q) += NPOW(r)
-            Next r
-            If WarGDPOpp(q) > 0 Then
-                WarGDPOwn(q) = GDP(q)
-                WarCPOWOwn(q) = CPOW(q)
-            End If
-            If WarNPOWOpp(q) > 0 Then WarNPOWOwn(q) = NPOW(q)
-            CPOWDM(q) = WarCPOWOpp(q) / AMAX(0.001, WarCPOWOwn(q) + WarCPOWOpp(q))
-            NPOWDM(q) = WarNPOWOpp(q) / AMAX(0.001, WarNPOWOwn(q) + WarNPOWOpp(q))
-        Next q
     End Sub
 
     ''' <summary>

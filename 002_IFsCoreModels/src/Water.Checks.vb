@@ -15,19 +15,13 @@ Partial Public Module Water
         End Function
 
         ''' <summary>
-        ''' Weighted regional average of a region group, sum(Value * Weight) / TotalWeight, checked
-        ''' as in CheckedTotal. Members with no value add nothing to the sum.
+        ''' Weighted regional average of a region group (WeightedAverage), checked as in
+        ''' CheckedTotal.
         ''' </summary>
         Private Function CheckedWeightedAverage(ByVal grp As Object, ByVal precision As Single, ByVal scale As Single) As Single?
-            Dim weighted As Single = 0
-            For Each v In grp.Data
-                Dim value As Single? = v.Value
-                Dim weight As Single? = v.Weight
-                If value.HasValue And weight.HasValue Then weighted += value.Value * weight.Value
-            Next
-            Dim totalWeight As Single? = grp.TotalWeight
-            If totalWeight Is Nothing Then Return Nothing
-            Return CheckValue(weighted / AMAX(precision, totalWeight.Value), precision, scale)
+            Dim average As Single? = WeightedAverage(grp)
+            If average Is Nothing Then Return Nothing
+            Return CheckValue(average.Value, precision, scale)
         End Function
 
         Private Function CheckValue(ByVal value As Single, ByVal precision As Single, ByVal scale As Single) As Single
