@@ -59,7 +59,8 @@ Partial Public Module SocioPol
     Public InfraCostGDSInfraRI() As Single
     Public sHlthExpPcntGDP() As Single
 
-    ' Diplomacy: first-year gaps between each count and its estimate.
+    ' Diplomacy: first-year gaps between each world maximum and its trend (the per-country gaps
+    ' are sized in the first year and not filled).
     Dim DIPLOEMBASSYShift() As Single
     Dim DIPLOIGOShift() As Single
     Dim DIPLOTREATYShift() As Single
