@@ -14,7 +14,7 @@ namespace IFs.Data.Make;
 /// </summary>
 internal static class Fill
 {
-    static int Id(Country c) => Array.IndexOf(Countries, c) + 1;
+    static int Id(Country c) => Array.IndexOf(Countries, Countries.Single(r => r.Name == (c.Region ?? c.Name))) + 1;
 
     internal static void Init(SqliteConnection conn, DbContext[] dbs)
     {
@@ -36,9 +36,9 @@ internal static class Fill
 
     internal static void IFs(SqliteConnection conn, DbContext[] dbs)
     {
-        foreach (var c in Countries)
+        foreach (var c in AllCountries)
         {
-            Insert(conn, "RegionIdNewFull", ("Id", Id(c)), ("RegionName", c.Name));
+            if (c.Region == null) Insert(conn, "RegionIdNewFull", ("Id", Id(c)), ("RegionName", c.Name));
             Insert(conn, "RegionalizationFull", ("Country", c.Name), ("FIPS_CODE", c.Fips), ("NewRegion", Id(c)));
             Insert(conn, "Currency", ("Country", c.Name), ("FIPS_CODE", c.Fips), ("Currency Name", c.Fips + " currency"), ("Symbol", c.Fips),
                 ("Currency Value", c.Fips == "US" ? 1.0 : 1.0 + Id(c)), ("Currency Flag", c.Fips == "US"));
@@ -55,7 +55,8 @@ internal static class Fill
         }
         // Years lived with disability and of life lost by cause, read by raw SQL: by GBD code,
         // sex and WHO group (a YLL table beside the mapped YLD one; each country is in one of
-        // these groups) and by cause id, sex and country.
+        // these groups) and by cause id, sex and country (only where the country is its region:
+        // the rebuild writes a row a country under its region).
         Execute(conn, "CREATE TABLE [HealthGBDYLL] AS SELECT * FROM [HealthGBDYLD] WHERE 0");
         foreach (var t in new[] { "HealthGBDCtryYLD", "HealthGBDCtryYLL" })
             Execute(conn, $"CREATE TABLE [{t}] ([Country] TEXT, [CauseID] INTEGER, [sex] INTEGER, [Total] REAL)");
@@ -102,7 +103,8 @@ internal static class Fill
         // Weights of the swing states' pull on their neighbours' democracy.
         for (int r = 1; r <= 9; r++)
             Insert(conn, "GlobalParametersPolityRegions", ("SwingStateRegion", r), ("GlobalAverage", 0.3), ("SwingState", 0.5), ("RegionalAverage", 0.2));
-        for (int y = FirstHistory; y <= LastHistory; y++)
+        // The carbon cycle starts from the year before the first year a run computes.
+        for (int y = FirstHistory - 1; y <= LastHistory; y++)
             Insert(conn, "GlobalParametersTimeSeriesLong", ("DataYear", y), ("AtmosphericCO2PPM", 317 + 1.5 * (y - FirstHistory)),
                 ("AnnWorldEmsC", 2.5 + 0.12 * (y - FirstHistory)), ("Source", "made up"));
         // Age profiles the population model reads by name, one value per cohort.
@@ -212,7 +214,7 @@ internal static class Fill
             // Rewritten in one statement: a column a year added one by one is slow.
             Execute(conn, $"DROP TABLE [{table}]");
             Execute(conn, $"CREATE TABLE [{table}] ({string.Join(", ", all.Select(c => $"[{c.Name}] {c.Type}"))}, PRIMARY KEY ({string.Join(", ", all.Where(c => c.Key).Select(c => $"[{c.Name}]"))}))");
-            var keys = dyad ? (from a in Countries from b in Countries select (a, b)) : Countries.Select(a => (a, a))
+            var keys = dyad ? (from a in AllCountries from b in AllCountries select (a, b)) : AllCountries.Select(a => (a, a))
                 .Concat(Named.Where(n => n.Key == series || n.Key == table).SelectMany(n => n.Value).Select(n => (Countries[0] with { Name = n, Fips = null }, Countries[0])));
             foreach (var (a, b) in keys)
             {
@@ -234,8 +236,6 @@ internal static class Fill
     static readonly Dictionary<string, string[]> Named = new()
     {
         ["SeriesForecastEnvTempMedianRCP45"] = new[] { "Kosovo", "Hong Kong", "Taiwan", "Kiribati", "Sahrawi Arab Democratic Republic" },
-        ["LIFEXP_Male"] = new[] { "Korea, Republic of" },
-        ["LIFEXP_Female"] = new[] { "Korea, Republic of" },
         ["EducAttain"] = new[] { "Serbia", "Kosovo" },
     };
 
@@ -243,9 +243,9 @@ internal static class Fill
     /// stays empty: no country's provinces are regions of the run (a listed country leaves the world sums).</summary>
     internal static void Provinces(SqliteConnection conn, DbContext[] dbs)
     {
-        foreach (var c in Countries)
+        foreach (var c in AllCountries)
         {
-            Insert(conn, "Regionalization", ("Region", c.Name), ("Country", c.Name), ("Province", c.Name));
+            Insert(conn, "Regionalization", ("Region", c.Region ?? c.Name), ("Country", c.Name), ("Province", c.Name));
         }
         foreach (var p in new[] { "Lagos", "Kano", "Rivers" })
             Insert(conn, "Regionalization", ("Region", "Nigeria"), ("Country", "Nigeria"), ("Province", p));
@@ -258,7 +258,7 @@ internal static class Fill
     {
         switch (column.ToLowerInvariant())
         {
-            case "country": return Countries.Select(c => c.Name).Concat(Named.Where(n => table.StartsWith(n.Key)).SelectMany(n => n.Value)).ToArray();
+            case "country": return AllCountries.Select(c => c.Name).Concat(Named.Where(n => table.StartsWith(n.Key)).SelectMany(n => n.Value)).ToArray();
             case "regname": case "regionname": return Countries.Select(c => (object)c.Name).ToArray();
             case "number": case "regionid": case "region": case "regnum": case "regionno": case "newregion": case "countryidx":
                 return Countries.Select(c => (object)Id(c)).ToArray();
@@ -290,7 +290,7 @@ internal static class Fill
                 foreach (var row in rows)
                 {
                     var c = keys.Where(k => Regions.Contains(k.Name.ToLowerInvariant()))
-                        .Select(k => row[k.Name] is string n ? Countries.FirstOrDefault(x => x.Name == n) : Countries[Convert.ToInt32(row[k.Name]) - 1]).FirstOrDefault() ?? Countries[0];
+                        .Select(k => row[k.Name] is string n ? AllCountries.FirstOrDefault(x => x.Name == n) : Countries[Convert.ToInt32(row[k.Name]) - 1]).FirstOrDefault() ?? Countries[0];
                     int sex = row.TryGetValue("Sex", out var s) || row.TryGetValue("sex", out s) || row.TryGetValue("Gender", out s) ? Convert.ToInt32(s) : 0;
                     foreach (var col in columns.Where(x => !x.Key))
                         row[col.Name] = col.Name == "FIPS_CODE" ? (col.Type == "TEXT" ? c.Fips : Id(c))

@@ -4,8 +4,9 @@ namespace IFs.Data.Make;
 
 /// <summary>One made-up country (also its own region): 2015 population in millions, GDP in
 /// billion dollars, GDP per capita at PPP in thousand dollars, a development level 0..1 and land
-/// in million hectares, and its Correlates of War code.</summary>
-internal record Country(string Name, string Fips, double Pop, double Gdp, double GdpPcp, double Dev, double Land, string Cow);
+/// in million hectares, its Correlates of War code, and the region it lies in where that is another
+/// country's.</summary>
+internal record Country(string Name, string Fips, double Pop, double Gdp, double GdpPcp, double Dev, double Land, string Cow, string Region = null);
 
 /// <summary>
 /// The small world: seven countries in four continental groups, the dimensions of DATA/IFs.grp,
@@ -21,7 +22,7 @@ internal static class World
     /// names up.</summary>
     internal static readonly Country[] Countries =
     {
-        new("China", "CH", 1375, 10500, 13.5, 0.55, 940, "CHN"),
+        new("China", "CH", 1300, 8570, 13.5, 0.55, 926, "CHN"),
         new("India", "IN", 1310, 2100, 5.7, 0.35, 297, "IND"),
         new("Japan", "JA", 127, 5900, 37, 0.95, 36, "JPN"),
         new("Netherlands", "NL", 17, 830, 47, 0.98, 3.4, "NTH"),
@@ -29,6 +30,17 @@ internal static class World
         new("Sweden", "SW", 9.8, 500, 48, 0.97, 41, "SWD"),
         new("United States of America", "US", 321, 17000, 53, 1.0, 915, "USA"),
     };
+
+    /// <summary>Countries the model names that lie in a region of the list above; their values add
+    /// to that region's (China's region: 1375 million people, GDP 10500).</summary>
+    internal static readonly Country[] Members =
+    {
+        new("Korea, Republic of", "KS", 51, 1400, 36, 0.9, 10, "ROK", "China"),
+        new("Taiwan, China", "TW", 24, 530, 47, 0.9, 4, "TAW", "China"),
+    };
+
+    /// <summary>Every country of the world, the regions first.</summary>
+    internal static readonly Country[] AllCountries = Countries.Concat(Members).ToArray();
 
     /// <summary>Groups and their members by region id; every group needs at least one member.</summary>
     internal static readonly (string Name, int[] Members)[] Groups =
@@ -115,8 +127,8 @@ internal static class World
     }
 
     /// <summary>Energy production by type (the series whose names start so, whatever their source)
-    /// and energy exports and imports, in billion barrels of oil equivalent a year, by country in
-    /// the order above; trade is balanced within the world.</summary>
+    /// and energy exports and imports, in billion barrels of oil equivalent a year, by region in
+    /// the order above (none for the member countries); trade is balanced within the world.</summary>
     static readonly Dictionary<string, double[]> Energy = new()
     {
         ["ENPOIL"] = new[] { 1.5, 0.3, 0.003, 0.01, 0.75, 0, 4.5 },
@@ -149,7 +161,7 @@ internal static class World
         string n = name.StartsWith("Series") ? name.Substring(6) : name;
         double rich = 0.3 + c.Dev, poor = 1.3 - c.Dev, popGr = 0.004 + 0.025 * (1 - c.Dev);
         var energy = Energy.FirstOrDefault(e => n.StartsWith(e.Key)).Value;
-        if (energy != null) return (energy[Array.IndexOf(Countries, c)], 0.01);
+        if (energy != null) return (c.Region == null ? energy[Array.IndexOf(Countries, c)] : 0, 0.01);
         switch (n)
         {
             case "LABPARR_Male": return (72, 0);
