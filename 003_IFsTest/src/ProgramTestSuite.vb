@@ -98,7 +98,7 @@ Public Class ProgramTestSuite
 
 		Succeeds("8 d Ghana")
 		Assert.False(Regions().ContainsKey("Ghana"))
-		Assert.Equal(7, Regions().Count)
+		Assert.Equal(9, Regions().Count)
 	End Sub
 
 
@@ -163,6 +163,19 @@ Public Class ProgramTestSuite
 		Assert.All(lines, Sub(l) Assert.InRange(Single.Parse(l(1), Globalization.CultureInfo.InvariantCulture), 3200.0F, 3500.0F))
 		Dim pop = Stored("POP")
 		Assert.NotEqual(pop(2015S, 1S), pop(2017S, 1S))
+	End Sub
+
+
+	<Fact>
+	Public Sub TestMain_historic()
+		Succeeds("5 2015 -1 false false 0 true")
+		Succeeds("5 2015 -1 false false 1 true")
+
+		' One line a year of the history, the world's population growing from the data set's 1960.
+		Dim lines = IO.File.ReadAllLines(Path.Combine(run.Root, "RUNFILES", "progress.txt")).Select(Function(l) l.Split(","c)).ToList()
+		Assert.Equal(Enumerable.Range(1960, 56).Select(Function(y) y.ToString()), lines.Select(Function(l) l(0)))
+		Dim wpop = lines.Select(Function(l) Single.Parse(l(1), Globalization.CultureInfo.InvariantCulture)).ToList()
+		Assert.True(wpop(0) > 1000.0F AndAlso wpop(55) > wpop(0), String.Join(" ", wpop))
 	End Sub
 
 
