@@ -253,6 +253,8 @@ internal partial class IFsHistSeriesContext : Microsoft.EntityFrameworkCore.DbCo
 
     protected virtual Microsoft.EntityFrameworkCore.DbSet<IFs.Data.SeriesEnResorCBMBGR> RESORCBM { get; set; }
 
+    protected virtual Microsoft.EntityFrameworkCore.DbSet<IFs.Data.SeriesEnResorRenew> RESORRENEW { get; set; }
+
     protected virtual Microsoft.EntityFrameworkCore.DbSet<IFs.Data.SeriesEnReserCBMBGR> RESERCBM { get; set; }
 
     protected virtual Microsoft.EntityFrameworkCore.DbSet<IFs.Data.SeriesEnResorTightGasBGR> RESORTIGHTGAS { get; set; }

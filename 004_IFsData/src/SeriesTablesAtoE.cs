@@ -630,6 +630,9 @@ class SeriesEnReserShaleOilBGR : Series { }
 [Table("SeriesEnResorCBMBGR")]
 class SeriesEnResorCBMBGR : Series { }
 
+[Table("SeriesEnResorRenew")]
+class SeriesEnResorRenew : Series { }
+
 [Table("SeriesEnResorCoalBGRBBOE")]
 class SeriesEnResorCoalBGRBBOE : Series { }
 

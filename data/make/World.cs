@@ -127,8 +127,9 @@ internal static class World
     }
 
     /// <summary>Energy production by type (the series whose names start so, whatever their source)
-    /// and energy exports and imports, in billion barrels of oil equivalent a year, by region in
-    /// the order above (none for the member countries); trade is balanced within the world.</summary>
+    /// and energy exports and imports, and the other renewables' annual production potential
+    /// (RESORRENEW), in billion barrels of oil equivalent a year, by region in the order above
+    /// (none for the member countries); trade is balanced within the world.</summary>
     static readonly Dictionary<string, double[]> Energy = new()
     {
         ["ENPOIL"] = new[] { 1.5, 0.3, 0.003, 0.01, 0.75, 0, 4.5 },
@@ -143,6 +144,7 @@ internal static class World
         ["ENPTIDEWAVE"] = new double[7],
         ["ENX"] = new[] { 0.05, 0.05, 0, 0.3, 0.85, 0.05, 2.7 },
         ["ENM"] = new[] { 0.55, 0.85, 1.85, 0.5, 0.04, 0.19, 0.02 },
+        ["RESORRENEW"] = new[] { 2.0, 1.0, 0.5, 0.1, 0.5, 0.2, 2.0 },
     };
 
     /// <summary>Value of a history series in a year: its 2015 level moved back by its growth rate.</summary>
