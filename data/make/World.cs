@@ -2,15 +2,15 @@ using System.Text.RegularExpressions;
 
 namespace IFs.Data.Make;
 
-/// <summary>One made-up country (also its own region): 2015 population in millions, GDP in
-/// billion dollars, GDP per capita at PPP in thousand dollars, a development level 0..1 and land
-/// in million hectares, its Correlates of War code, and the region it lies in where that is another
-/// country's.</summary>
+/// <summary>One made-up country: 2015 population in millions, GDP in billion dollars, GDP per
+/// capita at PPP in thousand dollars, a development level 0..1 and land in million hectares, its
+/// Correlates of War code, and the region it lies in where that is another country's.</summary>
 internal record Country(string Name, string Fips, double Pop, double Gdp, double GdpPcp, double Dev, double Land, string Cow, string Region = null);
 
 /// <summary>
-/// The small world: seven countries in four continental groups, the dimensions of DATA/IFs.grp,
-/// the variable dictionary of IFSVAR.txt and the regression names of REGRESSIONS.txt, and the
+/// The small world: seven regions, each a country, in four continental groups, with two more
+/// countries in China's region; the dimensions of DATA/IFs.grp, the variable dictionary of
+/// IFSVAR.txt and the regression names of REGRESSIONS.txt, and the
 /// plain rules that give every series and table cell its value.
 /// </summary>
 internal static class World
