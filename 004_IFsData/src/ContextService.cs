@@ -31,16 +31,16 @@ namespace IFs.Data
         public static readonly IReadOnlyDictionary<CoalescePolicy, Type> SUM = new Dictionary<CoalescePolicy, Type>() {
             { CoalescePolicy.Null, typeof(NullSumAggregator) },
             { CoalescePolicy.Zero, typeof(ZeroSumAggregator) },
-            { CoalescePolicy.Earliest, typeof(MostRecentSumAggregator) },
-            { CoalescePolicy.MostRecent, typeof(EarliestSumAggregator) },
+            { CoalescePolicy.Earliest, typeof(EarliestSumAggregator) },
+            { CoalescePolicy.MostRecent, typeof(MostRecentSumAggregator) },
         };
 
         /* Averaging builders for dimension buckets */
         public static readonly IReadOnlyDictionary<CoalescePolicy, Type> AVG = new Dictionary<CoalescePolicy, Type>() {
             { CoalescePolicy.Null, typeof(NullAvgAggregator) },
             { CoalescePolicy.Zero, typeof(ZeroAvgAggregator) },
-            { CoalescePolicy.Earliest, typeof(MostRecentAvgAggregator) },
-            { CoalescePolicy.MostRecent, typeof(EarliestAvgAggregator) },
+            { CoalescePolicy.Earliest, typeof(EarliestAvgAggregator) },
+            { CoalescePolicy.MostRecent, typeof(MostRecentAvgAggregator) },
         };
         #endregion
 
