@@ -118,12 +118,12 @@ namespace IFs.Data
 
         public static bool IsConsecutive(this IEnumerable<short> elements)
         {
-            return elements.Select((value, index) => value - index).Distinct().Skip(1).Any();
+            return !elements.Select((value, index) => value - index).Distinct().Skip(1).Any();
         }
 
         public static bool IsConsecutive(this IEnumerable<int> elements)
         {
-            return elements.Select((value, index) => value - index).Distinct().Skip(1).Any();
+            return !elements.Select((value, index) => value - index).Distinct().Skip(1).Any();
         }
 
         /*
@@ -308,6 +308,7 @@ namespace IFs.Data
 
             public IEnumerator<IEnumerable<T>> GetEnumerator()
             {
+                foreach (var c in this.columns) { c.Reset(); }
                 var result = new ZippedIterator<T>(this.columns);
                 return result;
             }
