@@ -52,12 +52,12 @@ public static class EstimateExtensions
         {
             return x =>
             {
-                double? sum = estimators.Select(f => f(x)).Sum();
+                double? sum = estimators.Select(f => f(x)).Aggregate((double?)0.0, (s, v) => s + v);
                 // This is the logistic form: b9 / (1 + e^(a + sum)).
                 return sum.HasValue ? (float?)(b9 / (1.0 + Math.Exp(a + sum.Value))) : null;
             };
         }
-        else { return x => (float)(a + estimators.Select(f => f(x)).Sum()); }
+        else { return x => (float?)(a + estimators.Select(f => f(x)).Aggregate((double?)0.0, (s, v) => s + v)); }
     }
 
     private static SeriesEstimator BindSimpleEstimator(Func<double, double> estimator, IDictionary<string, float?> series)
