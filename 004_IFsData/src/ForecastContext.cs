@@ -159,7 +159,7 @@ namespace IFs.Data
                 using (var ifsContext = new IFsContext())
                 {
                     // ToDictionary throws if a country name appears twice in RegionalizationFull,
-                    // which lands in the catch below and leaves the context without a mapping.
+                    // which lands in the catch below and is rethrown to the caller.
                     _regionalization = ifsContext.RegionalizationFull.ToDictionary(e => e.CountryName, e => e.RegionId);
                     var db = ifsContext.GetRegionDimension();
                 }
@@ -175,10 +175,10 @@ namespace IFs.Data
             }
             catch (Exception e)
             {
-                // Any failure during setup is swallowed, so the object can be built with some
-                // fields left at their defaults and the history contexts null; callers only find
-                // out on first use.
+                // Any failure during setup is rethrown, so no half-initialized object reaches
+                // callers.
                 var m = e.Message;
+                throw;
             }
             finally
             {
