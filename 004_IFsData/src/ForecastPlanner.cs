@@ -95,7 +95,7 @@ internal sealed class ForecastPlanner : IModelPlanner<IForecastContext> {
             // A forecaster joins a part's graph only if it produces something in that part. A pure
             // consumer enters only through edges.
             graph.AddVertexRange(vertices.Where(v => v.ProducesVariables.Any(pv => (pv.Scope & scope) != 0)));
-            graph.AddEdgeRange(edges.Where(e => (e.Scope & scope) != 0));
+            graph.AddVerticesAndEdgeRange(edges.Where(e => (e.Scope & scope) != 0));
             Graph.Add(scope, graph);
         }
         VerticesIndex = outs;
