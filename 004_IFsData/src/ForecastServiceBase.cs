@@ -335,10 +335,9 @@ namespace IFs.Data
 
             Debug.Indent();
 
-            // Rebuild and forecast are searched separately, so an initializer marked for both
-            // stages is listed twice, once per search.
-            initializers.AddRange(FindModelInitializers(modelType, ExecutionStage.Rebuild));
-            initializers.AddRange(FindModelInitializers(modelType, ExecutionStage.Forecast));
+            // Rebuild and forecast are searched together, so an initializer marked for both
+            // stages is listed once.
+            initializers.AddRange(FindModelInitializers(modelType, ExecutionStage.Rebuild | ExecutionStage.Forecast));
             Debug.Unindent();
 
             Debug.WriteLine("finding model dependencies");
