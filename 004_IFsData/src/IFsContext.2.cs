@@ -1,5 +1,6 @@
 using Microsoft.EntityFrameworkCore;
 using System;
+using System.Linq;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
 using NLog;
@@ -26,7 +27,7 @@ namespace IFs.Data
         /// context can be passed here.
         /// </summary>
         public IFs2Context(DbContextOptions<IFsContext> options)
-            : base(options)
+            : base(new DbContextOptions<IFs2Context>(options.Extensions.ToDictionary(e => e.GetType(), e => e)))
         {
         }
 
@@ -226,7 +227,7 @@ namespace IFs.Data
         }
 
         public IFsCoVaTraContext(DbContextOptions<IFsContext> options)
-            : base(options)
+            : base(new DbContextOptions<IFsCoVaTraContext>(options.Extensions.ToDictionary(e => e.GetType(), e => e)))
         {
         }
 
