@@ -112,7 +112,7 @@ namespace IFs.Data
         protected virtual DbSet<SeriesAGMeatImportsFAO> SeriesAGMeatImportsFAO { get; set; }
         protected virtual DbSet<SeriesAGMeatExportsFAO> SeriesAGMeatExportsFAO { get; set; }
         protected virtual DbSet<SeriesAGMeatIm> SeriesAGMeatIm { get; set; }
-        protected virtual DbSet<SeriesAGPoultryMeatProductionFAO> SeriesAGMeatEx { get; set; }
+        protected virtual DbSet<SeriesAGMeatEx> SeriesAGMeatEx { get; set; }
         protected virtual DbSet<SeriesAGCropDomesticSupplyFAO> SeriesAGCropDomesticSupplyFAO { get; set; }
         protected virtual DbSet<SeriesAGMeatDomesticSupplyFAO> SeriesAGMeatDomesticSupplyFAO { get; set; }
         /// <summary>
