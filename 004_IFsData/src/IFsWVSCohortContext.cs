@@ -29,7 +29,7 @@ namespace IFs.Data
         {
         }
 
-        public IFsWVSCohortContext(DbContextOptions<IFsContext> options)
+        public IFsWVSCohortContext(DbContextOptions<IFsWVSCohortContext> options)
             : base(options)
         {
         }
