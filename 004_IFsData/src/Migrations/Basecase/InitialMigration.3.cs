@@ -701,7 +701,7 @@ namespace IFs.Data.Migrations.Basecase
                     // fails while any row here still points at it.
                     table.ForeignKey(
                         name: "FK_NitrousOxideManagementOutputData_IndustryOutputData_IndustryOutputsRegionId_IndustryOutputsYearId_IndustryOutputsIndustriesId",
-                        columns: x => new { x.IndustryOutputsRegionId, x.IndustryOutputsYearId, x.IndustryOutputsIndustriesId },
+                        columns: x => new { x.RunId, x.IndustryOutputsRegionId, x.IndustryOutputsYearId, x.IndustryOutputsIndustriesId },
                         principalTable: "IndustryOutputData",
                         principalColumns: new[] { "RunId", "RegionId", "YearId", "IndustriesId" },
                         onDelete: ReferentialAction.Restrict);
