@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
 using static NLog.LogManager;
@@ -14,7 +15,8 @@ class ProvincesContext : DbContext
     static Logger _logger = GetCurrentClassLogger();
     public ProvincesContext() { }
 
-    public ProvincesContext(DbContextOptions<IFsContext> options) : base(options) { }
+    public ProvincesContext(DbContextOptions<IFsContext> options)
+        : base(new DbContextOptions<ProvincesContext>(options.Extensions.ToDictionary(e => e.GetType()))) { }
 
     protected override void OnConfiguring(DbContextOptionsBuilder optionsBuilder)
     {
