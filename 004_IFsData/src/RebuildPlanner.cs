@@ -97,11 +97,11 @@ internal sealed class RebuildPlanner : IModelPlanner<IRebuildContext> {
             s1 => s1.Key, s2 => s2.Key, (s1, s2) => new RebuilderDependency { Source = s1.Value, Target = s2.Value, Asset = s1.Key });
 
         Graph = new BidirectionalGraph<RebuilderInfo, RebuilderDependency>(true);
-        // Vertices come only from rebuilders that produce at least one variable. One that only
-        // exports assets still enters the graph through its edges, because QuickGraph adds edge
-        // endpoints as vertices.
+        // Vertices come from rebuilders that produce at least one variable. One that only
+        // exports assets still enters the graph through its edges, because edge endpoints are
+        // added as vertices.
         Graph.AddVertexRange(outs.Values.Distinct());
-        Graph.AddEdgeRange(deps);
+        Graph.AddVerticesAndEdgeRange(deps);
         VerticesIndex = outs;
 
         Debug.Unindent();
