@@ -126,7 +126,10 @@ namespace IFs.Data
                 migrated = true;
             }
             else if (!this.migrated)
-                migrated = true; // assumes that the database is automatically created
+            {
+                Migrate(db);
+                migrated = true; // the database schema is brought up to date
+            }
             // The StorageContext is not disposed here. Its lifetime passes to whatever Enter
             // returns.
             return (IStorage)db.Enter();
@@ -148,7 +151,7 @@ namespace IFs.Data
             db.Database.EnsureDeleted();
             // Migrate, not EnsureCreated, so that the migration history is recorded for later
             // Migrate calls on the same file.
-            db.Database.Migrate();
+            Migrate(db);
             // Change detection is turned off to speed up bulk inserts. The Put methods must
             // therefore add entities explicitly, or SaveChanges will miss them.
             db.ChangeTracker.AutoDetectChangesEnabled = false;
