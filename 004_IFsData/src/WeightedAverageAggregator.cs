@@ -51,9 +51,9 @@ namespace IFs.Data
                 {
                     var key = Group.Key;
                     // A null value or weight makes that product null, and Sum skips it. Its weight
-                    // still counts in the denominator, though, unless the weight itself is null.
+                    // is left out of the denominator as well.
                     var Weighted = Group.Sum(v => v.a.s.Value * v.w.Value);
-                    var Weight = Group.Sum(v => v.w.Value);
+                    var Weight = Group.Sum(v => v.a.s.Value.HasValue ? v.w.Value : null);
 
                     // With values 10 and 20 and weights 1 and 3, the result is (10+60)/4 = 17.5.
                     // Weights that total 0 give Infinity or NaN, not an exception.
