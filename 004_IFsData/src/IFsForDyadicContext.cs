@@ -12,7 +12,7 @@ namespace IFs.Data
             : base()
         { }
 
-        public IFsForDyadicContext(DbContextOptions<IFsContext> options)
+        public IFsForDyadicContext(DbContextOptions<IFsForDyadicContext> options)
             : base(options)
         { }
 

@@ -23,7 +23,7 @@ class SAMContext : DbContext
 
     public SAMContext() { }
 
-    public SAMContext(DbContextOptions<IFsContext> options) : base(options) { }
+    public SAMContext(DbContextOptions<SAMContext> options) : base(options) { }
 
     protected override void OnConfiguring(DbContextOptionsBuilder optionsBuilder)
     {
