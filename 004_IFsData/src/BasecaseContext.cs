@@ -2058,6 +2058,9 @@ namespace IFs.Data {
             if (truncate) {
                 Truncate(result, source);
             }
+            else {
+                Migrate(result);
+            }
 
             System.Diagnostics.Debug.Unindent();
             return result.Enter();
