@@ -1,6 +1,7 @@
 using IFs.Data;
 using Microsoft.EntityFrameworkCore;
 using System;
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.Linq;
 using Xunit;
@@ -88,6 +89,49 @@ public class ContextTestSuite
         finally
         {
             hist.Database.ExecuteSqlRaw("UPDATE [SeriesPolyarchy] SET [2010] = {0} WHERE [Country] = {1}", japan!.Value, "Japan");
+        }
+    }
+
+    /// <summary>
+    /// Weighs the three countries of China's region alike.
+    /// </summary>
+    class EqualWeightAggregator : WeightedAverageAggregator
+    {
+        public override CoalescePolicy Policy => CoalescePolicy.Null;
+        public override IDictionary<string, float?> Weights { get; } =
+            new[] { "China", "Korea, Republic of", "Taiwan, China" }.ToDictionary(c => c, c => (float?)1f);
+    }
+
+    [Fact]
+    public void TestContextFacade_regional_gaps()
+    {
+        using IContextService context = new ContextService();
+        using IRebuildContext rebuild = context.ForRebuild(ContextMode.Future);
+        using IFsHistSeriesContext hist = new();
+
+        IRebuildFacade facade = rebuild;
+        string seriesName = "SeriesPolyarchy";
+        var values = facade.GetSlice(seriesName, "2015");
+        var mostRecent = facade.GetSlice(seriesName, "MostRecent");
+        int region = facade.Regionalization["China"];
+        // The program sums by its default policy, MostRecent for future runs.
+        rebuild.DefaultAggregator = ContextService.SUM[CoalescePolicy.MostRecent];
+
+        // Korea's first-year value is cleared in the run folder's copy and put back at the end.
+        hist.Database.ExecuteSqlRaw("UPDATE [SeriesPolyarchy] SET [2015] = NULL WHERE [Country] = {0}", "Korea, Republic of");
+        try
+        {
+            // The sum fills Korea from its most recent value.
+            var sums = rebuild.GetAggregator("POP").Regionalize(seriesName, facade).ToDictionary(kv => kv.Key, kv => kv.Value);
+            Assert.Equal(values["China"]!.Value + mostRecent["Korea, Republic of"]!.Value + values["Taiwan, China"]!.Value, sums[region]!.Value, precision: 4);
+
+            // The weighted average leaves Korea out of both the values and the weights.
+            var averages = new EqualWeightAggregator().Regionalize(seriesName, facade).ToDictionary(kv => kv.Key, kv => kv.Value);
+            Assert.Equal((values["China"]!.Value + values["Taiwan, China"]!.Value) / 2, averages[region]!.Value, precision: 4);
+        }
+        finally
+        {
+            hist.Database.ExecuteSqlRaw("UPDATE [SeriesPolyarchy] SET [2015] = {0} WHERE [Country] = {1}", values["Korea, Republic of"]!.Value, "Korea, Republic of");
         }
     }
 }

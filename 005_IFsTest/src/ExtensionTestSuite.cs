@@ -73,6 +73,8 @@ public class ExtensionTestSuite
         }
 
         Assert.Equal(nRows, rowNum);
+        // A second pass replays the same rows.
+        Assert.Equal(nRows, info.Count());
     }
 
     /// <summary>
@@ -170,5 +172,25 @@ public class ExtensionTestSuite
         Assert.True(depVarStd.HasValue);
         Assert.True(val.HasValue);
         Assert.Equal(depVarStd.Value, val.Value, precision : 3);
+    }
+
+    [Fact]
+    public void TestEstimateExtensions_estimator_missing_input()
+    {
+        using var context = new ContextService().ForRebuild(ContextMode.Future);
+        string[] indVarNames = { "GDPPCP", "Educ25" };
+        var indVarAssets = new[] {
+            context.GetSlice("SeriesExoGDPPCP", context.FirstYear),
+            // Japan has no value of the second input.
+            context.GetSlice("SeriesExoEDYRSAG25TOTAL", context.FirstYear).Where(kv => kv.Key != "Japan").ToDictionary(kv => kv.Key, kv => kv.Value)
+        };
+
+        var estimator = context
+            .GetRegression("BMI Female (2005)")
+            .Normalize(indVarNames)
+            .ToEstimator(indVarAssets);
+
+        Assert.NotNull(estimator("China"));
+        Assert.Null(estimator("Japan"));
     }
 }
