@@ -15,8 +15,7 @@ Public Module Vanilla
     ' Clearing the listeners sends Trace output only to NLog.
     Trace.Listeners.Clear()
     Trace.Listeners.Add(New NLog.NLogTraceListener())
-    Dim typeInfo = GetType(Vanilla)
-    Dim asm = typeInfo.Assembly
+    Dim asm = GetType(Vanilla).Assembly
     ' The session ID is read only when more than seven arguments are given. It must be the last
     ' argument, right after "--websessionid" in any case.
     If args.Length > 7 Then
