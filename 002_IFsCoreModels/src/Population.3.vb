@@ -467,7 +467,7 @@ Partial Public Module Population
 				' percent a year.
 				HHSIZE(i) = Amin(CSng(10.0), AMAX(1.0F, ageavg + ConvergeOverTime(HHSizeShift(i).Value, 0, 100)))
 
-				' This mechanism is slightly different from the one in IFs.  see #305
+				' This mechanism is slightly different from the one in IFs.
 				HHSizeGR(i) = AMAX(CSng(-0.05), Amin(CSng(0.05), CSng(0.2) * (HHSIZE(i) / sHHSIZE(i) - 1) + CSng(0.8) * HHSizeGR(i)))
 				HHSIZE(i) = Amin(CSng(10.0), AMAX(1.0F, sHHSIZE(i) * (1 + HHSizeGR(i))))
 				' Saved before hhsizem is applied, so the multiplier does not compound across
