@@ -558,7 +558,7 @@ Public Module Automobile
         ' A nonzero deathtrpvsetar switches on the adjustment. The target year is given as an
         ' offset from FirstYear.
         If DeclareVars.deathtrpvsetar(Cc) <> 0 Then
-          tempm = StdErrorMultShift(tempdc, CSng(DeathTrpvEst), CSng(DEATHTRPVShift(Cc)), CSng(DEATHTRPVShift(Cc)), DeclareVars.deathtrpvsetar(Cc), CInt(FirstYear + DeclareVars.deathtrpvseyrtar(Cc)), CShort(FirstYear + IY) - 1, CSng(DEATHTRPVI(Cc)), FirstYear)
+          tempm = StdErrorMultShift(tempdc, DeathTrpvEst, DEATHTRPVShift(Cc), DEATHTRPVShift(Cc), DeclareVars.deathtrpvsetar(Cc), CInt(FirstYear + DeclareVars.deathtrpvseyrtar(Cc)), CShort(FirstYear + IY) - 1, DEATHTRPVI(Cc), FirstYear)
         Else
           tempm = CSng(1)
         End If

@@ -925,13 +925,13 @@ Partial Public Module Commons
             If iSaveYr >= 0 AndAlso TMPArray3(yStr)(iSaveYr).HasValue Then
                 If sVarName = "POP" Then
                     ' The model's own POP is kept before the forecast replaces it.
-                    SEPOP(iReg) = CSng(POP(iReg))
+                    SEPOP(iReg) = POP(iReg)
                     POP(iReg) = CSng(TMPArray3(yStr)(iSaveYr).Value)
                     AdjustCohPop(agedst, POP, iReg)
                     IFsPOPSpreadAgeDst(iReg)
                 ElseIf sVarName = "GDPPCP" Then
                     ' GDPPOT is recorded before GDP per capita is replaced.
-                    SEGDPPOT(iReg) = CSng(GDPPOT(iReg))
+                    SEGDPPOT(iReg) = GDPPOT(iReg)
                     GDPPCP(iReg) = CSng(TMPArray3(yStr)(iSaveYr) / 1000)
                     GDPP(iReg) = CSng(GDPPCP(iReg) * POP(iReg))
                     GDPPC(iReg) = CSng(GDPPCP(iReg) / PPPCONV(iReg))
@@ -950,7 +950,7 @@ Partial Public Module Commons
                 ElseIf sVarName = "DEMOCPOLYARCHY" Then
                     ' The model's own value is kept so that years without data can carry its later
                     ' change forward.
-                    SEDEMOCPOLYARCHY(iReg) = CSng(DEMOCPOLYARCHY(iReg))
+                    SEDEMOCPOLYARCHY(iReg) = DEMOCPOLYARCHY(iReg)
                     DEMOCPOLYARCHY(iReg) = CSng(TMPArray3(yStr)(iSaveYr).Value)
                 End If
             ElseIf (sVarName = "POP") Then
@@ -964,7 +964,7 @@ Partial Public Module Commons
                 ' data year must first have set SEDEMOCPOLYARCHY for this region, because the
                 ' ReDim at the start leaves it at zero.
                 TMPVal = CSng(SocioPol.SDEMOCPOLYARCHY(iReg) * DEMOCPOLYARCHY(iReg) / SEDEMOCPOLYARCHY(iReg))
-                SEDEMOCPOLYARCHY(iReg) = CSng(DEMOCPOLYARCHY(iReg))
+                SEDEMOCPOLYARCHY(iReg) = DEMOCPOLYARCHY(iReg)
                 DEMOCPOLYARCHY(iReg) = TMPVal
             End If
 

@@ -438,7 +438,7 @@ Partial Public Module Economy
             WorkingAgeSavings = 100.0 * (1.0! - (1.0! + DiscountRt / 100.0!) ^ (-1.0! * RetirementNeedPeriods)) / ((1.0! + DiscountRt / 100.0!) ^ WorkingAgePeriods - 1.0)
         End If
 
-        SavingsAtWorkingAge = CSng(WorkingAgeSavings)
+        SavingsAtWorkingAge = WorkingAgeSavings
         Exit Function
 
 50:     SavingsAtWorkingAge = 0.0

@@ -281,7 +281,7 @@ Partial Public Module Education
 
       PopExp = 0
       For cohortcount = terendcohort(R) + 2 To upptocohort
-         PopExp = PopExp + (cohortcount - (terendcohort(R)) - 1 + AMAX(0, cohortcount - fromcohort)) * agedst(CInt(cohortcount), CInt(R), CInt(gndr))
+         PopExp = PopExp + (cohortcount - (terendcohort(R)) - 1 + AMAX(0, cohortcount - fromcohort)) * agedst(cohortcount, R, gndr)
       Next cohortcount
 
       ' Spread the gap between the graduation rate and the adult target over the distance-weighted

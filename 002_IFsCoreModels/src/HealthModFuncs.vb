@@ -423,9 +423,9 @@ Partial Public Module HealthMod
                             deltancoeff = CSng(modmordstdet(H2 - 1, R, nF) * (1.0! + ProxyGrowth(H2 - 1, nFAge)))
                             proposedregmort = CSng((modmordstdet(H2 + 1, R, nF) + modmordstdet(H2, R, nF) * agedst(H2, R, gender) / agedst(H2 + 1, R, gender)) / (1.0! + ProxyGrowth(H2, nFAge) + agedst(H2, R, gender) / agedst(H2 + 1, R, gender)))
                             If deltancoeff < proposedregmort Then
-                                adjustincrease = CSng(proposedregmort)
+                                adjustincrease = proposedregmort
                             Else
-                                adjustincrease = CSng(deltancoeff)
+                                adjustincrease = deltancoeff
                             End If
                             addonadj = CSng(modmordstdet(H2, R, nF) - adjustincrease)
                             ActualRegFemaleChange = CSng(((modmordstdet(H2 + 1, R, H1) - addonadj * agedst(H2, R, gender) / agedst(H2 + 1, R, gender)) - (modmordstdet(H2, R, H1) + addonadj)) / (modmordstdet(H2, R, H1) + addonadj))

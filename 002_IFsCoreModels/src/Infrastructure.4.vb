@@ -62,7 +62,7 @@ Partial Public Module Infrastructure
                     GoForLength = 10 '6% error in 5yrs, 20% error in 10 yrs; .20 / 5 ^ 5 = .0333; 
                     ' DYFRAC is only computed when a target is set. The current year is passed as
                     ' FirstYear+IY-1, and the target year as FirstYear plus the stored offset.
-                    DYFRAC = StdErrorAdditiveShift(GoForLength, NickFunc, preconverge, SANITATIONShift(R, 1), DeclareVars.sanitnoconsetar(R), CInt(FirstYear + DeclareVars.sanitnoconseyrtar(R)), CShort(FirstYear + IY) - 1, CShort(FirstYear), -9999)
+                    DYFRAC = StdErrorAdditiveShift(GoForLength, NickFunc, preconverge, SANITATIONShift(R, 1), DeclareVars.sanitnoconsetar(R), CInt(FirstYear + DeclareVars.sanitnoconseyrtar(R)), CShort(FirstYear + IY) - 1, FirstYear, -9999)
                 Else
                     DYFRAC = 0
                 End If
@@ -340,7 +340,7 @@ Partial Public Module Infrastructure
                 If DeclareVars.watsafenoconsetar(R) <> 0 Then
                     ' This horizon is shorter than the 10 used for sanitation.
                     GoForLength = 6
-                    DYFRAC = StdErrorAdditiveShift(CSng(GoForLength), NickFunc, preconverge, WATSAFEShift(R, 1), DeclareVars.watsafenoconsetar(R), CInt(FirstYear + DeclareVars.watsafenoconseyrtar(R)), CShort(FirstYear + IY) - 1, CShort(FirstYear), -9999)
+                    DYFRAC = StdErrorAdditiveShift(GoForLength, NickFunc, preconverge, WATSAFEShift(R, 1), DeclareVars.watsafenoconsetar(R), CInt(FirstYear + DeclareVars.watsafenoconseyrtar(R)), CShort(FirstYear + IY) - 1, FirstYear, -9999)
                 Else
                     DYFRAC = 0
                 End If
@@ -618,7 +618,7 @@ Partial Public Module Infrastructure
 
             If DeclareVars.watwastetreatsetar(R) <> 0 Then
                 GoForLength = 18.8 '12%error 3yrs out,  20% error 5 yrs out: .16*(3/5)^2.6=.077; 100(.2/(.05^3))^.38=18.8
-                DYFRAC = StdErrorAdditiveShift(CSng(GoForLength), Prediction, CSng(changefinaldem), WatWasteTreatShift(R), DeclareVars.watwastetreatsetar(R), CInt(FirstYear + DeclareVars.watwastetreatseyrtar(R)), CShort(FirstYear + IY) - 1, CShort(FirstYear), 100)
+                DYFRAC = StdErrorAdditiveShift(GoForLength, Prediction, changefinaldem, WatWasteTreatShift(R), DeclareVars.watwastetreatsetar(R), CInt(FirstYear + DeclareVars.watwastetreatseyrtar(R)), CShort(FirstYear + IY) - 1, FirstYear, 100)
             Else
                 DYFRAC = 0
             End If

@@ -700,7 +700,7 @@ Public Partial Module Population
                         ' population. Foreign share is capped at 0.99 so the cap stays above
                         ' zero. Example: sPOP15TO65 5 and foreign share 0.2 give 400,000.
                         If (DYADFORCEDOUT(i) > 0.1 * sPOP15TO65(i) * 1000000 * (1 - Amin(SPopForeignIn(i) / POP(i), 0.99))) Then
-                            dif = 0.1 * sPOP15TO65(i) * 1000000 * (1 - Amin(SPopForeignIn(i) / POP(i), 0.99)) / CSng(DYADFORCEDOUT(i))
+                            dif = 0.1 * sPOP15TO65(i) * 1000000 * (1 - Amin(SPopForeignIn(i) / POP(i), 0.99)) / DYADFORCEDOUT(i)
                             For j = 1 To NR
                                 DYADMIGVOL(i, j) = DYADMIGVOL(i, j) * dif
                                 SDYADMIGVOL(i, j) = DYADMIGVOL(i, j)
@@ -709,7 +709,7 @@ Public Partial Module Population
                             ' the outflow ratio, so inflows into i are scaled by the same
                             ' factor.
                             If (migratebalancesw <> 1 And DYADFORCEDIN(i) >= 0.000001) Then
-                                dif = (MIGRANTS(i) + 0.1 * sPOP15TO65(i) * 1000000 * (1 - Amin(SPopForeignIn(i) / POP(i), 0.99))) / CSng(DYADFORCEDIN(i))
+                                dif = (MIGRANTS(i) + 0.1 * sPOP15TO65(i) * 1000000 * (1 - Amin(SPopForeignIn(i) / POP(i), 0.99))) / DYADFORCEDIN(i)
                             End If
                             For j = 1 To NR
                                 DYADMIGVOL(j, i) = DYADMIGVOL(j, i) * dif

@@ -188,7 +188,7 @@ Partial Public Module Population
 
                     ' SAM is kept at no more than 0.91 of the overall malnourished-children
                     ' percent.
-                    MALNCHPSAM(r) = AMAX(0.0F, Amin(CSng(eq9), (0.91 * MALNCHP(r))))
+                    MALNCHPSAM(r) = AMAX(0.0F, Amin(eq9, (0.91 * MALNCHP(r))))
                 Else
                     MALNCHPSAM(r) = malnchpsami(r)
                 End If

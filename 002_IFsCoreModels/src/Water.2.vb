@@ -307,7 +307,7 @@ Partial Public Module Water
             '    NOTE: OLD METHOD, 3YR AVG COMPARISON maybe replaced by current s/d ratio
             '    start HERE
             demandsens2 = Commons.Amin(1.02, Commons.AMAX(0.99, demandsens2))
-            DeclareVars.WATPRICE(n) = swatprice(n) * CSng(demandsens2)
+            DeclareVars.WATPRICE(n) = swatprice(n) * demandsens2
             ' The price always stays between 50 and 250.
             DeclareVars.WATPRICE(n) = Commons.Amin(250, Commons.AMAX(50, DeclareVars.WATPRICE(n))) 'prevent dropoff due to infrastructure limit on supply (pipes?)
             swatprice(n) = DeclareVars.WATPRICE(n)
