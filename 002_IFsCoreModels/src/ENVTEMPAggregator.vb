@@ -73,7 +73,6 @@ Class ENVTEMPAggregator
     ' Weighted mean per region, e.g. temperatures 10 and 20 with land areas 1 and 3 give (10 +
     ' 60) / 4 = 17.5. A country with no temperature adds nothing to the sum but its area still
     ' counts in TotalWeight.
-    Dim result = query.ToDictionary(Function(grp) grp.RegionId, Function(grp) grp.Data.Sum(Function(v) v.Value * v.Weight) / grp.TotalWeight)
-    return result
+    return query.ToDictionary(Function(grp) grp.RegionId, Function(grp) grp.Data.Sum(Function(v) v.Value * v.Weight) / grp.TotalWeight)
   End Function
 End Class

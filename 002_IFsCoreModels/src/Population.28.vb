@@ -67,12 +67,10 @@ Partial Public Module Population
         Private Function NormalizeHIVPEAKR(cntx As IFs.Data.IRebuildFacade, CHIVRATE As IDictionary(Of String, Nullable(Of Single))) As IDictionary(Of String, Nullable(Of Single))
 
             If cntx.HistoricMode Then
-                Dim dips = cntx.GetSlice("hivpeakr", "PeakPrevalence").ToDictionary(Function(s) s.Key, Function(s) New Nullable(Of Single)(0.0F))
-                Return dips
+                Return cntx.GetSlice("hivpeakr", "PeakPrevalence").ToDictionary(Function(s) s.Key, Function(s) New Nullable(Of Single)(0.0F))
             End If
 
-            Dim ar = cntx.GetSlice("hivpeakr", "PeakPrevalence").ToDictionary(Function(s) s.Key, AddressOf GenerateHIVPeakr)
-            Return ar
+            Return cntx.GetSlice("hivpeakr", "PeakPrevalence").ToDictionary(Function(s) s.Key, AddressOf GenerateHIVPeakr)
         End Function
 
 #End Region
