@@ -9,8 +9,8 @@ Partial Public Module Population
     <ExportsAsset("INFMOR")>
     Overrides Function Regionalize(seriesName As String, cntx As Data.IRebuildFacade) As IEnumerable(Of KeyValuePair(Of Integer, Single?))
 
-      Dim pcy As Single
-      Dim pcz As Single
+      Dim lowerBound As Single
+      Dim upperBound As Single
 
       PreProcess(cntx)
       '### create expected data for a regionalized variable at the national level from infmorval
@@ -27,13 +27,13 @@ Partial Public Module Population
         Case "INFMOR"
           process = True
           ' Both handled series use the same bounds, 1 to 400.
-          pcy = 1.0F
-          pcz = 400.0F
+          lowerBound = 1.0F
+          upperBound = 400.0F
           cdt = Me.CINFMOR
         Case "NEONATMOR"
           process = True
-          pcy = 1.0F
-          pcz = 400.0F
+          lowerBound = 1.0F
+          upperBound = 400.0F
           cdt = Me.CNEONATMOR
 
         Case Else
@@ -54,7 +54,7 @@ Partial Public Module Population
                    ).ToDictionary(Function(grp) grp.RegionId,
                                   Function(grp)
                                     Dim total As Single? = grp.TotalVal
-                                    If total.HasValue Then total = Math.Min(pcz, Math.Max(pcy, total.Value))
+                                    If total.HasValue Then total = Math.Min(upperBound, Math.Max(lowerBound, total.Value))
                                     Return total
                                   End Function)
 
@@ -74,9 +74,9 @@ Partial Public Module Population
                                        ' to the numerator, since nullable Sum skips Nothing
                                        ' products.
                                        Dim avg As Single? = grp.Data.Sum(Function(v) v.Value * v.Weight) / grp.TotalWeight
-                                       ' Clamp to [pcy, pcz], here [1, 400], so 0.5 becomes 1
+                                       ' Clamp to [lowerBound, upperBound], here [1, 400], so 0.5 becomes 1
                                        ' and 450 becomes 400.
-                                       If avg.HasValue Then avg = Math.Min(pcz, Math.Max(pcy, avg.Value))
+                                       If avg.HasValue Then avg = Math.Min(upperBound, Math.Max(lowerBound, avg.Value))
                                        Return avg
                                      End Function)
 
