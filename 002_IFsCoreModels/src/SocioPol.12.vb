@@ -284,7 +284,7 @@ Partial Public Module SocioPol
                          Join r In cntx.Regionalization
                          On s.Key Equals r.Key
                          Group s.Value By RegionId = r.Value
-                         Into Data = Group, TotalVal = Sum(Value)).ToDictionary(Function(grp) grp.RegionId, Function(grp) qlf(grp))
+                         Into Data = Group, TotalVal = Sum(Value)).ToDictionary(Function(grp) grp.RegionId, Function(grp) BoundedTotal(grp))
                 Else
                     ' Countries without a weight entry are dropped by the join. A country
                     ' whose value is Nothing still adds its weight to TotalWeight, so it pulls
@@ -296,7 +296,7 @@ Partial Public Module SocioPol
                          Join w In seriesCInvariant
                          On rgs.s.Key Equals w.Key
                          Group Value = rgs.s.Value, Weight = w.Value By RegionId = rgs.r.Value
-                         Into Data = Group, TotalWeight = Sum(Weight)).ToDictionary(Function(grp) grp.RegionId, Function(grp) qlg(grp))
+                         Into Data = Group, TotalWeight = Sum(Weight)).ToDictionary(Function(grp) grp.RegionId, Function(grp) BoundedWeightedAverage(grp))
                 End If
             Else
                 If ApplyQualNat Then
@@ -308,7 +308,7 @@ Partial Public Module SocioPol
                          Into Data = Group, TotalVal = Sum(Value)).ToDictionary(Function(grp) grp.RegionId, Function(grp) grp.TotalVal)
                 Else
                     ' Plain weighted average, where the ApplyQual branch hands the same
-                    ' grouping to qlg instead. DEMOCPOLYARCHY, GOVEMBED and unknown names take
+                    ' grouping to BoundedWeightedAverage instead. DEMOCPOLYARCHY, GOVEMBED and unknown names take
                     ' this path.
                     pqlrg =
                         (From rgs In (From s In seriesCPop

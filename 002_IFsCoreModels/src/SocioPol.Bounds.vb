@@ -15,7 +15,7 @@ Partial Public Module SocioPol
         ''' Regional total of a region group (TotalVal), held within qld to qle. A group with no
         ''' value stays Nothing.
         ''' </summary>
-        Private Function qlf(ByVal grp As Object) As Single?
+        Private Function BoundedTotal(ByVal grp As Object) As Single?
             Dim total As Single? = grp.TotalVal
             If total Is Nothing Then Return Nothing
             Return AMAX(qld, Amin(qle, total.Value))
@@ -24,7 +24,7 @@ Partial Public Module SocioPol
         ''' <summary>
         ''' Weighted regional average of a region group (WeightedAverage), held within qld to qle.
         ''' </summary>
-        Private Function qlg(ByVal grp As Object) As Single?
+        Private Function BoundedWeightedAverage(ByVal grp As Object) As Single?
             Return ApplyLimits(WeightedAverage(grp), qld, qle)
         End Function
 
