@@ -45,12 +45,12 @@ Partial Public Module SocioPol
         Dim fg, shc, mishe As Single
         Dim dc As Single
         Dim dv As Single
-        Dim fg52 As String
-        Dim txu As Single
-        Dim gff As Single
+        Dim gemFunction As String
+        Dim gemCurrentEst As Single
+        Dim gemInitialEst As Single
         Dim tf As Short
         Dim tr As Single
-        Dim ygf As Single
+        Dim gemRatio As Single
         Dim ime As Double
         Dim fm As Double
         Dim iief As Double
@@ -60,16 +60,16 @@ Partial Public Module SocioPol
         Dim kr As Double
         Dim mss As Single
         Dim imsNr As Integer
-        Dim kwy As Single
+        Dim shiftConvYears As Single
         Dim w, as3, io As Single
         Dim educ15fterm, educ15termi, educ15ftermi As Single
         Dim jss As Single
-        Dim xrrs As String
+        Dim tableName As String
         Dim hom, sko, gp, gj, uyt As Single
-        Dim uy As Single
-        Dim ike As Single
-        Dim rlc As Single
-        Dim hhs As Single
+        Dim useTargetShare As Single
+        Dim userTarget As Single
+        Dim flooredTarget As Single
+        Dim convergedUsers As Single
         Dim reg As Boolean
 
         ' swingeffects is reset for every country each year, so only countries tied to a listed
@@ -315,26 +315,26 @@ Partial Public Module SocioPol
 
             SGOVREGQUAL(shm) = GOVREGQUAL(shm)
 
-            xrrs = "GDP/Capita (PPP 2011) Versus Cost of Starting Business (MOSTRECENT) Log"
-            XYTABL(xrrs, GDPPCP(shm), rp, context)
+            tableName = "GDP/Capita (PPP 2011) Versus Cost of Starting Business (MOSTRECENT) Log"
+            XYTABL(tableName, GDPPCP(shm), rp, context)
             ' A positive cost shift fades over 50 and a negative one over 120. For the regulation
             ' index a negative shift fades over 50 and a positive one over 200.
             If (GovBusCostShift(shm) > 0) Then
-                kwy = 50
+                shiftConvYears = 50
             Else
-                kwy = 120
+                shiftConvYears = 120
             End If
-            GOVBUSCOST(shm) = AMAX(1, Amin(300, rp + ConvergeOverTime(GovBusCostShift(shm), 0.0, kwy)))
+            GOVBUSCOST(shm) = AMAX(1, Amin(300, rp + ConvergeOverTime(GovBusCostShift(shm), 0.0, shiftConvYears)))
             GOVBUSCOST(shm) = AMAX(1, Amin(300, GOVBUSCOST(shm) * govbuscostm(shm)))
 
-            xrrs = "GDP/Capita (PPP 2011) Versus Business Regulation Index (MOSTRECENT) Log"
-            XYTABL(xrrs, GDPPCP(shm), rp, context)
+            tableName = "GDP/Capita (PPP 2011) Versus Business Regulation Index (MOSTRECENT) Log"
+            XYTABL(tableName, GDPPCP(shm), rp, context)
             If (GovBusRegIndShift(shm) < 0) Then
-                kwy = 50
+                shiftConvYears = 50
             Else
-                kwy = 200
+                shiftConvYears = 200
             End If
-            GOVBUSREGIND(shm) = AMAX(0.01, Amin(10, rp + ConvergeOverTime(GovBusRegIndShift(shm), 0.0, kwy)))
+            GOVBUSREGIND(shm) = AMAX(0.01, Amin(10, rp + ConvergeOverTime(GovBusRegIndShift(shm), 0.0, shiftConvYears)))
             GOVBUSREGIND(shm) = AMAX(0.01, Amin(10, GOVBUSREGIND(shm) * govbusregindm(shm)))
 
             AnalFunc("Economic Freedom (2010)", New Single() {GDPPCP(shm), DEMOCPOLITY(shm), energydepend(shm)},
@@ -345,24 +345,24 @@ Partial Public Module SocioPol
             rp = AMAX(0.01, Amin(10, rp))
             ECONFREE(shm) = AMAX(0.01, Amin(10, econfreeri(shm) * rp * econfreem(shm)))
 
-            fg52 = "GEM versus GDPPCP,EDYRSAG15 Female, YTHBULGE(2010)"
-            AnalFuncSE(fg52, New Single() {GDPPCIP(shm), educ15ftermi, YTHBULGEI(shm)},
-             gff, ty, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
+            gemFunction = "GEM versus GDPPCP,EDYRSAG15 Female, YTHBULGE(2010)"
+            AnalFuncSE(gemFunction, New Single() {GDPPCIP(shm), educ15ftermi, YTHBULGEI(shm)},
+             gemInitialEst, ty, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
 
-            AnalFuncSE(fg52, New Single() {GDPPCP(shm), educ15fterm, YTHBULGE(shm)},
-             txu, ty, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
+            AnalFuncSE(gemFunction, New Single() {GDPPCP(shm), educ15fterm, YTHBULGE(shm)},
+             gemCurrentEst, ty, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
 
             If (gemsetar(shm) <> 0) Then
                 tf = 1
-                as2 = StdErrorMultShift(ty, txu, tf, tf, gemsetar(shm), FirstYear + gemseyrtar(shm), IY + FirstYear - 1, gff, FirstYear)
+                as2 = StdErrorMultShift(ty, gemCurrentEst, tf, tf, gemsetar(shm), FirstYear + gemseyrtar(shm), IY + FirstYear - 1, gemInitialEst, FirstYear)
             Else
                 as2 = 1
             End If
 
             ' GEM follows the ratio of the current estimate to the one from the I-suffixed inputs.
             ' tf = 1 is the base passed to the shift.
-            ygf = txu / AMAX(0.01, gff)
-            GEM(shm) = GEMI(shm) * ygf * as2 * gemm(shm)
+            gemRatio = gemCurrentEst / AMAX(0.01, gemInitialEst)
+            GEM(shm) = GEMI(shm) * gemRatio * as2 * gemm(shm)
             GEM(shm) = AMAX(0, Amin(GEM(shm), 1.0))
             SGEM(shm) = GEM(shm)
 
@@ -496,26 +496,26 @@ Partial Public Module SocioPol
         For shm = 1 To NR
 
             ' GDPPCP is capped at 40 before lookup, and the table gives a percent.
-            XYTABL("GDP/Capita (PPP) Versus Internet Percent Use Target", Amin(40, GDPPCP(shm)), uy, context)
-            uy = uy / 100
-            ike = uy * POP(shm)
+            XYTABL("GDP/Capita (PPP) Versus Internet Percent Use Target", Amin(40, GDPPCP(shm)), useTargetShare, context)
+            useTargetShare = useTargetShare / 100
+            userTarget = useTargetShare * POP(shm)
             ' Growth falls with the cube of the remaining gap to target relative to the gap
             ' against INUMNWP. Half the gap left gives an eighth of the base rate. The ratio is
             ' floored at 0.01.
-            NUMNWPGR(shm) = inumnwpgr(shm) * numnwpgrm(shm) * (AMAX(0.01, (ike - snumnwp(shm)) / (ike - INUMNWP(shm)))) ^ 3
+            NUMNWPGR(shm) = inumnwpgr(shm) * numnwpgrm(shm) * (AMAX(0.01, (userTarget - snumnwp(shm)) / (userTarget - INUMNWP(shm)))) ^ 3
             NUMNWPGR(shm) = Amin(NUMNWPGR(shm), 200)
 
             ' If ten years at this rate would pass the target, the rate is set to reach it in
             ' exactly ten years. A target twice the current count gives about 7.18 percent.
-            If (snumnwp(shm) * (1 + NUMNWPGR(shm) / 100) ^ 10 > ike) Then NUMNWPGR(shm) = ((ike / snumnwp(shm)) ^ 0.1 - 1) * 100
+            If (snumnwp(shm) * (1 + NUMNWPGR(shm) / 100) ^ 10 > userTarget) Then NUMNWPGR(shm) = ((userTarget / snumnwp(shm)) ^ 0.1 - 1) * 100
             ' Growth is floored at 0.1 percent, so users always rise.
             NUMNWPGR(shm) = AMAX(NUMNWPGR(shm), 0.1)
 
             NUMNWP(shm) = snumnwp(shm) * (1 + NUMNWPGR(shm) / 100)
-            rlc = AMAX(0, uy * POP(shm))
-            hhs = ConvergeOverTime(NUMNWP(shm), rlc, mfpconv(shm))
+            flooredTarget = AMAX(0, useTargetShare * POP(shm))
+            convergedUsers = ConvergeOverTime(NUMNWP(shm), flooredTarget, mfpconv(shm))
             ' The result is the converged value, but never more than 1.5 times the grown count.
-            NUMNWP(shm) = Amin(NUMNWP(shm) * 1.5, hhs)
+            NUMNWP(shm) = Amin(NUMNWP(shm) * 1.5, convergedUsers)
 
             ' numnwpmin only ratchets up, so NUMNWP never falls below an earlier value.
             numnwpmin(shm) = AMAX(numnwpmin(shm), NUMNWP(shm))
