@@ -117,11 +117,11 @@ public class OutputTestSuite
         // than from unflushed state.
         storage.Flush();
         // Reading
-        using (var cast = storage.GetVariableStream(variableName))
+        using (var variableStream = storage.GetVariableStream(variableName))
         {
             // Rewind so the reader starts at the length prefix.
-            cast.Position = 0;
-            BinaryReader reader = new(cast);
+            variableStream.Position = 0;
+            BinaryReader reader = new(variableStream);
             Assert.Equal("Hello World!", reader.ReadString());
         }
     }
