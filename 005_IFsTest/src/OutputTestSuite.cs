@@ -32,11 +32,11 @@ public class OutputTestSuite
         var population = context.GetVariable("POP");
         Assert.Equal("Population", population.DisplayName);
         Assert.Equal(new[] { 0, 1 }, population.Dimensions);
-        var otherEnrollment = context.GetVariable("EDBASENRG");
-        Assert.Equal("Gross Basic Education Enrollment Rate", otherEnrollment.DisplayName);
-        Assert.Equal(new[] { 0, 1, 23 }, otherEnrollment.Dimensions);
+        var enrollment = context.GetVariable("EDBASENRG");
+        Assert.Equal("Gross Basic Education Enrollment Rate", enrollment.DisplayName);
+        Assert.Equal(new[] { 0, 1, 23 }, enrollment.Dimensions);
 
-        Assert.Equal(new[] { 0, 1, 23 }, otherEnrollment.Dimensions);
+        Assert.Equal(new[] { 0, 1, 23 }, enrollment.Dimensions);
 
         Assert.Equal(53, context.DimensionIds.Count);
         Assert.Equal(53, context.Dimensions.Count());
