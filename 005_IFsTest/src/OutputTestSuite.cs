@@ -76,7 +76,7 @@ public class OutputTestSuite
         // LIFEXP has series for "Male" but none for "Total", so an empty result is expected here.
         Assert.Equal(0, lifexpt.Count);
 
-        var peakId = context.GetHistSeries("hivpeakyr");
+        var peakYear = context.GetHistSeries("hivpeakyr");
         var peakValue = context.GetHistSeries("hivpeakr");
 
         testDefaultcontext(context, firstYear, lastYear);
