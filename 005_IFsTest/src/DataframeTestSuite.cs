@@ -36,8 +36,8 @@ public class DataframeTestSuite
         Assert.Equal(2 * rowsPerYear + 1, appended.RowCount);
 
         var context = DispatchProxy.Create<IContext, FixedContext>();
-        ((FixedContext)(object)context).Variable = variable;
-        ((FixedContext)(object)context).All = all;
+        ((FixedContext)context).Variable = variable;
+        ((FixedContext)context).All = all;
         var read = Dataframe.FromStream(new MemoryStream(appended.ToBytes()), context);
 
         Assert.Equal(appended.RowCount, read.RowCount);
