@@ -32,11 +32,11 @@ public class OutputTestSuite
         var population = context.GetVariable("POP");
         Assert.Equal("Population", population.DisplayName);
         Assert.Equal(new[] { 0, 1 }, population.Dimensions);
-        var otherEnrollment = context.GetVariable("EDBASENRG");
-        Assert.Equal("Gross Basic Education Enrollment Rate", otherEnrollment.DisplayName);
-        Assert.Equal(new[] { 0, 1, 23 }, otherEnrollment.Dimensions);
+        var enrollment = context.GetVariable("EDBASENRG");
+        Assert.Equal("Gross Basic Education Enrollment Rate", enrollment.DisplayName);
+        Assert.Equal(new[] { 0, 1, 23 }, enrollment.Dimensions);
 
-        Assert.Equal(new[] { 0, 1, 23 }, otherEnrollment.Dimensions);
+        Assert.Equal(new[] { 0, 1, 23 }, enrollment.Dimensions);
 
         Assert.Equal(53, context.DimensionIds.Count);
         Assert.Equal(53, context.Dimensions.Count());
@@ -76,7 +76,7 @@ public class OutputTestSuite
         // LIFEXP has series for "Male" but none for "Total", so an empty result is expected here.
         Assert.Equal(0, lifexpt.Count);
 
-        var peakId = context.GetHistSeries("hivpeakyr");
+        var peakYear = context.GetHistSeries("hivpeakyr");
         var peakValue = context.GetHistSeries("hivpeakr");
 
         testDefaultcontext(context, firstYear, lastYear);
@@ -117,11 +117,11 @@ public class OutputTestSuite
         // than from unflushed state.
         storage.Flush();
         // Reading
-        using (var cast = storage.GetVariableStream(variableName))
+        using (var variableStream = storage.GetVariableStream(variableName))
         {
             // Rewind so the reader starts at the length prefix.
-            cast.Position = 0;
-            BinaryReader reader = new(cast);
+            variableStream.Position = 0;
+            BinaryReader reader = new(variableStream);
             Assert.Equal("Hello World!", reader.ReadString());
         }
     }
