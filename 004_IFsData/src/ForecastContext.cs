@@ -161,7 +161,7 @@ namespace IFs.Data
                     // ToDictionary throws if a country name appears twice in RegionalizationFull,
                     // which lands in the catch below and is rethrown to the caller.
                     _regionalization = ifsContext.RegionalizationFull.ToDictionary(e => e.CountryName, e => e.RegionId);
-                    var db = ifsContext.GetRegionDimension();
+                    ifsContext.GetRegionDimension();
                 }
                 
 
@@ -173,11 +173,10 @@ namespace IFs.Data
                 Debug.WriteLine("- instantiating IFsHistSeriesDyad");
                 dbHistSeriesDyad = new IFsHistSeriesDyadicContext();
             }
-            catch (Exception e)
+            catch (Exception)
             {
                 // Any failure during setup is rethrown, so no half-initialized object reaches
                 // callers.
-                var m = e.Message;
                 throw;
             }
             finally
