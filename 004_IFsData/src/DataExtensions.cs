@@ -127,7 +127,7 @@ namespace IFs.Data
         }
 
         /*
-         * This ugliness is required because Microsot.EntityFramework does not provide raw metadata access
+         * This ugliness is required because Microsoft.EntityFrameworkCore does not provide raw metadata access
          * for reading purposes. A better solution will have to wait.
          */
         internal static Type? GetModelType(this DbContext context, string propertyName)
