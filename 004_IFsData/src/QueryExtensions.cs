@@ -46,8 +46,8 @@ namespace IFs.Data
         public static IDataframe? LoadDataframe(this IStorage run, string variableName) {
             using Stream? s = run.GetVariableStream(variableName);
             // A missing or zero-length stream gives an empty dataframe rather than null.
-            if (s == null) { return Dataframe.Create(variableName, (IContext)run, null); }
-            else { return (s.Length == 0) ? Dataframe.Create(variableName, (IContext)run, null) : Dataframe.FromStream(s, run); }
+            if (s == null) { return Dataframe.Create(variableName, run, null); }
+            else { return (s.Length == 0) ? Dataframe.Create(variableName, run, null) : Dataframe.FromStream(s, run); }
         }
 
         public static void SaveDataframe(this IStorage run, IDataframe df)

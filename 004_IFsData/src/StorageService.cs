@@ -132,7 +132,7 @@ namespace IFs.Data
             }
             // The StorageContext is not disposed here. Its lifetime passes to whatever Enter
             // returns.
-            return (IStorage)db.Enter();
+            return db.Enter();
         }
 
         /// <summary>
