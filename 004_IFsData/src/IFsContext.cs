@@ -275,8 +275,8 @@ namespace IFs.Data
             var dim = new DimensionBind();
             // Id 1 and the name "Region" identify this dimension to consumers of IDimension, so
             // other dimensions must not reuse them.
-            dim.Id            = 1;
-            dim.Name          = "Region";
+            dim.Id            = DataExtensions.DIM_REGION;
+            dim.Name          = DataExtensions.DIM_REGION_NAME;
             dim.Buckets         = new SortedList<short, string>();
             using (var db = new IFsContext())
             {

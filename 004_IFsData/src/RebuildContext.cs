@@ -656,7 +656,7 @@ namespace IFs.Data
                 // The time dimension always has Id 0 and its buckets depend on FirstYear and
                 // LastYear, which change with the mode. It is rebuilt here, after _mode is set, so
                 // that the year span matches the new mode.
-                _dimensions[0] = getTimeDimension();
+                _dimensions[DataExtensions.DIM_TIME] = getTimeDimension();
             }
         }
 
@@ -665,8 +665,8 @@ namespace IFs.Data
         /// </summary>
         private IDimension getTimeDimension() {
             var timeDimension = new DimensionBind();
-            timeDimension.Id = 0;
-            timeDimension.Name = "Time";
+            timeDimension.Id = DataExtensions.DIM_TIME;
+            timeDimension.Name = DataExtensions.DIM_TIME_NAME;
             timeDimension.Buckets = new SortedList<short, string>();
             // Both ends are inclusive. For example, 2015 to 2100 gives 86 buckets keyed by year.
             for (short year = this.FirstYear; year <= this.LastYear; year++)

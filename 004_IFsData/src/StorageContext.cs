@@ -119,7 +119,7 @@ namespace IFs.Data
             // Dimension 0 is treated as the time dimension and its bucket Seq values as years. Min
             // over an empty set throws rather than returning 0, so this needs the time dimension
             // to have at least one bucket.
-            get { return DimensionBucket.Where(db => db.DimensionId == 0).Min(db => db.Seq); }
+            get { return DimensionBucket.Where(db => db.DimensionId == DataExtensions.DIM_TIME).Min(db => db.Seq); }
         }
 
         /// <summary>
@@ -129,7 +129,7 @@ namespace IFs.Data
         public short LastYear
         {
             // Same rule as FirstYear: Max throws on an empty time dimension.
-            get { return DimensionBucket.Where(db => db.DimensionId == 0).Max(db => db.Seq); }
+            get { return DimensionBucket.Where(db => db.DimensionId == DataExtensions.DIM_TIME).Max(db => db.Seq); }
         }
 
         /// <summary>
