@@ -33,9 +33,9 @@ Partial Public Module SocioPol
         gm = 0
 
         Dim i As Short
-        Dim as2 As Single
-        Dim ty As Single
-        Dim rp As Single
+        Dim seShift As Single
+        Dim stdErr As Single
+        Dim estimate As Single
         Dim democwvm As Single
         Dim democwvs As Single
         Dim wvlim As Single
@@ -63,7 +63,7 @@ Partial Public Module SocioPol
         Dim shiftConvYears As Single
         Dim w, as3, io As Single
         Dim educ15fterm, educ15termi, educ15ftermi As Single
-        Dim jss As Single
+        Dim decayedAddShift As Single
         Dim tableName As String
         Dim hom, sko, gp, gj, uyt As Single
         Dim useTargetShare As Single
@@ -168,34 +168,34 @@ Partial Public Module SocioPol
             energydepend(ir) = energydepend(ir) * 0.8 + ENX(ir) * ENPRI(ir) / GDP(ir) * 0.2
             If (context.HistoricMode) Then
                 AnalFuncSE("Polity Democracy versus GEM, YTHBULGE, En Export Dependence (2010)", New Single() {SGEM(ir), YTHBULGE(ir), energydepend(ir)},
-                   rp, ty, New String() {"GEM[0](0) (Linear)", "YTHBULGE[0](0) (Linear)", "EnExValPerGDP(0) (Linear)"}, context)
-                democcomp(ir) = AMAX(1, Amin(20, rp))
-                tr = rp
+                   estimate, stdErr, New String() {"GEM[0](0) (Linear)", "YTHBULGE[0](0) (Linear)", "EnExValPerGDP(0) (Linear)"}, context)
+                democcomp(ir) = AMAX(1, Amin(20, estimate))
+                tr = estimate
                 AnalFunc("Polity Democ with GDPPCP and EdYears 15 (2005)", New Single() {GDPPCP(ir), educ15term}, tr,
                   New String() {"GDPPCP", "Educ15"}, context)
             Else
                 AnalFunc("Polity Democ with GDPPCP and EdYears 15 (2005)", New Single() {GDPPCP(ir), educ15term}, tr,
                  New String() {"GDPPCP", "Educ15"}, context)
                 AnalFuncSE("Polity Democracy versus GEM, YTHBULGE, En Export Dependence (2010)", New Single() {SGEM(ir), YTHBULGE(ir), energydepend(ir)},
-                   rp, ty, New String() {"GEM[0](0) (Linear)", "YTHBULGE[0](0) (Linear)", "EnExValPerGDP(0) (Linear)"}, context)
-                democcomp(ir) = AMAX(1, Amin(20, rp))
+                   estimate, stdErr, New String() {"GEM[0](0) (Linear)", "YTHBULGE[0](0) (Linear)", "EnExValPerGDP(0) (Linear)"}, context)
+                democcomp(ir) = AMAX(1, Amin(20, estimate))
             End If
             If (democpolitysetar(ir) <> 0) Then
-                as2 = StdErrorMultShift(ty, democcomp(ir), democpolityri(ir), democpolityri(ir),
+                seShift = StdErrorMultShift(stdErr, democcomp(ir), democpolityri(ir), democpolityri(ir),
                          democpolitysetar(ir), FirstYear + democpolityseyrtar(ir), IY + FirstYear - 1, DEMOCPOLITYI(ir), FirstYear)
             Else
-                as2 = 1
+                seShift = 1
             End If
 
             ' democm is applied after the 1 to 20 clamp, so it can push the value out of range
             ' until the clamp further down.
-            DEMOCPOLITY(ir) = democpolityri(ir) * democcomp(ir) * as2
+            DEMOCPOLITY(ir) = democpolityri(ir) * democcomp(ir) * seShift
 
             DEMOCPOLITY(ir) = AMAX(1, Amin(20, DEMOCPOLITY(ir)))
 
             DEMOCPOLITY(ir) = DEMOCPOLITY(ir) * democm(ir)
 
-            democcomp(ir) = AMAX(1, Amin(20, rp))
+            democcomp(ir) = AMAX(1, Amin(20, estimate))
             DEMOCPOLITY(ir) = ConvergeOverTime(DEMOCPOLITY(ir), democcomp(ir), democconv * 1.5)
 
             DEMOCEXP(ir) = AMAX(1, Amin(tr, 20))
@@ -263,60 +263,60 @@ Partial Public Module SocioPol
             FREEDOM(shm) = AMAX(2, Amin(FREEDOM(shm), 14))
 
             AnalFuncSE("GOVCORRUPTversus GDPPCP, DEMOCPOLITY, GEM, Ex Export Depend (2010)", New Single() {GDPPCP(shm), DEMOCPOLITY(shm), SGEM(shm), energydepend(shm)},
-                   rp, ty, New String() {"GDPPCP[0](0) (Linear)", "DEMOCPOLITY[0](0) (Linear)", "GEM[0](0) (Linear)", "EnExValPerGDP(0) (Linear)"}, context)
+                   estimate, stdErr, New String() {"GDPPCP[0](0) (Linear)", "DEMOCPOLITY[0](0) (Linear)", "GEM[0](0) (Linear)", "EnExValPerGDP(0) (Linear)"}, context)
             If (confforsw = 1) Then
-                rp = rp - 0.5 * ssfintlwarallLoc(shm)
+                estimate = estimate - 0.5 * ssfintlwarallLoc(shm)
             End If
             ' The additive shift decays toward zero at rate goveffconv before it is added.
-            jss = ConvergeOverTime(GovCorruptAdd(shm), 0.0, goveffconv)
+            decayedAddShift = ConvergeOverTime(GovCorruptAdd(shm), 0.0, goveffconv)
 
             If (govcorruptsetar(shm) <> 0) Then
-                as2 = StdErrorAdditiveShift(ty, rp, jss, GovCorruptAdd(shm), govcorruptsetar(shm), FirstYear + govcorruptseyrtar(shm), IY + FirstYear - 1, FirstYear, -9999)
+                seShift = StdErrorAdditiveShift(stdErr, estimate, decayedAddShift, GovCorruptAdd(shm), govcorruptsetar(shm), FirstYear + govcorruptseyrtar(shm), IY + FirstYear - 1, FirstYear, -9999)
             Else
-                as2 = 0.0
+                seShift = 0.0
             End If
             ' Here the multiplier is applied before the 1 to 10 clamp.
-            GOVCORRUPT(shm) = AMAX(1, Amin(10, (rp + jss + as2) * govcorruptm(shm)))
+            GOVCORRUPT(shm) = AMAX(1, Amin(10, (estimate + decayedAddShift + seShift) * govcorruptm(shm)))
             If (ifsexomodelid > 0) Then
                 ReplaceVarWithExogenousForecastxReg("GOVCORRUPT", "", "", (FirstYear + IY) - 1, shm, context, False, 0, -5)
             End If
             AnalFuncSE("Governance Effectiveness (2005)", New Single() {GDPPCP(shm), DEMOCPOLITY(shm), energydepend(shm)},
-               rp, ty, New String() {"GDPPCP", "DEMOCPOLITY", "EnExDep"}, context)
+               estimate, stdErr, New String() {"GDPPCP", "DEMOCPOLITY", "EnExDep"}, context)
 
-            ' For governance effectiveness rp is clamped before the conflict term; for regulatory
+            ' For governance effectiveness estimate is clamped before the conflict term; for regulatory
             ' quality it is clamped after it. The final 0 to 5 clamp applies in both.
-            rp = AMAX(0, Amin(5, rp))
+            estimate = AMAX(0, Amin(5, estimate))
             If (confforsw = 1) Then
-                rp = rp - 0.08 * ssfintlwarallLoc(shm)
+                estimate = estimate - 0.08 * ssfintlwarallLoc(shm)
             End If
-            jss = ConvergeOverTime(GovEffectAdd(shm), 0.0, goveffconv)
+            decayedAddShift = ConvergeOverTime(GovEffectAdd(shm), 0.0, goveffconv)
             If (goveffectsetar(shm) <> 0) Then
-                as2 = StdErrorAdditiveShift(ty, rp, jss, GovEffectAdd(shm), goveffectsetar(shm), FirstYear + goveffectseyrtar(shm), IY + FirstYear - 1, FirstYear, -9999)
+                seShift = StdErrorAdditiveShift(stdErr, estimate, decayedAddShift, GovEffectAdd(shm), goveffectsetar(shm), FirstYear + goveffectseyrtar(shm), IY + FirstYear - 1, FirstYear, -9999)
             Else
-                as2 = 0.0
+                seShift = 0.0
             End If
-            GOVEFFECT(shm) = AMAX(0, Amin(5, (rp + jss + as2) * goveffectm(shm)))
+            GOVEFFECT(shm) = AMAX(0, Amin(5, (estimate + decayedAddShift + seShift) * goveffectm(shm)))
             If (ifsexomodelid > 0) Then
                 ReplaceVarWithExogenousForecastxReg("GOVEFFECT", "", "", (FirstYear + IY) - 1, shm, context, False, 0, -5)
             End If
             AnalFuncSE("Governance Regulatory Quality (2005)", New Single() {GDPPCP(shm), DEMOCPOLITY(shm), energydepend(shm)},
-              rp, ty, New String() {"GDPPCP", "DEMOCPOLITY", "EnExDep"}, context)
+              estimate, stdErr, New String() {"GDPPCP", "DEMOCPOLITY", "EnExDep"}, context)
             If (confforsw = 1) Then
-                rp = rp - 0.2 * ssfintlwarallLoc(shm)
+                estimate = estimate - 0.2 * ssfintlwarallLoc(shm)
             End If
-            rp = AMAX(0, Amin(5, rp))
-            jss = ConvergeOverTime(GovRegQualAdd(shm), 0.0, goveffconv)
+            estimate = AMAX(0, Amin(5, estimate))
+            decayedAddShift = ConvergeOverTime(GovRegQualAdd(shm), 0.0, goveffconv)
             If (govregqualsetar(shm) <> 0) Then
-                as2 = StdErrorAdditiveShift(ty, rp, jss, GovRegQualAdd(shm), govregqualsetar(shm), FirstYear + govregqualseyrtar(shm), IY + FirstYear - 1, FirstYear, -9999)
+                seShift = StdErrorAdditiveShift(stdErr, estimate, decayedAddShift, GovRegQualAdd(shm), govregqualsetar(shm), FirstYear + govregqualseyrtar(shm), IY + FirstYear - 1, FirstYear, -9999)
             Else
-                as2 = 0.0
+                seShift = 0.0
             End If
-            GOVREGQUAL(shm) = AMAX(0, Amin(5, (rp + jss + as2) * govregqualm(shm)))
+            GOVREGQUAL(shm) = AMAX(0, Amin(5, (estimate + decayedAddShift + seShift) * govregqualm(shm)))
 
             SGOVREGQUAL(shm) = GOVREGQUAL(shm)
 
             tableName = "GDP/Capita (PPP 2011) Versus Cost of Starting Business (MOSTRECENT) Log"
-            XYTABL(tableName, GDPPCP(shm), rp, context)
+            XYTABL(tableName, GDPPCP(shm), estimate, context)
             ' A positive cost shift fades over 50 and a negative one over 120. For the regulation
             ' index a negative shift fades over 50 and a positive one over 200.
             If (GovBusCostShift(shm) > 0) Then
@@ -324,45 +324,45 @@ Partial Public Module SocioPol
             Else
                 shiftConvYears = 120
             End If
-            GOVBUSCOST(shm) = AMAX(1, Amin(300, rp + ConvergeOverTime(GovBusCostShift(shm), 0.0, shiftConvYears)))
+            GOVBUSCOST(shm) = AMAX(1, Amin(300, estimate + ConvergeOverTime(GovBusCostShift(shm), 0.0, shiftConvYears)))
             GOVBUSCOST(shm) = AMAX(1, Amin(300, GOVBUSCOST(shm) * govbuscostm(shm)))
 
             tableName = "GDP/Capita (PPP 2011) Versus Business Regulation Index (MOSTRECENT) Log"
-            XYTABL(tableName, GDPPCP(shm), rp, context)
+            XYTABL(tableName, GDPPCP(shm), estimate, context)
             If (GovBusRegIndShift(shm) < 0) Then
                 shiftConvYears = 50
             Else
                 shiftConvYears = 200
             End If
-            GOVBUSREGIND(shm) = AMAX(0.01, Amin(10, rp + ConvergeOverTime(GovBusRegIndShift(shm), 0.0, shiftConvYears)))
+            GOVBUSREGIND(shm) = AMAX(0.01, Amin(10, estimate + ConvergeOverTime(GovBusRegIndShift(shm), 0.0, shiftConvYears)))
             GOVBUSREGIND(shm) = AMAX(0.01, Amin(10, GOVBUSREGIND(shm) * govbusregindm(shm)))
 
             AnalFunc("Economic Freedom (2010)", New Single() {GDPPCP(shm), DEMOCPOLITY(shm), energydepend(shm)},
-           rp, New String() {"GDPPCP (Log)", "DEMOCPOLITY (Linear)", "ENX*ENPRI/GDP(Linear)"}, context)
+           estimate, New String() {"GDPPCP (Log)", "DEMOCPOLITY (Linear)", "ENX*ENPRI/GDP(Linear)"}, context)
             If (confforsw = 1) Then
-                rp = rp - 0.3 * ssfintlwarallLoc(shm)
+                estimate = estimate - 0.3 * ssfintlwarallLoc(shm)
             End If
-            rp = AMAX(0.01, Amin(10, rp))
-            ECONFREE(shm) = AMAX(0.01, Amin(10, econfreeri(shm) * rp * econfreem(shm)))
+            estimate = AMAX(0.01, Amin(10, estimate))
+            ECONFREE(shm) = AMAX(0.01, Amin(10, econfreeri(shm) * estimate * econfreem(shm)))
 
             gemFunction = "GEM versus GDPPCP,EDYRSAG15 Female, YTHBULGE(2010)"
             AnalFuncSE(gemFunction, New Single() {GDPPCIP(shm), educ15ftermi, YTHBULGEI(shm)},
-             gemInitialEst, ty, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
+             gemInitialEst, stdErr, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
 
             AnalFuncSE(gemFunction, New Single() {GDPPCP(shm), educ15fterm, YTHBULGE(shm)},
-             gemCurrentEst, ty, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
+             gemCurrentEst, stdErr, New String() {"GDPPCP[0](0) (Linear)", "EDYRSAG15[0],Female(0) (Linear)", "YTHBULGE[0](0) (Linear)"}, context)
 
             If (gemsetar(shm) <> 0) Then
                 tf = 1
-                as2 = StdErrorMultShift(ty, gemCurrentEst, tf, tf, gemsetar(shm), FirstYear + gemseyrtar(shm), IY + FirstYear - 1, gemInitialEst, FirstYear)
+                seShift = StdErrorMultShift(stdErr, gemCurrentEst, tf, tf, gemsetar(shm), FirstYear + gemseyrtar(shm), IY + FirstYear - 1, gemInitialEst, FirstYear)
             Else
-                as2 = 1
+                seShift = 1
             End If
 
             ' GEM follows the ratio of the current estimate to the one from the I-suffixed inputs.
             ' tf = 1 is the base passed to the shift.
             gemRatio = gemCurrentEst / AMAX(0.01, gemInitialEst)
-            GEM(shm) = GEMI(shm) * gemRatio * as2 * gemm(shm)
+            GEM(shm) = GEMI(shm) * gemRatio * seShift * gemm(shm)
             GEM(shm) = AMAX(0, Amin(GEM(shm), 1.0))
             SGEM(shm) = GEM(shm)
 
