@@ -61,7 +61,7 @@ Partial Public Module SocioPol
         Dim mss As Single
         Dim imsNr As Integer
         Dim shiftConvYears As Single
-        Dim w, as3, io As Single
+        Dim freedomCurrentEst, freedomInitialEst, freedomRatio As Single
         Dim educ15fterm, educ15termi, educ15ftermi As Single
         Dim decayedAddShift As Single
         Dim tableName As String
@@ -243,23 +243,23 @@ Partial Public Module SocioPol
         For shm = 1 To NR
 
             If (context.HistoricMode) Then
-                XYTABL("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)", GDPPCP(shm), w, context)
-                XYTABL("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)", GDPPCIP(shm), as3, context)
+                XYTABL("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)", GDPPCP(shm), freedomCurrentEst, context)
+                XYTABL("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)", GDPPCIP(shm), freedomInitialEst, context)
             Else
                 educ15term = sedyrsag15(shm)
                 educ15fterm = sedyrsag15fem(shm)
                 educ15termi = EDYRSAG15I(shm)
                 educ15ftermi = EDYRSAG15FemI(shm)
-                AnalFunc("Freedom (Inverted) with GDPPCP and EdYears 15 (2012)", New Single() {GDPPCP(shm), educ15term}, w,
+                AnalFunc("Freedom (Inverted) with GDPPCP and EdYears 15 (2012)", New Single() {GDPPCP(shm), educ15term}, freedomCurrentEst,
                  New String() {"GDP2005PCPPP(MOSTRECENT)/ 1000 (Log)", "EdYearsAge15Total(MOSTRECENT) (Linear)"}, context)
-                AnalFunc("Freedom (Inverted) with GDPPCP and EdYears 15 (2012)", New Single() {GDPPCIP(shm), educ15termi}, as3,
+                AnalFunc("Freedom (Inverted) with GDPPCP and EdYears 15 (2012)", New Single() {GDPPCIP(shm), educ15termi}, freedomInitialEst,
                    New String() {"GDP2005PCPPP(MOSTRECENT)/ 1000 (Log)", "EdYearsAge15Total(MOSTRECENT) (Linear)"}, context)
             End If
             ' Freedom follows the ratio of the estimate from current inputs to the one from
             ' GDPPCIP and EDYRSAG15I, applied to FREEDOMI. The 0.01 floor avoids division by zero.
-            io = w / AMAX(0.01, as3)
+            freedomRatio = freedomCurrentEst / AMAX(0.01, freedomInitialEst)
 
-            FREEDOM(shm) = FREEDOMI(shm) * io * freedomm(shm)
+            FREEDOM(shm) = FREEDOMI(shm) * freedomRatio * freedomm(shm)
             FREEDOM(shm) = AMAX(2, Amin(FREEDOM(shm), 14))
 
             AnalFuncSE("GOVCORRUPTversus GDPPCP, DEMOCPOLITY, GEM, Ex Export Depend (2010)", New Single() {GDPPCP(shm), DEMOCPOLITY(shm), SGEM(shm), energydepend(shm)},
