@@ -51,13 +51,13 @@ Partial Public Module SocioPol
         Dim tf As Short
         Dim tr As Single
         Dim gemRatio As Single
-        Dim ime As Double
-        Dim fm As Double
-        Dim iief As Double
-        Dim bj, sh As Double
-        Dim jx, lx As Double
-        Dim is4 As Single
-        Dim kr As Double
+        Dim birthRateTerm As Double
+        Dim matMortTerm As Double
+        Dim femaleIndex As Double
+        Dim maleIndex, harmonicMean As Double
+        Dim avgHealth, avgEducation As Double
+        Dim avgLabour As Single
+        Dim referenceIndex As Double
         Dim mss As Single
         Dim imsNr As Integer
         Dim shiftConvYears As Single
@@ -366,30 +366,30 @@ Partial Public Module SocioPol
             GEM(shm) = AMAX(0, Amin(GEM(shm), 1.0))
             SGEM(shm) = GEM(shm)
 
-            ' SCBR 20 gives ime 45.7. sMATMORTRATIO 200 gives fm = 1 - 197/1997 = 0.901. fm stays
+            ' SCBR 20 gives birthRateTerm 45.7. sMATMORTRATIO 200 gives matMortTerm = 1 - 197/1997 = 0.901. matMortTerm stays
             ' between 0.001 and 0.999.
-            ime = AMAX(1, 3.28 * SCBR(shm) - 19.9)
-            fm = AMAX(0.001, 1 - AMAX((Amin(2000, sMATMORTRATIO(shm)) - 3) / (2000 - 3), 0.001))
+            birthRateTerm = AMAX(1, 3.28 * SCBR(shm) - 19.9)
+            matMortTerm = AMAX(0.001, 1 - AMAX((Amin(2000, sMATMORTRATIO(shm)) - 3) / (2000 - 3), 0.001))
 
-            iief = ((fm * (1 / ime)) ^ 0.5 * (1 * sEDSECPER(shm, 2) / 100) ^ 1 * (LABPARR(shm, 2) / 100)) ^ (1 / 3)
+            femaleIndex = ((matMortTerm * (1 / birthRateTerm)) ^ 0.5 * (1 * sEDSECPER(shm, 2) / 100) ^ 1 * (LABPARR(shm, 2) / 100)) ^ (1 / 3)
 
-            bj = ((1 * (1 * sEDSECPER(shm, 1) / 100)) ^ 1 * (LABPARR(shm, 1) / 100)) ^ (1 / 3)
+            maleIndex = ((1 * (1 * sEDSECPER(shm, 1) / 100)) ^ 1 * (LABPARR(shm, 1) / 100)) ^ (1 / 3)
 
             ' This is the harmonic mean of the two groups' geometric means. In Double arithmetic a
-            ' zero education or labour share gives a zero mean, an infinite reciprocal and sh = 0,
+            ' zero education or labour share gives a zero mean, an infinite reciprocal and harmonicMean = 0,
             ' so GII becomes 1 plus the shift.
-            sh = ((iief ^ (-1) + bj ^ (-1)) / 2) ^ (-1)
+            harmonicMean = ((femaleIndex ^ (-1) + maleIndex ^ (-1)) / 2) ^ (-1)
 
 
-            jx = ((fm * (1 / ime)) ^ 0.5 + 1) / 2
-            lx = ((1 * sEDSECPER(shm, 2) / 100) ^ 1 + (1 * (1 * sEDSECPER(shm, 1) / 100)) ^ 1) / 2
-            is4 = (LABPARR(shm, 2) / 100 + LABPARR(shm, 1) / 100) / 2
+            avgHealth = ((matMortTerm * (1 / birthRateTerm)) ^ 0.5 + 1) / 2
+            avgEducation = ((1 * sEDSECPER(shm, 2) / 100) ^ 1 + (1 * (1 * sEDSECPER(shm, 1) / 100)) ^ 1) / 2
+            avgLabour = (LABPARR(shm, 2) / 100 + LABPARR(shm, 1) / 100) / 2
 
             ' This is the reference value: the geometric mean of the group-averaged health,
             ' education and labour terms.
-            kr = (jx * lx * is4) ^ (1 / 3)
+            referenceIndex = (avgHealth * avgEducation * avgLabour) ^ (1 / 3)
             ' No clamp is applied. GIIShift fades over 100.
-            GII(shm) = 1 - sh / kr + ConvergeOverTime(GIIShift(shm), 0, 100)
+            GII(shm) = 1 - harmonicMean / referenceIndex + ConvergeOverTime(GIIShift(shm), 0, 100)
         Next shm
 
         For iw = 1 To NR
