@@ -42,9 +42,9 @@ Partial Public Module SocioPol
         Dim rec As Single
         Dim ms As Single
         Dim iss2Temp As Single
-        Dim fg, shc, mishe As Single
-        Dim dc As Single
-        Dim dv As Single
+        Dim mentalHealthDeaths, womenChildFromMental, mentalHealthFactor As Single
+        Dim selfHarmBase As Single
+        Dim selfHarmEst As Single
         Dim gemFunction As String
         Dim gemCurrentEst As Single
         Dim gemInitialEst As Single
@@ -58,14 +58,14 @@ Partial Public Module SocioPol
         Dim avgHealth, avgEducation As Double
         Dim avgLabour As Single
         Dim referenceIndex As Double
-        Dim mss As Single
+        Dim conflictDeathRate As Single
         Dim imsNr As Integer
         Dim shiftConvYears As Single
         Dim freedomCurrentEst, freedomInitialEst, freedomRatio As Single
         Dim educ15fterm, educ15termi, educ15ftermi As Single
         Dim decayedAddShift As Single
         Dim tableName As String
-        Dim hom, sko, gp, gj, uyt As Single
+        Dim homicideLogEst, womenChildLogEst, womenLogEst, childLogEst, policeLogEst As Single
         Dim useTargetShare As Single
         Dim userTarget As Single
         Dim flooredTarget As Single
@@ -394,53 +394,53 @@ Partial Public Module SocioPol
 
         For iw = 1 To NR
 
-            XYTABL("Conflict Deaths per 100000 (natural log)", SSFINTLWARMAG(iw), mss, context)
+            XYTABL("Conflict Deaths per 100000 (natural log)", SSFINTLWARMAG(iw), conflictDeathRate, context)
             ' The table returns a natural log. Exp minus 1 maps a log of 0 to zero deaths.
-            mss = Exp(mss) - 1
+            conflictDeathRate = Exp(conflictDeathRate) - 1
 
 
             ' A shift above the model rate fades fast (5), otherwise slowly (200). The model rate
             ' is bounded to 0.000001 to 636 before the shift.
-            If (ConflictShift(iw) > mss) Then
-                SVDTHSCONFLICT(iw) = (Amin(AMAX(mss, 0.000001), 636) + ConvergeOverTime(ConflictShift(iw), 0.0, 5)) * svmulm(iw, 2)
+            If (ConflictShift(iw) > conflictDeathRate) Then
+                SVDTHSCONFLICT(iw) = (Amin(AMAX(conflictDeathRate, 0.000001), 636) + ConvergeOverTime(ConflictShift(iw), 0.0, 5)) * svmulm(iw, 2)
             Else
-                SVDTHSCONFLICT(iw) = (Amin(AMAX(mss, 0.000001), 636) + ConvergeOverTime(ConflictShift(iw), 0.0, 200)) * svmulm(iw, 2)
+                SVDTHSCONFLICT(iw) = (Amin(AMAX(conflictDeathRate, 0.000001), 636) + ConvergeOverTime(ConflictShift(iw), 0.0, 200)) * svmulm(iw, 2)
             End If
 
             AnalFunc("Interpersonal deaths per 100000 people", New Single() {GINIDOM(iw) * 100, YTHBULGE(iw) * 100},
-              hom, New String() {"GINIDOM", "Youthbulge"}, context)
-            HomicideEstimate(iw) = Amin(AMAX(Exp(hom), 0.000001), 208)
+              homicideLogEst, New String() {"GINIDOM", "Youthbulge"}, context)
+            HomicideEstimate(iw) = Amin(AMAX(Exp(homicideLogEst), 0.000001), 208)
 
             ' Rates scale by this year's homicide estimate over the stored one, keeping their own
             ' level.
             SVDTHSOTHERINTERPERSON(iw) = SSVDTHSOTHERINTERPERSON(iw) * HomicideEstimate(iw) / sHomicideEstimate(iw) * svmulm(iw, 5)
 
             AnalFunc("Interpersonal deaths per 100000 people", New Single() {GINIDOM(iw) * 100, YTHBULGE(iw) * 100},
-                   sko, New String() {"GINIDOM", "Youthbulge"}, context)
+                   womenChildLogEst, New String() {"GINIDOM", "Youthbulge"}, context)
             SVDTHSWOMENCHILDREN(iw) = SSVDTHSWOMENCHILDREN(iw) * HomicideEstimate(iw) / sHomicideEstimate(iw) * svmulm(iw, 4)
             AnalFunc("Interpersonal deaths per 100000 people", New Single() {GINIDOM(iw) * 100, YTHBULGE(iw) * 100},
-               gp, New String() {"GINIDOM", "Youthbulge"}, context)
-            SVDTHSWOMEN(iw) = Amin(AMAX(Exp(gp) * Womenshift(iw), 0.00001), 21) * svmulm(iw, 4)
+               womenLogEst, New String() {"GINIDOM", "Youthbulge"}, context)
+            SVDTHSWOMEN(iw) = Amin(AMAX(Exp(womenLogEst) * Womenshift(iw), 0.00001), 21) * svmulm(iw, 4)
 
             AnalFunc("Interpersonal deaths per 100000 people", New Single() {GINIDOM(iw) * 100, YTHBULGE(iw) * 100},
-             gj, New String() {"GINIDOM", "Youthbulge"}, context)
-            SVDTHSCHIL(iw) = Amin(AMAX(Exp(gj) * ChilShift(iw), 0.000001), 21) * svmulm(iw, 4)
+             childLogEst, New String() {"GINIDOM", "Youthbulge"}, context)
+            SVDTHSCHIL(iw) = Amin(AMAX(Exp(childLogEst) * ChilShift(iw), 0.000001), 21) * svmulm(iw, 4)
 
             AnalFunc("PoliceViolenceDeaths (Deaths per 100000)", New Single() {SVDTHSOTHERINTERPERSON(iw), GOVCORRUPT(iw) / 10},
-               uyt, New String() {"Log(Homicides)", "Corruption"}, context)
+               policeLogEst, New String() {"Log(Homicides)", "Corruption"}, context)
 
-            PoliceEstimate(iw) = Amin(AMAX(Exp(Amin(uyt, 3)), 0.000001), 2)
+            PoliceEstimate(iw) = Amin(AMAX(Exp(Amin(policeLogEst, 3)), 0.000001), 2)
 
             SVDTHSPOLICS(iw) = SSVDTHSPOLICS(iw) * PoliceEstimate(iw) / sPoliceEstimate(iw) * svmulm(iw, 3)
 
-            fg = AMAX(SDEATHMntlHealth(iw) / POP(iw) * 1000, 0.1)
-            XYTABL("WomenandChilDeaths(per 100000) vs MentalHealth deaths (Log)", fg, shc, context)
-            ' shc 8.72 gives mishe 2. With a women-and-children rate of 1.5 the estimate is 9.5 +
+            mentalHealthDeaths = AMAX(SDEATHMntlHealth(iw) / POP(iw) * 1000, 0.1)
+            XYTABL("WomenandChilDeaths(per 100000) vs MentalHealth deaths (Log)", mentalHealthDeaths, womenChildFromMental, context)
+            ' womenChildFromMental 8.72 gives mentalHealthFactor 2. With a women-and-children rate of 1.5 the estimate is 9.5 +
             ' 3 = 12.5.
-            mishe = AMAX(Amin(shc / 4.36, 4.2), 0)
-            dc = 9.5
-            dv = dc + mishe * SVDTHSWOMENCHILDREN(iw)
-            SelfHarmEstimate(iw) = dv
+            mentalHealthFactor = AMAX(Amin(womenChildFromMental / 4.36, 4.2), 0)
+            selfHarmBase = 9.5
+            selfHarmEst = selfHarmBase + mentalHealthFactor * SVDTHSWOMENCHILDREN(iw)
+            SelfHarmEstimate(iw) = selfHarmEst
             SVDTHSSELFHARM(iw) = SSVDTHSSELFHARM(iw) * SelfHarmEstimate(iw) / sSelfHarmEstimate(iw) * svmulm(iw, 1)
 
             ' Yearly growth is capped at 2 percent. Self-harm measures growth against the new
