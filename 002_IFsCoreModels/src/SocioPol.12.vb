@@ -7,7 +7,7 @@ Partial Public Module SocioPol
 
         ''' <summary>
         ''' Turns a country-keyed series into one value per region id. The series name picks the
-        ''' country values, the weight dictionary and the bounds qld and qle. Unknown names
+        ''' country values, the weight dictionary and the bounds lowerBound and upperBound. Unknown names
         ''' still return an entry for every region in cntx.Regionalization.
         ''' </summary>
         Public Overrides Function Regionalize(ByVal seriesName As String, ByVal cntx As IRebuildFacade) As IEnumerable(Of KeyValuePair(Of Int32, Single?))
@@ -23,223 +23,223 @@ Partial Public Module SocioPol
             Dim ApplyQual As Boolean = False
             Dim ApplyQualNat As Boolean = False
 
-            ' GOVEMBED and Case Else do not assign qld and qle, so those keep whatever values
+            ' GOVEMBED and Case Else do not assign lowerBound and upperBound, so those keep whatever values
             ' they held before this call.
             Select Case seriesName
                 Case "FREEDOM"
                     ApplyQual = True
-                    qld = 2
-                    qle = 14
+                    lowerBound = 2
+                    upperBound = 14
                     seriesCPop = CFreedom
                     seriesCInvariant = CPOP
                 Case "ECONFREE"
                     ApplyQual = True
-                    qld = 2
-                    qle = 14
+                    lowerBound = 2
+                    upperBound = 14
                     seriesCPop = CEconFree
                     seriesCInvariant = CPOP
                 Case "GOVEFFECT"
                     ApplyQual = True
-                    qld = 0
-                    qle = 5
+                    lowerBound = 0
+                    upperBound = 5
                     seriesCPop = CGovEffect
                     seriesCInvariant = CPOP
                 Case "GOVCORRUPT"
                     ApplyQual = True
-                    qld = 1
-                    qle = 10
+                    lowerBound = 1
+                    upperBound = 10
                     seriesCPop = CGovCorrupt
                     seriesCInvariant = CPOP
                 Case "GOVBUSCOST"
                     ApplyQual = True
-                    qld = 1
-                    qle = 300
+                    lowerBound = 1
+                    upperBound = 300
                     seriesCPop = CGovBusCost
                     seriesCInvariant = CPOP
                 Case "GOVBUSREGIND"
                     ApplyQual = True
-                    qld = 0.01
-                    qle = 10
+                    lowerBound = 0.01
+                    upperBound = 10
                     seriesCPop = CGovBusRegInd
                     seriesCInvariant = CPOP
                 Case "GOVREGQUAL"
                     ApplyQual = True
-                    qld = 0
-                    qle = 5
+                    lowerBound = 0
+                    upperBound = 5
                     seriesCPop = CGovRegQual
                     seriesCInvariant = CPOP
                 Case "DEMOCPOLITY"
                     ApplyQual = True
-                    qld = 0
-                    qle = 20
+                    lowerBound = 0
+                    upperBound = 20
                     seriesCPop = CDemocPolity
                     seriesCInvariant = CPOP
                 Case "DEMOCPOLYARCHY"
                     ApplyQual = False
-                    qld = 0
-                    qle = 1
+                    lowerBound = 0
+                    upperBound = 1
 
                     seriesCPop = CDemocPolyarchy
                     seriesCInvariant = CPOP
                 Case "ethnic1"
                     ApplyQual = True
-                    qld = 0
-                    qle = 100
+                    lowerBound = 0
+                    upperBound = 100
 
                     seriesCPop = CEthnic1
                     seriesCInvariant = CPOP
                 Case "ethnic2"
                     ApplyQual = True
-                    qld = 0
-                    qle = 100
+                    lowerBound = 0
+                    upperBound = 100
 
                     seriesCPop = CEthnic2
                     seriesCInvariant = CPOP
                 Case "NUMNWP"
                     ApplyQual = True
-                    qld = 0
-                    qle = 10000
+                    lowerBound = 0
+                    upperBound = 10000
 
                     seriesCPop = CNumNWP
                     seriesCInvariant = CPOP
                 Case "NUMNWPGR"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CNumNWPGR
                     seriesCInvariant = CPOP
                 Case "GEM"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1
+                    lowerBound = 0
+                    upperBound = 1
 
                     seriesCPop = CGEM
                     seriesCInvariant = CPOP
                 Case "GII"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1
+                    lowerBound = 0
+                    upperBound = 1
 
                     seriesCPop = CGII
                     seriesCInvariant = CPOP
                 Case "DRUGUSEAMPHETAMINE"
                     ApplyQual = True
-                    qld = 0
-                    qle = 100
+                    lowerBound = 0
+                    upperBound = 100
 
                     seriesCPop = CDRUGUSEAMPHETAMINE
                     seriesCInvariant = CPOP
                 Case "DRUGUSECOCAINE"
                     ApplyQual = True
-                    qld = 0
-                    qle = 100
+                    lowerBound = 0
+                    upperBound = 100
 
                     seriesCPop = CDRUGUSECOCAINE
                     seriesCInvariant = CPOP
                 Case "DRUGUSEOPIATES"
                     ApplyQual = True
-                    qld = 0
-                    qle = 100
+                    lowerBound = 0
+                    upperBound = 100
 
                     seriesCPop = CDRUGUSEOPIATES
                     seriesCInvariant = CPOP
                 Case "DRUGUSEPRESCRIPTOPIOID"
                     ApplyQual = True
-                    qld = 0
-                    qle = 100
+                    lowerBound = 0
+                    upperBound = 100
 
                     seriesCPop = CDRUGUSEPRESCRIPTOPIOID
                     seriesCInvariant = CPOP
                 Case "SVDTHSSELFHARM"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSVDTHSSELFHARM
                     seriesCInvariant = CPOP
                 Case "SVDTHSCONFLICT"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSVDTHSCONFLICT
                     seriesCInvariant = CPOP
                 Case "SVDTHSPOLICS"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSVDTHSPOLICS
                     seriesCInvariant = CPOP
                 Case "SVDTHSWOMENCHILDREN"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSVDTHSWOMENCHILDREN
                     seriesCInvariant = CPOP
                 Case "SVDTHSOTHERINTERPERSON"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSVDTHSOTHERINTERPERSON
                     seriesCInvariant = CPOP
                 Case "SOCIETALVIOLENCEDEATHS"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSOCIETALVIOLENCEDEATHS
                     seriesCInvariant = CPOP
                 Case "SOCIETALVIOLENCEMEASURE"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSOCIETALVIOLENCEMEASURE
                     seriesCInvariant = CPOP
                 Case "SVDTHSWOMEN"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSVDTHSWOMEN
                     seriesCInvariant = CPOP
                 Case "SVDTHSCHIL"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1000
+                    lowerBound = 0
+                    upperBound = 1000
 
                     seriesCPop = CSVDTHSCHIL
                     seriesCInvariant = CPOP
                 Case "eumembsw"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1
+                    lowerBound = 0
+                    upperBound = 1
 
                     seriesCPop = CEUMembSw
                     seriesCInvariant = CPOP
                 Case "cpowf"
                     ApplyQual = True
-                    qld = 0
-                    qle = 10
+                    lowerBound = 0
+                    upperBound = 10
 
                     seriesCPop = CCPowF
                     ' Power and military series are weighted by GDP instead of population.
                     seriesCInvariant = CGDP
                 Case "nmilf"
                     ApplyQual = True
-                    qld = 0
-                    qle = 1
+                    lowerBound = 0
+                    upperBound = 1
 
                     seriesCPop = CNMilF
                     seriesCInvariant = CGDP
                 Case "NPOW"
                     ApplyQual = True
-                    qld = 0
-                    qle = 100000
+                    lowerBound = 0
+                    upperBound = 100000
 
                     seriesCPop = CNPow
                     ' NPOW is summed per region and never weighted, so seriesCInvariant is not

@@ -5,27 +5,27 @@ Partial Public Module SocioPol
     Partial Public Class SocPolAggregator
 
         ''' <summary>
-        ''' Lower (qld) and upper (qle) bounds of the series being regionalized, set per series in
+        ''' Lower (lowerBound) and upper (upperBound) bounds of the series being regionalized, set per series in
         ''' Regionalize.
         ''' </summary>
-        Private qld As Single
-        Private qle As Single
+        Private lowerBound As Single
+        Private upperBound As Single
 
         ''' <summary>
-        ''' Regional total of a region group (TotalVal), held within qld to qle. A group with no
+        ''' Regional total of a region group (TotalVal), held within lowerBound to upperBound. A group with no
         ''' value stays Nothing.
         ''' </summary>
         Private Function BoundedTotal(ByVal grp As Object) As Single?
             Dim total As Single? = grp.TotalVal
             If total Is Nothing Then Return Nothing
-            Return AMAX(qld, Amin(qle, total.Value))
+            Return AMAX(lowerBound, Amin(upperBound, total.Value))
         End Function
 
         ''' <summary>
-        ''' Weighted regional average of a region group (WeightedAverage), held within qld to qle.
+        ''' Weighted regional average of a region group (WeightedAverage), held within lowerBound to upperBound.
         ''' </summary>
         Private Function BoundedWeightedAverage(ByVal grp As Object) As Single?
-            Return ApplyLimits(WeightedAverage(grp), qld, qle)
+            Return ApplyLimits(WeightedAverage(grp), lowerBound, upperBound)
         End Function
 
     End Class
