@@ -101,14 +101,14 @@ Partial Public Module SocioPol
             If cntx.HistoricMode Then
                 ' Years are sorted ascending and the same array goes to GetDice and
                 ' getClosestYrVal, so positions in each region's array follow this order.
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 ' Historic loops cover every region in Regionalization. Base-year loops cover only
                 ' the keys a slice returns, so the key sets can differ between modes.
                 For Each rr In cntx.Regionalization.Keys
 
                     ' Returns Single?. The code after each call treats Nothing as missing data.
-                    h = getClosestYrVal(unnorm, yxs, rr, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, rr, cntx.FirstYear, HistDist, 0)
                     PopOver65.Add(rr, h)
 
                 Next
@@ -130,11 +130,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesFreedom"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' Values below 0.01 count as missing too, not only Nothing. The regression
                     ' estimate then goes through the same inversion and clamp.
                     If h Is Nothing OrElse h < 0.01 Then
@@ -178,11 +178,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesFreedomEcon"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     Dim h1 As Single?
                     If h Is Nothing OrElse h < 0.01 Then
                         h = es1(r)
@@ -220,11 +220,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesGovernanceEffect"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' The binary If calls the estimator only when the value is Nothing, so zero
                     ' and negative data are kept. The +2.5 shift then limits to 0..5. Example:
                     ' -1.2 gives 1.3.
@@ -244,11 +244,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesGovernanceRegQual"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CGovRegQual.Add(r, ApplyLimits((If(h, es1(r))) + 2.5, 0, 5))
                 Next
             Else
@@ -271,14 +271,14 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesCorruptionCPINew"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
                     ' The raw index is divided by 10; Nothing stays Nothing, so the fallback still
                     ' applies. Example: 73 gives 7.3. The regression estimate is not divided, and
                     ' the result is limited to 1..10.
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0) / 10
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0) / 10
 
                     CGovCorrupt.Add(r, ApplyLimits(If(h, es1(r)), 1, 10))
 
@@ -295,11 +295,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesGovWBDoingBusinessCostofStarting"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
 
                     ' Business start-up cost is limited to 1..300.
                     CGovBusCost.Add(r, ApplyLimits(If(h, es1(r)), 1, 300))
@@ -317,11 +317,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesGovBusinessRegulationIndex"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' The regulation index is limited to 0.01..10.
                     CGovBusRegInd.Add(r, ApplyLimits(If(h, es1(r)), 0.01, 10))
                 Next
@@ -343,11 +343,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesPolityDemoc"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' Only negative values count as missing here. Zero is a valid score, unlike
                     ' the 0.01 cutoffs used elsewhere.
                     If h Is Nothing OrElse h < 0 Then
@@ -369,11 +369,11 @@ Partial Public Module SocioPol
             fs1 = "SeriesPolityAutoc"
             If cntx.HistoricMode Then
                 Dim es12 = cntx.GetRegression("GDP/Capita (PPP) Versus Autocracy, Polity measure (1980)").ToEstimator(CGDPPCP)
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     If h Is Nothing OrElse h < 0 Then
                         h = es12(r)
                     End If
@@ -421,11 +421,11 @@ Partial Public Module SocioPol
 
 
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     If h Is Nothing OrElse h < 0.01 Then
                         h = es13(r)
                     End If
@@ -433,12 +433,12 @@ Partial Public Module SocioPol
                     CGEM.Add(r, AMAX(0, Amin(h, 1.5)))
                 Next
 
-                Dim yxs2 = cntx.GetYears("SeriesGenIneqInd").OrderBy(Function(y) y).ToArray()
-                Dim unnorm2 = cntx.GetDice("SeriesGenIneqInd", yxs2)
+                Dim giiYears = cntx.GetYears("SeriesGenIneqInd").OrderBy(Function(y) y).ToArray()
+                Dim unnorm2 = cntx.GetDice("SeriesGenIneqInd", giiYears)
 
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm2, yxs2, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm2, giiYears, r, cntx.FirstYear, HistDist, 0)
                     If h Is Nothing OrElse h < 0.01 Then
                         h = es14(r)
                     End If
@@ -506,12 +506,12 @@ Partial Public Module SocioPol
             Next
 
             Dim ln1 As Single? = 0
-            Dim yxs3 As Short() = Nothing
+            Dim internetYears As Short() = Nothing
             Dim unnorm3 As IDictionary(Of String, Single?()) = Nothing
             If Not cntx.HistoricMode Then
 
-                yxs3 = cntx.GetYears("SeriesICTInternetPop").OrderBy(Function(y) y).ToArray()
-                unnorm3 = cntx.GetDice("SeriesICTInternetPop", yxs3)
+                internetYears = cntx.GetYears("SeriesICTInternetPop").OrderBy(Function(y) y).ToArray()
+                unnorm3 = cntx.GetDice("SeriesICTInternetPop", internetYears)
             End If
 
 
@@ -526,7 +526,7 @@ Partial Public Module SocioPol
             For Each s In cntx.GetSlice("SeriesICTInternetPop", cntx.BaseYear)
                 If cntx.HistoricMode Then
                     ' In historic mode the internet stock and growth are zero, and unnorm3 and
-                    ' yxs3 stay Nothing because they are never used here.
+                    ' internetYears stay Nothing because they are never used here.
                     CNumNWP.Add(s.Key, 0)
                     CNumNWPGR.Add(s.Key, 0)
                 Else
@@ -541,7 +541,7 @@ Partial Public Module SocioPol
                     ' The growth rate is treated as a fraction. It is turned into percent below,
                     ' set to 10 when missing, and clamped to 5..50. Example: 0.12 becomes 12, and
                     ' 0.02 becomes 2, then 5.
-                    CNumNWPGR.Add(s.Key, getAnnualGrowthRate(unnorm3, yxs3, s.Key, cntx.BaseYear, 0.5, 0.05, 4, 5, 10, 10, False))
+                    CNumNWPGR.Add(s.Key, getAnnualGrowthRate(unnorm3, internetYears, s.Key, cntx.BaseYear, 0.5, 0.05, 4, 5, 10, 10, False))
 
                     If Not CNumNWPGR(s.Key) Is Nothing Then
                         CNumNWPGR(s.Key) = CNumNWPGR(s.Key) * 100
@@ -554,22 +554,22 @@ Partial Public Module SocioPol
 
             qy1 = If(cntx.HistoricMode, "2000", CStr(cntx.BaseYear))
 
-            Dim yxs4 As Short() = Nothing
+            Dim embedYears As Short() = Nothing
             Dim unnorm4 As IDictionary(Of String, Single?()) = Nothing
             ' for political embeddedness , that is the score based on treaty collaboration
             If Not cntx.HistoricMode Then
 
-                yxs4 = cntx.GetYears("SeriesPoliticalEmbeddCOWJDM").OrderBy(Function(y) y).ToArray()
-                unnorm4 = cntx.GetDice("SeriesPoliticalEmbeddCOWJDM", yxs4)
+                embedYears = cntx.GetYears("SeriesPoliticalEmbeddCOWJDM").OrderBy(Function(y) y).ToArray()
+                unnorm4 = cntx.GetDice("SeriesPoliticalEmbeddCOWJDM", embedYears)
             End If
 
             fs1 = "SeriesPoliticalEmbeddCOWJDM"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' A missing historic value becomes 0, and growth is set to 0.
                     CEmbeddedness.Add(r, h.GetValueOrDefault())
                     CEmbeddednessGR.Add(r, CType(0, Single?))
@@ -578,7 +578,7 @@ Partial Public Module SocioPol
 
                 For Each s In If(IsShort(qy1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(qy1, Short), cp1), cntx.GetSlice(fs1, qy1))
                     CEmbeddedness.Add(s.Key, s.Value.GetValueOrDefault())
-                    CEmbeddednessGR.Add(s.Key, getAnnualGrowthRate(unnorm4, yxs4, s.Key, cntx.BaseYear, 0.5, 0.05, 4, 5, 10, 10, False))
+                    CEmbeddednessGR.Add(s.Key, getAnnualGrowthRate(unnorm4, embedYears, s.Key, cntx.BaseYear, 0.5, 0.05, 4, 5, 10, 10, False))
                     If CEmbeddednessGR(s.Key) Is Nothing Then
                         ' -9999 marks a missing growth rate. The embeddedness value is then left
                         ' uncompounded.
@@ -599,11 +599,11 @@ Partial Public Module SocioPol
             qy1 = If(Not cntx.HistoricMode, "MostRecent", y1)
             fs1 = "SeriesHealthExpendofGDPForDM"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     Healthexptemp.Add(r, h)
                 Next
             Else
@@ -618,11 +618,11 @@ Partial Public Module SocioPol
             fs1 = "SeriesPopYouthBulgeBy15"
 
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     Ythblgtemp.Add(r, h)
                 Next
             Else
@@ -636,11 +636,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesConsumptionperCapitaDM"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' A missing consumption becomes 1E-06 rather than Nothing or zero, so every
                     ' entry holds a small positive value.
                     ConsumptionperCapitatemp.Add(r, CSng(If(h, 1E-06)))
@@ -657,11 +657,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevalenceAmphetaminesIHME"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     AmphetamineIHME.Add(r, h)
                 Next
             Else
@@ -675,11 +675,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevalenceCocaineIHME"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CocaineIHME.Add(r, h)
                 Next
             Else
@@ -693,11 +693,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrOpiodPrevIHME"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     OpioidIHME.Add(r, h)
                 Next
             Else
@@ -711,11 +711,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevAmphetamineRegAvg"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     Amph3.Add(r, h)
                 Next
             Else
@@ -731,11 +731,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevCocaineRegAvg"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     Cocaine3.Add(r, h)
                 Next
             Else
@@ -749,11 +749,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevOpiateRegAvg"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     Opiate3.Add(r, h)
                 Next
             Else
@@ -767,11 +767,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevPresOpRegAvg"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     PresOp3.Add(r, h)
                 Next
             Else
@@ -795,11 +795,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevalenceRateAmphetamines"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CDRUGUSEAMPHETAMINE.Add(r, h)
                     ' The switch is read from the GlobalParameters table once per region, and the
                     ' same global value is stored under every region key. Single throws unless
@@ -879,11 +879,11 @@ Partial Public Module SocioPol
             fs1 = "SeriesDrugPrevalenceRateCocaine"
 
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CDRUGUSECOCAINE.Add(r, h)
 
                     If CDRUGUSECOCAINE(r) Is Nothing AndAlso druginitsw(r) = 1 Then
@@ -948,11 +948,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevalenceRateOpiates"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CDRUGUSEOPIATES.Add(r, h)
 
                     If CDRUGUSEOPIATES(r) Is Nothing AndAlso druginitsw(r) = 1 Then
@@ -1013,11 +1013,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesDrugPrevalenceRatePrescriptionOpioids"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CDRUGUSEPRESCRIPTOPIOID.Add(r, h)
 
                     If CDRUGUSEPRESCRIPTOPIOID(r) Is Nothing AndAlso druginitsw(r) = 1 Then
@@ -1076,11 +1076,11 @@ Partial Public Module SocioPol
             ''###### Violence for violent Deaths
             fs1 = "SeriesViolenceSelfHarm"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CSVDTHSSELFHARM.Add(r, h)
                 Next
             Else
@@ -1096,11 +1096,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesViolencePoliticalPoliceExecution"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CSVDTHSPOLICS.Add(r, h)
                 Next
             Else
@@ -1113,11 +1113,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesViolenceInterpersonWomenChild"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CSVDTHSWOMENCHILDREN.Add(r, h)
                 Next
             Else
@@ -1129,11 +1129,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesViolenceInterpersonOther"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CSVDTHSOTHERINTERPERSON.Add(r, h)
                 Next
             Else
@@ -1146,11 +1146,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesViolenceInterpersonWomenAdult"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CSVDTHSWOMEN.Add(r, h)
                 Next
             Else
@@ -1162,11 +1162,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesViolenceInterpersonChild"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CSVDTHSCHIL.Add(r, h)
                 Next
             Else
@@ -1179,11 +1179,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesSocietalViolenceDeathsTotal"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' In historic mode a missing total becomes 0, and the violence measure starts
                     ' equal to the deaths total.
                     CSOCIETALVIOLENCEDEATHS.Add(r, h.GetValueOrDefault())
@@ -1199,45 +1199,45 @@ Partial Public Module SocioPol
             End If
 
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears("SeriesViolencePoliticalConflictTerror").OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice("SeriesViolencePoliticalConflictTerror", yxs)
+                Dim years = cntx.GetYears("SeriesViolencePoliticalConflictTerror").OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice("SeriesViolencePoliticalConflictTerror", years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CSVDTHSCONFLICT.Add(r, h)
                 Next
             Else
 
                 ' Only years 2005 through 2015 are loaded, and the weighted average below reads
                 ' exactly these years.
-                Dim yxs = cntx.GetYears("SeriesViolencePoliticalConflictTerror").Where(Function(y) y >= 2005 AndAlso y <= 2015).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice("SeriesViolencePoliticalConflictTerror", yxs)
+                Dim years = cntx.GetYears("SeriesViolencePoliticalConflictTerror").Where(Function(y) y >= 2005 AndAlso y <= 2015).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice("SeriesViolencePoliticalConflictTerror", years)
 
                 For Each s In cntx.GetSlice("SeriesViolencePoliticalConflictTerror", "MostRecent")
-                    Dim p1 As Short = getYearIdx(yxs, 2015)
+                    Dim p1 As Short = getYearIdx(years, 2015)
                     ' Each year is floored at 0 before weighting. getYearIdx looks up positions in
-                    ' yxs, which holds only 2005–2015.
-                    Dim a As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2015)), 0)
+                    ' years, which holds only 2005–2015.
+                    Dim a As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2015)), 0)
 
-                    Dim b As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2014)), 0)
+                    Dim b As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2014)), 0)
 
-                    Dim c As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2013)), 0)
+                    Dim c As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2013)), 0)
 
-                    Dim d As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2012)), 0)
+                    Dim d As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2012)), 0)
 
-                    Dim e As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2011)), 0)
+                    Dim e As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2011)), 0)
 
-                    Dim f As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2010)), 0)
+                    Dim f As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2010)), 0)
 
-                    Dim g As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2009)), 0)
+                    Dim g As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2009)), 0)
 
-                    Dim hs As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2008)), 0)
+                    Dim hs As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2008)), 0)
 
-                    Dim i As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2007)), 0)
+                    Dim i As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2007)), 0)
 
-                    Dim j As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2006)), 0)
+                    Dim j As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2006)), 0)
 
-                    Dim k6 As Single = AMAX(unnorm(s.Key)(getYearIdx(yxs, 2005)), 0)
+                    Dim k6 As Single = AMAX(unnorm(s.Key)(getYearIdx(years, 2005)), 0)
                     Dim k7 As Single
 
 
@@ -1264,11 +1264,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesNPOW"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
 
                     Dim h1 As Single? = CGDP(r) / CPOP(r)
 
@@ -1323,11 +1323,11 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesEUMembership"
             If cntx.HistoricMode Then
-                Dim yxs = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
-                Dim unnorm = cntx.GetDice(fs1, yxs)
+                Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
+                Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
-                    h = getClosestYrVal(unnorm, yxs, r, cntx.FirstYear, HistDist, 0)
+                    h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     CEUMembSw.Add(r, h)
                 Next
             Else
