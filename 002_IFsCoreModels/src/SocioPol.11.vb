@@ -125,7 +125,7 @@ Partial Public Module SocioPol
 
             ' The Earliest regression feeds the historic path, and the 2005 one feeds the
             ' base-year path.
-            Dim es1 = cntx.GetRegression("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)").ToEstimator(CGDPPCP)
+            Dim estimator = cntx.GetRegression("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)").ToEstimator(CGDPPCP)
             Dim es2 = cntx.GetRegression("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (2005)").ToEstimator(CGDPPCP)
 
             fs1 = "SeriesFreedom"
@@ -138,7 +138,7 @@ Partial Public Module SocioPol
                     ' Values below 0.01 count as missing too, not only Nothing. The regression
                     ' estimate then goes through the same inversion and clamp.
                     If h Is Nothing OrElse h < 0.01 Then
-                        h = es1(r)
+                        h = estimator(r)
 
                     End If
                     ' Reverses the scale and clamps to 2..14. Example: 3 gives 13, and 1 gives 15,
@@ -164,17 +164,17 @@ Partial Public Module SocioPol
             End If
 
 
-            es1 = cntx.GetRegression("GDP/Capita (PPP) Versus Economic Freedom (1970)").ToEstimator(CGDPPCP)
+            estimator = cntx.GetRegression("GDP/Capita (PPP) Versus Economic Freedom (1970)").ToEstimator(CGDPPCP)
             Dim o As Dictionary(Of String, Single?) = New Dictionary(Of String, Single?)
             For Each a In CGDPPCP
-                ' es2 evaluates the same 1970 regression as es1, but on GDP per capita multiplied
-                ' by this factor. The historic branch uses only the ratio es2/es1.
+                ' es2 evaluates the same 1970 regression as estimator, but on GDP per capita multiplied
+                ' by this factor. The historic branch uses only the ratio es2/estimator.
                 o.Add(a.Key, CType(a.Value * 1.3439163793441222, Single?))
             Next
             es2 = cntx.GetRegression("GDP/Capita (PPP) Versus Economic Freedom (1970)").ToEstimator(o)
             ' The name is built from the base year and passed through getFunctionNameYrOrMstRct
             ' before the lookup.
-            Dim es3 = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP) Versus Economic Freedom (" & cntx.BaseYear & ") Log", cntx.BaseYear, cntx)).ToEstimator(CGDPPCP)
+            Dim econFreeEstimator = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP) Versus Economic Freedom (" & cntx.BaseYear & ") Log", cntx.BaseYear, cntx)).ToEstimator(CGDPPCP)
 
             fs1 = "SeriesFreedomEcon"
             If cntx.HistoricMode Then
@@ -185,10 +185,10 @@ Partial Public Module SocioPol
                     h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     Dim h1 As Single?
                     If h Is Nothing OrElse h < 0.01 Then
-                        h = es1(r)
+                        h = estimator(r)
 
                     Else
-                        h1 = es1(r)
+                        h1 = estimator(r)
 
                         Dim h2 = es2(r)
 
@@ -208,14 +208,14 @@ Partial Public Module SocioPol
                 For Each s In If(IsShort(y1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(y1, Short), cp1), cntx.GetSlice(fs1, y1))
                     h = s.Value
                     If h Is Nothing OrElse h < 0.01 Then
-                        h = es3(s.Key)
+                        h = econFreeEstimator(s.Key)
                     End If
                     CEconFree.Add(s.Key, AMAX(2, Amin(h, 14)))
                 Next
             End If
 
 
-            es1 = cntx.GetRegression("GDP/Capita (PPP 2000) Versus Governance Effectiveness (2002) Linear").ToEstimator(CGDPPCP)
+            estimator = cntx.GetRegression("GDP/Capita (PPP 2000) Versus Governance Effectiveness (2002) Linear").ToEstimator(CGDPPCP)
 
 
             fs1 = "SeriesGovernanceEffect"
@@ -228,19 +228,19 @@ Partial Public Module SocioPol
                     ' The binary If calls the estimator only when the value is Nothing, so zero
                     ' and negative data are kept. The +2.5 shift then limits to 0..5. Example:
                     ' -1.2 gives 1.3.
-                    CGovEffect.Add(r, ApplyLimits((If(h, es1(r))) + 2.5, 0, 5))
+                    CGovEffect.Add(r, ApplyLimits((If(h, estimator(r))) + 2.5, 0, 5))
                 Next
             Else
 
                 For Each s In If(IsShort(y1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(y1, Short), cp1), cntx.GetSlice(fs1, y1))
-                    CGovEffect.Add(s.Key, ApplyLimits((If(s.Value, es1(s.Key))) + 2.5, 0, 5))
+                    CGovEffect.Add(s.Key, ApplyLimits((If(s.Value, estimator(s.Key))) + 2.5, 0, 5))
                 Next
 
             End If
 
 
-            es1 = cntx.GetRegression("GDP/Capita (PPP 2000) Versus Governance Reg Quality (2002) Linear").ToEstimator(CGDPPCP)
-            Dim es5 = cntx.GetRegression("GDP/Capita (PPP 2000) Versus Governance Reg Quality (2006) Linear").ToEstimator(CGDPPCP)
+            estimator = cntx.GetRegression("GDP/Capita (PPP 2000) Versus Governance Reg Quality (2002) Linear").ToEstimator(CGDPPCP)
+            Dim regQualEstimator = cntx.GetRegression("GDP/Capita (PPP 2000) Versus Governance Reg Quality (2006) Linear").ToEstimator(CGDPPCP)
 
             fs1 = "SeriesGovernanceRegQual"
             If cntx.HistoricMode Then
@@ -249,14 +249,14 @@ Partial Public Module SocioPol
                 For Each r In cntx.Regionalization.Keys
 
                     h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
-                    CGovRegQual.Add(r, ApplyLimits((If(h, es1(r))) + 2.5, 0, 5))
+                    CGovRegQual.Add(r, ApplyLimits((If(h, estimator(r))) + 2.5, 0, 5))
                 Next
             Else
 
                 For Each s In If(IsShort(y1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(y1, Short), cp1), cntx.GetSlice(fs1, y1))
                     ' The base-year path uses the 2006 regression, while the historic path uses
                     ' the 2002 one.
-                    CGovRegQual.Add(s.Key, ApplyLimits((If(s.Value, es5(s.Key))) + 2.5, 0, 5))
+                    CGovRegQual.Add(s.Key, ApplyLimits((If(s.Value, regQualEstimator(s.Key))) + 2.5, 0, 5))
                 Next
 
             End If
@@ -267,7 +267,7 @@ Partial Public Module SocioPol
 
             Dim u1l = getFunctionNameYrOrMstRct(u1, cntx.BaseYear, cntx)
 
-            es1 = cntx.GetRegression(u1l).ToEstimator(CGDPPCP)
+            estimator = cntx.GetRegression(u1l).ToEstimator(CGDPPCP)
 
             fs1 = "SeriesCorruptionCPINew"
             If cntx.HistoricMode Then
@@ -280,18 +280,18 @@ Partial Public Module SocioPol
                     ' the result is limited to 1..10.
                     h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0) / 10
 
-                    CGovCorrupt.Add(r, ApplyLimits(If(h, es1(r)), 1, 10))
+                    CGovCorrupt.Add(r, ApplyLimits(If(h, estimator(r)), 1, 10))
 
                 Next
             Else
 
                 For Each s In If(IsShort(y1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(y1, Short), cp1), cntx.GetSlice(fs1, y1))
-                    CGovCorrupt.Add(s.Key, ApplyLimits(If(CType(s.Value, Single?) / 10, es1(s.Key)), 1, 10))
+                    CGovCorrupt.Add(s.Key, ApplyLimits(If(CType(s.Value, Single?) / 10, estimator(s.Key)), 1, 10))
                 Next
 
             End If
 
-            es1 = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP 2011) Versus Cost of Starting Business (" & cntx.BaseYear & ") Log", cntx.BaseYear, cntx)).ToEstimator(CGDPPCP)
+            estimator = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP 2011) Versus Cost of Starting Business (" & cntx.BaseYear & ") Log", cntx.BaseYear, cntx)).ToEstimator(CGDPPCP)
 
             fs1 = "SeriesGovWBDoingBusinessCostofStarting"
             If cntx.HistoricMode Then
@@ -302,18 +302,18 @@ Partial Public Module SocioPol
                     h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
 
                     ' Business start-up cost is limited to 1..300.
-                    CGovBusCost.Add(r, ApplyLimits(If(h, es1(r)), 1, 300))
+                    CGovBusCost.Add(r, ApplyLimits(If(h, estimator(r)), 1, 300))
 
                 Next
             Else
 
                 For Each s In If(IsShort(y1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(y1, Short), cp1), cntx.GetSlice(fs1, y1))
-                    CGovBusCost.Add(s.Key, ApplyLimits(If(s.Value, es1(s.Key)), 1, 300))
+                    CGovBusCost.Add(s.Key, ApplyLimits(If(s.Value, estimator(s.Key)), 1, 300))
                 Next
 
             End If
 
-            es1 = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP 2011) Versus Business Regulation Index (" & cntx.BaseYear & ") Log", cntx.BaseYear, cntx)).ToEstimator(CGDPPCP)
+            estimator = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP 2011) Versus Business Regulation Index (" & cntx.BaseYear & ") Log", cntx.BaseYear, cntx)).ToEstimator(CGDPPCP)
 
             fs1 = "SeriesGovBusinessRegulationIndex"
             If cntx.HistoricMode Then
@@ -323,12 +323,12 @@ Partial Public Module SocioPol
 
                     h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     ' The regulation index is limited to 0.01..10.
-                    CGovBusRegInd.Add(r, ApplyLimits(If(h, es1(r)), 0.01, 10))
+                    CGovBusRegInd.Add(r, ApplyLimits(If(h, estimator(r)), 0.01, 10))
                 Next
             Else
 
                 For Each s In If(IsShort(y1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(y1, Short), cp1), cntx.GetSlice(fs1, y1))
-                    CGovBusRegInd.Add(s.Key, ApplyLimits(If(s.Value, es1(s.Key)), 0.01, 10))
+                    CGovBusRegInd.Add(s.Key, ApplyLimits(If(s.Value, estimator(s.Key)), 0.01, 10))
                 Next
 
             End If
@@ -338,8 +338,8 @@ Partial Public Module SocioPol
 
             ' The 1980 regression feeds the historic path, and the 1999 one feeds the base-year
             ' path.
-            Dim es99 = cntx.GetRegression("GDP/Capita (PPP) Versus Democracy, Polity measure (1980)").ToEstimator(CGDPPCP)
-            Dim es6 = cntx.GetRegression("GDP/Capita (PPP) Versus Democracy, Polity measure (1999)").ToEstimator(CGDPPCP)
+            Dim democHistEstimator = cntx.GetRegression("GDP/Capita (PPP) Versus Democracy, Polity measure (1980)").ToEstimator(CGDPPCP)
+            Dim democEstimator = cntx.GetRegression("GDP/Capita (PPP) Versus Democracy, Polity measure (1999)").ToEstimator(CGDPPCP)
 
             fs1 = "SeriesPolityDemoc"
             If cntx.HistoricMode Then
@@ -351,7 +351,7 @@ Partial Public Module SocioPol
                     ' Only negative values count as missing here. Zero is a valid score, unlike
                     ' the 0.01 cutoffs used elsewhere.
                     If h Is Nothing OrElse h < 0 Then
-                        h = es99(r)
+                        h = democHistEstimator(r)
                     End If
                     CDemoc.Add(r, AMAX(0, Amin(h, 10)))
                 Next
@@ -360,7 +360,7 @@ Partial Public Module SocioPol
                 For Each s In If(IsShort(qy1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(qy1, Short), cp1), cntx.GetSlice(fs1, qy1))
                     h = s.Value
                     If h Is Nothing OrElse h < 0 Then
-                        h = es6(s.Key)
+                        h = democEstimator(s.Key)
                     End If
                     CDemoc.Add(s.Key, AMAX(0, Amin(h, 10)))
                 Next
@@ -368,14 +368,14 @@ Partial Public Module SocioPol
 
             fs1 = "SeriesPolityAutoc"
             If cntx.HistoricMode Then
-                Dim es12 = cntx.GetRegression("GDP/Capita (PPP) Versus Autocracy, Polity measure (1980)").ToEstimator(CGDPPCP)
+                Dim autocHistEstimator = cntx.GetRegression("GDP/Capita (PPP) Versus Autocracy, Polity measure (1980)").ToEstimator(CGDPPCP)
                 Dim years = cntx.GetYears(fs1).OrderBy(Function(y) y).ToArray()
                 Dim unnorm = cntx.GetDice(fs1, years)
                 For Each r In cntx.Regionalization.Keys
 
                     h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     If h Is Nothing OrElse h < 0 Then
-                        h = es12(r)
+                        h = autocHistEstimator(r)
                     End If
                     CAutoc.Add(r, AMAX(0, Amin(h, 10)))
 
@@ -386,11 +386,11 @@ Partial Public Module SocioPol
                 Next
 
             Else
-                Dim es6a = cntx.GetRegression("GDP/Capita (PPP) Versus Autocracy, Polity measure (1999)").ToEstimator(CGDPPCP)
+                Dim autocEstimator = cntx.GetRegression("GDP/Capita (PPP) Versus Autocracy, Polity measure (1999)").ToEstimator(CGDPPCP)
                 For Each s In If(IsShort(qy1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(qy1, Short), cp1), cntx.GetSlice(fs1, qy1))
                     h = s.Value
                     If h Is Nothing OrElse h < 0 Then
-                        h = es6a(s.Key)
+                        h = autocEstimator(s.Key)
                     End If
 
                     CAutoc.Add(s.Key, AMAX(0, Amin(h, 10)))
@@ -406,7 +406,7 @@ Partial Public Module SocioPol
                 CDemocPolyarchy.Add(s.Key, s.Value.GetValueOrDefault(-9999))
             Next
 
-            Dim es13 = cntx.GetRegression("GDP/Capita Versus Global Empowerment Measure").ToEstimator(CGDPPCP)
+            Dim gemEstimator = cntx.GetRegression("GDP/Capita Versus Global Empowerment Measure").ToEstimator(CGDPPCP)
 
             fs1 = "SeriesGEM"
             Dim x As New Dictionary(Of String, Single?)
@@ -416,7 +416,7 @@ Partial Public Module SocioPol
                 x.Add(r, CGDPPCP(r) * 1000)
             Next
 
-            Dim es14 = cntx.GetRegression("GDP/Capita (PPP) Versus Gender Inequality Index").ToEstimator(x)
+            Dim giiEstimator = cntx.GetRegression("GDP/Capita (PPP) Versus Gender Inequality Index").ToEstimator(x)
 
 
 
@@ -427,7 +427,7 @@ Partial Public Module SocioPol
 
                     h = getClosestYrVal(unnorm, years, r, cntx.FirstYear, HistDist, 0)
                     If h Is Nothing OrElse h < 0.01 Then
-                        h = es13(r)
+                        h = gemEstimator(r)
                     End If
                     ' GEM is clamped to 0..1.5, and the gender inequality index below to 0..1.
                     CGEM.Add(r, AMAX(0, Amin(h, 1.5)))
@@ -440,7 +440,7 @@ Partial Public Module SocioPol
 
                     h = getClosestYrVal(unnorm2, giiYears, r, cntx.FirstYear, HistDist, 0)
                     If h Is Nothing OrElse h < 0.01 Then
-                        h = es14(r)
+                        h = giiEstimator(r)
                     End If
                     CGII.Add(r, AMAX(0, Amin(h, 1)))
 
@@ -454,7 +454,7 @@ Partial Public Module SocioPol
                 For Each s In If(IsShort(y1, cntx.BaseYear, cp1), cntx.GetSlice(fs1, CType(y1, Short), cp1), cntx.GetSlice(fs1, y1))
                     h = s.Value
                     If h Is Nothing OrElse h < 0.01 Then
-                        h = es13(s.Key)
+                        h = gemEstimator(s.Key)
                     End If
                     CGEM.Add(s.Key, AMAX(0, Amin(h, 1.5)))
                 Next
@@ -464,7 +464,7 @@ Partial Public Module SocioPol
                 For Each s In cntx.GetSlice("SeriesGenIneqInd", cntx.BaseYear)
                     h = s.Value
                     If h Is Nothing OrElse h < 0.01 Then
-                        h = es14(s.Key)
+                        h = giiEstimator(s.Key)
                     End If
                     CGII.Add(s.Key, AMAX(0, Amin(h, 1)))
                 Next
@@ -521,7 +521,7 @@ Partial Public Module SocioPol
                 dummy.Add(r, Amin(CGDPPCP(r), 40))
             Next
 
-            Dim es4 = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP) Versus Internet Percent Use (" & cntx.BaseYear & ")", cntx.BaseYear, cntx)).ToEstimator(dummy)
+            Dim internetEstimator = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP) Versus Internet Percent Use (" & cntx.BaseYear & ")", cntx.BaseYear, cntx)).ToEstimator(dummy)
 
             For Each s In cntx.GetSlice("SeriesICTInternetPop", cntx.BaseYear)
                 If cntx.HistoricMode Then
@@ -532,7 +532,7 @@ Partial Public Module SocioPol
                 Else
                     ln1 = s.Value
                     If ln1 Is Nothing Then
-                        ln1 = es4(s.Key)
+                        ln1 = internetEstimator(s.Key)
                     End If
 
                     ' Internet users equal population times the percentage over 100. Example:
@@ -790,7 +790,7 @@ Partial Public Module SocioPol
             Next
 
             ''### Drug Use Prevalence for Amphetamine
-            Dim ex1 = cntx.GetRegression("Amphetmanine Drug prevalence versus youth bulge and GEM").Normalize("Youthbulge", "GEM").ToEstimator(youthBulga, CGEM)
+            Dim amphetamineEstimator = cntx.GetRegression("Amphetmanine Drug prevalence versus youth bulge and GEM").Normalize("Youthbulge", "GEM").ToEstimator(youthBulga, CGEM)
 
 
             fs1 = "SeriesDrugPrevalenceRateAmphetamines"
@@ -814,7 +814,7 @@ Partial Public Module SocioPol
                     End Using
 
                     ' A regional value is estimated only when the data series has none. Switch 1
-                    ' uses the IHME linear regression, 2 the logistic of ex1, and 3 the regional
+                    ' uses the IHME linear regression, 2 the logistic of amphetamineEstimator, and 3 the regional
                     ' average. Any other switch value leaves the entry Nothing.
                     If CDRUGUSEAMPHETAMINE(r) Is Nothing AndAlso druginitsw(r) = 1 Then
                         ' The estimator is rebuilt for each region that needs it. The same applies
@@ -825,10 +825,10 @@ Partial Public Module SocioPol
                         If CDRUGUSEAMPHETAMINE(r) Is Nothing AndAlso druginitsw(r) = 2 Then
 
                             ' This is the logistic transform 100·e^x/(1+e^x), read as a
-                            ' percentage. Example: ex1 = -4 gives 100·0.0183/1.0183 ≈ 1.8. ex1 = 0
+                            ' percentage. Example: amphetamineEstimator = -4 gives 100·0.0183/1.0183 ≈ 1.8. amphetamineEstimator = 0
                             ' gives 50, which the 2.3 cap cuts down.
-                            Dim amprate = Math.E ^ ex1(r)
-                            Dim amprate1 = 1 + Math.E ^ ex1(r)
+                            Dim amprate = Math.E ^ amphetamineEstimator(r)
+                            Dim amprate1 = 1 + Math.E ^ amphetamineEstimator(r)
                             Dim rt As Single = 100 * (amprate / amprate1)
                             ' Amphetamine and opiate rates keep a 0.0001 floor, while cocaine uses
                             ' 0.
@@ -858,8 +858,8 @@ Partial Public Module SocioPol
                     Else
                         If CDRUGUSEAMPHETAMINE(r.Key) Is Nothing AndAlso druginitsw(r.Key) = 2 Then
 
-                            Dim amprate = Math.E ^ ex1(r.Key)
-                            Dim amprate1 = 1 + Math.E ^ ex1(r.Key)
+                            Dim amprate = Math.E ^ amphetamineEstimator(r.Key)
+                            Dim amprate1 = 1 + Math.E ^ amphetamineEstimator(r.Key)
                             Dim rt As Single = 100 * (amprate / amprate1)
                             CDRUGUSEAMPHETAMINE(r.Key) = AMAX(0.0001, Amin(rt, 2.3))
                         Else
@@ -872,7 +872,7 @@ Partial Public Module SocioPol
             End If
 
             '### Drug Use Prevalence for cocaine
-            Dim ex2 = cntx.GetRegression("Cocaine Drug prevalence versus consumption per person, GEM and GINI").Normalize("C/POP", "GEM", "GINIDOM").ToEstimator(ConsumptionperCapitatemp, CGEM, CGINIDOM)
+            Dim cocaineEstimator = cntx.GetRegression("Cocaine Drug prevalence versus consumption per person, GEM and GINI").Normalize("C/POP", "GEM", "GINIDOM").ToEstimator(ConsumptionperCapitatemp, CGEM, CGINIDOM)
 
 
 
@@ -895,8 +895,8 @@ Partial Public Module SocioPol
                     Else
                         If CDRUGUSECOCAINE(r) Is Nothing AndAlso druginitsw(r) = 2 Then
 
-                            Dim cocrate = Math.E ^ ex2(r)
-                            Dim cocrate1 = 1 + Math.E ^ ex2(r)
+                            Dim cocrate = Math.E ^ cocaineEstimator(r)
+                            Dim cocrate1 = 1 + Math.E ^ cocaineEstimator(r)
                             Dim rt As Single = 100 * (cocrate / cocrate1)
                             CDRUGUSECOCAINE(r) = AMAX(0, Amin(rt, 2.3))
                         Else
@@ -921,8 +921,8 @@ Partial Public Module SocioPol
                     Else
                         If CDRUGUSECOCAINE(r.Key) Is Nothing AndAlso druginitsw(r.Key) = 2 Then
 
-                            Dim cocrate = Math.E ^ ex2(r.Key)
-                            Dim cocrate1 = 1 + Math.E ^ ex2(r.Key)
+                            Dim cocrate = Math.E ^ cocaineEstimator(r.Key)
+                            Dim cocrate1 = 1 + Math.E ^ cocaineEstimator(r.Key)
                             Dim rt As Single = 100 * (cocrate / cocrate1)
                             CDRUGUSECOCAINE(r.Key) = AMAX(0, Amin(rt, 2.3))
                         Else
@@ -944,7 +944,7 @@ Partial Public Module SocioPol
                 dummy5.Add(r.Key, PopOver65(r.Key) / CPOP(r.Key) * 100)
                 dummy6.Add(r.Key, PopOver65(r.Key) / 100 * (CINCOMELTMID(r.Key) / CPOP(r.Key)))
             Next
-            Dim ex3 = cntx.GetRegression("Opiate Drug prevalence").Normalize("Urbanpopulation", "POP over the age of 65", "Poverty").ToEstimator(dummy4, dummy5, dummy6)
+            Dim opiateEstimator = cntx.GetRegression("Opiate Drug prevalence").Normalize("Urbanpopulation", "POP over the age of 65", "Poverty").ToEstimator(dummy4, dummy5, dummy6)
 
             fs1 = "SeriesDrugPrevalenceRateOpiates"
             If cntx.HistoricMode Then
@@ -962,8 +962,8 @@ Partial Public Module SocioPol
                     Else
                         If CDRUGUSEOPIATES(r) Is Nothing AndAlso druginitsw(r) = 2 Then
 
-                            Dim opiaterate = Math.E ^ ex3(r)
-                            Dim opiaterate1 = 1 + Math.E ^ ex3(r)
+                            Dim opiaterate = Math.E ^ opiateEstimator(r)
+                            Dim opiaterate1 = 1 + Math.E ^ opiateEstimator(r)
                             Dim rt As Single = 100 * (opiaterate / opiaterate1)
                             CDRUGUSEOPIATES(r) = AMAX(0.0001, Amin(rt, 2.3))
 
@@ -988,8 +988,8 @@ Partial Public Module SocioPol
                     Else
                         If CDRUGUSEOPIATES(r.Key) Is Nothing AndAlso druginitsw(r.Key) = 2 Then
 
-                            Dim opiaterate = Math.E ^ ex3(r.Key)
-                            Dim opiaterate1 = 1 + Math.E ^ ex3(r.Key)
+                            Dim opiaterate = Math.E ^ opiateEstimator(r.Key)
+                            Dim opiaterate1 = 1 + Math.E ^ opiateEstimator(r.Key)
                             Dim rt As Single = 100 * (opiaterate / opiaterate1)
                             CDRUGUSEOPIATES(r.Key) = AMAX(0.0001, Amin(rt, 2.3))
                         Else
@@ -1007,9 +1007,9 @@ Partial Public Module SocioPol
                 dummy7.Add(r.Key, 100 * r.Value)
             Next
 
-            Dim ex31 = cntx.GetRegression("Prescription opioids initialization").Normalize("CGINIDOM", "Consumption per capita").ToEstimator(dummy7, ConsumptionperCapitatemp)
+            Dim presOpInitEstimator = cntx.GetRegression("Prescription opioids initialization").Normalize("CGINIDOM", "Consumption per capita").ToEstimator(dummy7, ConsumptionperCapitatemp)
 
-            Dim ex32 = cntx.GetRegression("Prescription Drug Use prevalence versus health expenditure").Normalize("Healthexpenditure").ToEstimator(Healthexptemp)
+            Dim presOpHealthEstimator = cntx.GetRegression("Prescription Drug Use prevalence versus health expenditure").Normalize("Healthexpenditure").ToEstimator(Healthexptemp)
 
             fs1 = "SeriesDrugPrevalenceRatePrescriptionOpioids"
             If cntx.HistoricMode Then
@@ -1021,19 +1021,19 @@ Partial Public Module SocioPol
                     CDRUGUSEPRESCRIPTOPIOID.Add(r, h)
 
                     If CDRUGUSEPRESCRIPTOPIOID(r) Is Nothing AndAlso druginitsw(r) = 1 Then
-                        ' Method 1 scales the opiate rate already set above by e^ex31, so the
-                        ' opiate block must run before this one. Example: opiates 0.5 and ex31 =
+                        ' Method 1 scales the opiate rate already set above by e^presOpInitEstimator, so the
+                        ' opiate block must run before this one. Example: opiates 0.5 and presOpInitEstimator =
                         ' ln 2 give 1.0, then clamped to 0..5.5.
                         CDRUGUSEPRESCRIPTOPIOID(r) = ApplyLimits(CDRUGUSEOPIATES(r) *
-                                Math.E ^ ex31(r), 0, 5.5)
+                                Math.E ^ presOpInitEstimator(r), 0, 5.5)
 
 
                     Else
                         If CDRUGUSEPRESCRIPTOPIOID(r) Is Nothing AndAlso druginitsw(r) = 2 Then
                             ' Health expenditure based initialisation
 
-                            Dim presoprate = Math.E ^ ex32(r)
-                            Dim presoprate1 = 1 + Math.E ^ ex32(r)
+                            Dim presoprate = Math.E ^ presOpHealthEstimator(r)
+                            Dim presoprate1 = 1 + Math.E ^ presOpHealthEstimator(r)
                             Dim rt = 100 * (presoprate / presoprate1)
                             ' Prescription-opioid rates allow up to 5.5, while the other drug
                             ' rates allow up to 2.3.
@@ -1051,15 +1051,15 @@ Partial Public Module SocioPol
                     CDRUGUSEPRESCRIPTOPIOID.Add(r.Key, r.Value)
 
                     If CDRUGUSEPRESCRIPTOPIOID(r.Key) Is Nothing AndAlso druginitsw(r.Key) = 1 Then
-                        CDRUGUSEPRESCRIPTOPIOID(r.Key) = ApplyLimits(CDRUGUSEOPIATES(r.Key) * Math.E ^ ex31(r.Key), 0, 5.5)
+                        CDRUGUSEPRESCRIPTOPIOID(r.Key) = ApplyLimits(CDRUGUSEOPIATES(r.Key) * Math.E ^ presOpInitEstimator(r.Key), 0, 5.5)
 
 
                     Else
                         If CDRUGUSEPRESCRIPTOPIOID(r.Key) Is Nothing AndAlso druginitsw(r.Key) = 2 Then
                             ' Health expenditure based initialisation
 
-                            Dim presoprate = Math.E ^ ex32(r.Key)
-                            Dim presoprate1 = 1 + Math.E ^ ex32(r.Key)
+                            Dim presoprate = Math.E ^ presOpHealthEstimator(r.Key)
+                            Dim presoprate1 = 1 + Math.E ^ presOpHealthEstimator(r.Key)
                             Dim rt = 100 * (presoprate / presoprate1)
                             CDRUGUSEPRESCRIPTOPIOID(r.Key) = ApplyLimits(rt, 0, 5.5)
 
