@@ -35,7 +35,7 @@ Partial Public Module Agriculture
         Dim yieldratio As Single
         Dim profadj As Single
         Dim ir As Integer
-        Dim shj As Single
+        Dim hhShareRatio As Single
         Dim calth As Single
         Dim caldifup As Single
         Dim caltrnb As Single
@@ -72,20 +72,20 @@ Partial Public Module Agriculture
         Dim leftover As Double
 
         For ir = 1 To Commons.NR
-            ' Year 2 is the first year run here, so the base share is fixed then and shj is 1 in
+            ' Year 2 is the first year run here, so the base share is fixed then and hhShareRatio is 1 in
             ' that year.
             If Commons.IY = 2 Then
                 HHShrGDPI(ir) = DeclareVars.HHINCDIS(ir, 1) / DeclareVars.GDP(ir)
             End If
 
-            shj = DeclareVars.HHINCDIS(ir, 1) / DeclareVars.GDP(ir) / HHShrGDPI(ir)
+            hhShareRatio = DeclareVars.HHINCDIS(ir, 1) / DeclareVars.GDP(ir) / HHShrGDPI(ir)
 
             calth = 0
             caldifup = 0.0
 
             If context.HistoricMode Then
-                Commons.XYTABL("GDP/Capita (PPP) Versus Calorie Demand (1961)", (DeclareVars.GDPPCP(ir) * shj), calth, context)
-                Commons.XYTABL("GDP/Capita (PPP 2011) Versus Calorie Demand (fixed-effect)", (DeclareVars.GDPPCP(ir) * shj), caldifup, context)
+                Commons.XYTABL("GDP/Capita (PPP) Versus Calorie Demand (1961)", (DeclareVars.GDPPCP(ir) * hhShareRatio), calth, context)
+                Commons.XYTABL("GDP/Capita (PPP 2011) Versus Calorie Demand (fixed-effect)", (DeclareVars.GDPPCP(ir) * hhShareRatio), caldifup, context)
                 If context.LastYearHistory > context.FirstYearHistory Then
                     ' In historic mode the calorie curve moves linearly from the 1961 table to the
                     ' fixed-effect table over the history span. The check avoids dividing by a
@@ -94,7 +94,7 @@ Partial Public Module Agriculture
                 End If
             Else
                 'FE calorie demand
-                Commons.XYTABL("GDP/Capita (PPP 2011) Versus Calorie Demand (fixed-effect)", (DeclareVars.GDPPCP(ir) * shj), calth, context)
+                Commons.XYTABL("GDP/Capita (PPP 2011) Versus Calorie Demand (fixed-effect)", (DeclareVars.GDPPCP(ir) * hhShareRatio), calth, context)
             End If
             caltrnb = Commons.ConvergeOverTime(calactpredrat(ir), 1.0F, DeclareVars.agconv)
             calth = Commons.Amin(DeclareVars.calmax, calth)
@@ -350,8 +350,8 @@ Partial Public Module Agriculture
         Dim demprod As Single
         Dim trade As Single
         Dim surprat As Single
-        Dim rk As Single
-        Dim rkq As Single
+        Dim importShock As Single
+        Dim exportShock As Single
         Dim totdem As Single
         Dim tspwt As Single
         Dim extrasurp As Single
@@ -397,11 +397,11 @@ Partial Public Module Agriculture
 
                 If DeclareVars.gdprext(ir) > -99.0F Then
                     'real imports elasticity with growth shock
-                    rk = Commons.AMAX(1.0F + (DeclareVars.GDPR(ir) - Economy.SmoothGDPR(ir)) * DeclareVars.elasmincshock(ir, 1), 0.00001F)
+                    importShock = Commons.AMAX(1.0F + (DeclareVars.GDPR(ir) - Economy.SmoothGDPR(ir)) * DeclareVars.elasmincshock(ir, 1), 0.00001F)
                     'real exports elasticity with growth shock
-                    rkq = Commons.AMAX(1.0F + (DeclareVars.GDPR(ir) - Economy.SmoothGDPR(ir)) * DeclareVars.elasxincshock(ir, 1), 0.00001F)
-                    DeclareVars.AGM(ir, yr) = DeclareVars.AGM(ir, yr) * rk
-                    DeclareVars.AGX(ir, yr) = DeclareVars.AGX(ir, yr) * rkq
+                    exportShock = Commons.AMAX(1.0F + (DeclareVars.GDPR(ir) - Economy.SmoothGDPR(ir)) * DeclareVars.elasxincshock(ir, 1), 0.00001F)
+                    DeclareVars.AGM(ir, yr) = DeclareVars.AGM(ir, yr) * importShock
+                    DeclareVars.AGX(ir, yr) = DeclareVars.AGX(ir, yr) * exportShock
                 End If
                 demprod = DeclareVars.AGDEM(ir, yr) + DeclareVars.AGP(ir, yr)
                 trade = DeclareVars.AGX(ir, yr) + DeclareVars.AGM(ir, yr)
