@@ -30,7 +30,7 @@ Partial Public Module Education
         Dim i As Integer
         Dim Reg As Integer
         Dim MM As Integer
-        Dim zbud As Single
+        Dim impliedEnrRate As Single
         Dim seclowuppr1trreg As Single
         Dim seclowuppr2grregR As Single
         Dim XX As Integer
@@ -244,7 +244,7 @@ Partial Public Module Education
                         Next i
 
                         'Enrollment Shift Logic
-                        zbud = Amin(150, EDSECLOWRTOT(Reg, MM) / AMAX(0.001, POPEDSECLOWR(Reg, MM)) * 100)
+                        impliedEnrRate = Amin(150, EDSECLOWRTOT(Reg, MM) / AMAX(0.001, POPEDSECLOWR(Reg, MM)) * 100)
                         edseclowrenrgshift(Reg, MM) = 0
 
                         '   SECONDARY LOWER TOTAL
@@ -289,10 +289,10 @@ Partial Public Module Education
                         GradeWiseEnrollmentInit(Reg, MM, secStart(Reg) + EdSecLowrLen(Reg), EdSecUpprLen(Reg), EDSECLOWRENRGGRD(Reg, EdSecLowrLen(Reg), MM) * EDSECUPPRTRAN(Reg, MM) / 100, secupprstudents, Dropoutrate, drpoutgr, EDSECUPPRTOT(Reg, MM))
 
                         'CONVERT ENROLLMENT FROM STUDENTS TO PERCENT OF ENROLLMENT, THEN BACK TO TOTAL ENROLLMENT
-                        zbud = Amin(150, EDSECUPPRTOT(Reg, MM) / AMAX(0.001, secupprpop(Reg, MM)) * 100)
+                        impliedEnrRate = Amin(150, EDSECUPPRTOT(Reg, MM) / AMAX(0.001, secupprpop(Reg, MM)) * 100)
                         ' The shift is the reported enrollment rate minus the rate implied by the
                         ' grade totals, with the implied rate capped at 150. Example: 85 - 80 = 5.
-                        edsecUpprenrgshift(Reg, MM) = EDSECUPPRENRG(Reg, MM) - zbud
+                        edsecUpprenrgshift(Reg, MM) = EDSECUPPRENRG(Reg, MM) - impliedEnrRate
                         EDSECUPPRTOT(Reg, MM) = AMAX(0.001, secupprpop(Reg, MM)) * EDSECUPPRENRG(Reg, MM) / 100
 
                         '     SECONDARY UPPER GRAD (GRADS)
