@@ -8,7 +8,7 @@ Partial Public Module ValuesData
     ' ---------------------------------------------------------------------------
     ' load scenario data imported from the database
     ' ---------------------------------------------------------------------------
-    Partial Private NotInheritable Class kg
+    Partial Private NotInheritable Class ParametersMultFrames
         Implements System.Collections.Generic.IEnumerable(Of IDataframe)
 
         ''' <summary>
@@ -22,9 +22,9 @@ Partial Public Module ValuesData
             ' disposed when the last frame has been handed out or when the caller disposes the
             ' enumerator, which also happens on leaving a For Each early.
             Using db As IFsContext = New IFsContext
-                ' The context is read when enumeration starts, not when kg is created, so its
+                ' The context is read when enumeration starts, not when ParametersMultFrames is created, so its
                 ' years, mode and dimensions are the ones current at the first MoveNext.
-                Dim ctx As IContext = czl
+                Dim ctx As IContext = context
                 Dim dim2Count As Short
                 Dim dim1Count As Short
                 Dim year As Short
