@@ -515,13 +515,13 @@ Partial Public Module SocioPol
             End If
 
 
-            Dim dummy As New Dictionary(Of String, Single?)
+            Dim cappedGdppcp As New Dictionary(Of String, Single?)
             For Each r In cntx.Regionalization.Keys
                 ' GDP per capita is capped at 40 before it feeds the internet-use regression.
-                dummy.Add(r, Amin(CGDPPCP(r), 40))
+                cappedGdppcp.Add(r, Amin(CGDPPCP(r), 40))
             Next
 
-            Dim internetEstimator = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP) Versus Internet Percent Use (" & cntx.BaseYear & ")", cntx.BaseYear, cntx)).ToEstimator(dummy)
+            Dim internetEstimator = cntx.GetRegression(getFunctionNameYrOrMstRct("GDP/Capita (PPP) Versus Internet Percent Use (" & cntx.BaseYear & ")", cntx.BaseYear, cntx)).ToEstimator(cappedGdppcp)
 
             For Each s In cntx.GetSlice("SeriesICTInternetPop", cntx.BaseYear)
                 If cntx.HistoricMode Then
@@ -933,18 +933,18 @@ Partial Public Module SocioPol
                     End If
                 Next
             End If
-            Dim dummy4 As New Dictionary(Of String, Single?) ' urban population
-            Dim dummy5 As New Dictionary(Of String, Single?)
-            Dim dummy6 As New Dictionary(Of String, Single?)
+            Dim urbanShare As New Dictionary(Of String, Single?) ' urban population
+            Dim over65Share As New Dictionary(Of String, Single?)
+            Dim povertyInput As New Dictionary(Of String, Single?)
             For Each r In CPOP
                 ' This is the urban share in percent. Example: urban 30 of population 60 gives 50.
                 ' The loop runs over CPOP keys, so CPOPURBAN, PopOver65 and CINCOMELTMID must hold
                 ' each of them.
-                dummy4.Add(r.Key, 100 * CPOPURBAN(r.Key) / CPOP(r.Key))
-                dummy5.Add(r.Key, PopOver65(r.Key) / CPOP(r.Key) * 100)
-                dummy6.Add(r.Key, PopOver65(r.Key) / 100 * (CINCOMELTMID(r.Key) / CPOP(r.Key)))
+                urbanShare.Add(r.Key, 100 * CPOPURBAN(r.Key) / CPOP(r.Key))
+                over65Share.Add(r.Key, PopOver65(r.Key) / CPOP(r.Key) * 100)
+                povertyInput.Add(r.Key, PopOver65(r.Key) / 100 * (CINCOMELTMID(r.Key) / CPOP(r.Key)))
             Next
-            Dim opiateEstimator = cntx.GetRegression("Opiate Drug prevalence").Normalize("Urbanpopulation", "POP over the age of 65", "Poverty").ToEstimator(dummy4, dummy5, dummy6)
+            Dim opiateEstimator = cntx.GetRegression("Opiate Drug prevalence").Normalize("Urbanpopulation", "POP over the age of 65", "Poverty").ToEstimator(urbanShare, over65Share, povertyInput)
 
             fs1 = "SeriesDrugPrevalenceRateOpiates"
             If cntx.HistoricMode Then
@@ -1001,13 +1001,13 @@ Partial Public Module SocioPol
 
                 Next
             End If
-            Dim dummy7 As New Dictionary(Of String, Single?)
+            Dim giniPercent As New Dictionary(Of String, Single?)
             For Each r In CGINIDOM
                 ' GINI is scaled by 100. Example: 0.35 gives 35.
-                dummy7.Add(r.Key, 100 * r.Value)
+                giniPercent.Add(r.Key, 100 * r.Value)
             Next
 
-            Dim presOpInitEstimator = cntx.GetRegression("Prescription opioids initialization").Normalize("CGINIDOM", "Consumption per capita").ToEstimator(dummy7, ConsumptionperCapitatemp)
+            Dim presOpInitEstimator = cntx.GetRegression("Prescription opioids initialization").Normalize("CGINIDOM", "Consumption per capita").ToEstimator(giniPercent, ConsumptionperCapitatemp)
 
             Dim presOpHealthEstimator = cntx.GetRegression("Prescription Drug Use prevalence versus health expenditure").Normalize("Healthexpenditure").ToEstimator(Healthexptemp)
 
