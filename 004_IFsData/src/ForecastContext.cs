@@ -159,7 +159,7 @@ namespace IFs.Data
                 using (var ifsContext = new IFsContext())
                 {
                     // ToDictionary throws if a country name appears twice in RegionalizationFull,
-                    // which lands in the catch below and is rethrown to the caller.
+                    // which reaches the caller, so no half-initialized object is returned.
                     _regionalization = ifsContext.RegionalizationFull.ToDictionary(e => e.CountryName, e => e.RegionId);
                     ifsContext.GetRegionDimension();
                 }
@@ -172,12 +172,6 @@ namespace IFs.Data
 
                 Debug.WriteLine("- instantiating IFsHistSeriesDyad");
                 dbHistSeriesDyad = new IFsHistSeriesDyadicContext();
-            }
-            catch (Exception)
-            {
-                // Any failure during setup is rethrown, so no half-initialized object reaches
-                // callers.
-                throw;
             }
             finally
             {

@@ -1,5 +1,4 @@
 using System;
-using System.Linq;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
 using static NLog.LogManager;
@@ -15,8 +14,7 @@ class ProvincesContext : DbContext
     static Logger _logger = GetCurrentClassLogger();
     public ProvincesContext() { }
 
-    public ProvincesContext(DbContextOptions<IFsContext> options)
-        : base(new DbContextOptions<ProvincesContext>(options.Extensions.ToDictionary(e => e.GetType()))) { }
+    public ProvincesContext(DbContextOptions<ProvincesContext> options) : base(options) { }
 
     protected override void OnConfiguring(DbContextOptionsBuilder optionsBuilder)
     {
