@@ -115,9 +115,8 @@ Partial Public Module Vanilla
       ' The storage swaps the file name into the configured run database path, which lies in the
       ' run folder.
       Using storage As IStorage = New StorageService(Nothing, Path.GetRelativePath(Commons.PutFdrvRun, sFile)).Open(False)
-        ' A run database that was never rebuilt has no region dimension and no frames, or no
-        ' migrated tables at all where opening it left an empty file.
-        If DirectCast(storage, DbContext).Database.GetAppliedMigrations().Any() AndAlso storage.DimensionIds.Contains(1) Then
+        ' A run database that was never rebuilt has no region dimension and no frames.
+        If storage.DimensionIds.Contains(1) Then
           Dim region As IDimension = storage.GetDimension(1)
           Dim keys As List(Of Short) = region.Buckets.Where(Function(b) countries.Contains(b.Value)).Select(Function(b) b.Key).ToList()
           For Each name As String In storage.VariableNames
