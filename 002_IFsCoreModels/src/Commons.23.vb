@@ -139,6 +139,9 @@ Partial Public Module Commons
             '
             svc = New StorageService(Nothing, "IFsBase.run.db")
             store = svc.Open(False, Nothing)
+            ' The base run is released after the last step, so its connection closes and
+            ' leaves no write-ahead log beside IFsBase.run.db.
+            Using store
 
             ' year is a 1-based model step, and year + FirstYear - 1 is the calendar year,
             ' e.g. step 3 with FirstYear 2017 gives 2019. The whole file is reopened and read
@@ -1990,6 +1993,7 @@ Partial Public Module Commons
 
                 End Using
             Next year
+            End Using
 
         Catch ex As Exception
             Dim file As StreamWriter

@@ -131,6 +131,9 @@ Partial Public Module Commons
             ' fields further on.
             Dim groupingReference As Short = 0
 
+            ' The base run is released when the file is done, so its connection closes and
+            ' leaves no write-ahead log beside IFsBase.run.db.
+            Using storage
             Using [with] = New StreamReader(line)
 
                 line = [with].ReadLine
@@ -2083,6 +2086,7 @@ Partial Public Module Commons
 
                 Loop
 
+            End Using
             End Using
 
 

@@ -33,6 +33,8 @@ Public Class ProgramTestSuite
 			Return (Vanilla.Main(args.Split(" "c, StringSplitOptions.RemoveEmptyEntries)), output.ToString())
 		Finally
 			Console.SetOut(saved)
+			' The program runs one job a process, and its exit closes the pooled connections.
+			Microsoft.Data.Sqlite.SqliteConnection.ClearAllPools()
 		End Try
 	End Function
 
@@ -185,10 +187,13 @@ Public Class ProgramTestSuite
 		Succeeds("5 2016 -1 false false 0")
 		Dim runfiles = Path.Combine(run.Root, "RUNFILES")
 		IO.File.Copy(Path.Combine(runfiles, "Working.run.db"), Path.Combine(runfiles, "IFsBase.run.db"), True)
+		Dim pop = Stored("POP")(2015S, 1S).Value
 
 		Dim result = Main("6 2016 -1 true false 1")
 		Assert.True(result.Code = 0, result.Output)
 		Assert.Contains("1 of 1", result.Output)
+		' The base run copied in before the batch is still what IFsBase.run.db holds after it.
+		Assert.Equal(pop, Stored("POP", "IFsBase.run.db")(2015S, 1S).Value)
 		' The scenario's results lie beside it, with its value: Nigeria's fertility multiplier.
 		Dim tfrm = Stored("tfrm", "../Scenario/LowFertility.run.db")
 		Assert.Equal(0.9F, tfrm(2016S, CShort(Regions()("Nigeria"))))
