@@ -348,9 +348,12 @@ Partial Public Module Agriculture
 
             Call XYTABL(IXVARS, iGDPPC1, IGres, context)
 
-            ' In historic mode the threshold bypass is applied to the current year but not to next
-            ' year.
-            If context.HistoricMode = False Then
+            ' The threshold bypass is applied to next year as it is to the current year.
+            If context.HistoricMode Then
+                If iGDPPC1 > 14.29 Then
+                    IGres = iGDPPC1
+                End If
+            Else
                 If iGDPPC1 > 30.617 Then
                     IGres = iGDPPC1
                 End If
