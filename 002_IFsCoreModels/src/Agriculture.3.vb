@@ -233,9 +233,9 @@ Partial Public Module Agriculture
             Dim aglp As Single = 0.0
             Call XYTABL("GDP/Capita (PPP 2011) Versus Fish Production Losses (Log)", GDPPCP(ir), aglp, context)
             Dim alp3 As Single = Amin(AMAX(aglp, 2) * aglossprodm(ir, 3), 20)
-            ' alp4 sets the loss rate for both aquaculture and fish catch.
+            ' alp3 sets the loss rate for aquaculture and alp4 for fish catch.
             Dim alp4 As Single = Amin(AMAX(aglp * aglossprodm(ir, 4), 2), 20)
-            Dim aquaculloss As Single = AQUACULppl(ir) * (alp4 / 100)
+            Dim aquaculloss As Single = AQUACULppl(ir) * (alp3 / 100)
             AQUACUL(ir) = AQUACULppl(ir) - aquaculloss
 
             'FISH CATCH
