@@ -613,10 +613,10 @@ Partial Public Module Agriculture
                 Else
                     cumstk(ir, mhw) = Commons.AMAX(scumstk(ir, mhw) + webar, 0.0F)
                 End If
-                scumstk(ir, mhw) = cumstk(ir, mhw)
                 demsup = DeclareVars.AGDEM(ir, mhw) + DeclareVars.AGP(ir, mhw)
                 stockgap = cumstk(ir, mhw) - agdstl * demsup
                 stockchg = cumstk(ir, mhw) - scumstk(ir, mhw)
+                scumstk(ir, mhw) = cumstk(ir, mhw)
                 If mhw = 1 Then
                     Commons.ADJSTR(agdstl * demsup, stockgap, stockchg, -0.1F, -0.3F, mulst(ir, mhw))
                 Else
@@ -821,7 +821,7 @@ Partial Public Module Agriculture
             stockgap = DeclareVars.FPROFITR(ir, 1) - avgprofit
             stockchg = DeclareVars.FPROFITR(ir, 1) - sfprofitr(ir, 1)
             Commons.ADJSTR(1.0F, stockgap, stockchg, DeclareVars.elinag1, DeclareVars.elinag2, profadj)
-            invtarget = DeclareVars.GDP(ir) * SINAGR(ir) * stockmul * demratio * mulst(ir, 1)
+            invtarget = DeclareVars.GDP(ir) * SINAGR(ir) * stockmul * demratio * mulst(ir, 1) * profadj
             invshare = invtarget / DeclareVars.GDP(ir)
             ' Investment rate: 60% last year's rate, 40% the target.
             invrate = SINAGR(ir) * 0.6 + invshare * 0.4
