@@ -259,7 +259,7 @@ Partial Public Module Agriculture
 
         'Catching extreme conditions to avoid negative numbers
         If DeclareVars.LD(r, c) - convland < 0.001 Then
-          convland = -(DeclareVars.LD(r, c) - 0.001)
+          convland = DeclareVars.LD(r, c) - 0.001
         End If
 
         sld(r, c) = DeclareVars.LD(r, c) - convland
@@ -383,9 +383,9 @@ Partial Public Module Agriculture
       pr = agchg - pc
       pr = Amin(pr, sld(r, 4) * 0.9)
 
-      If (sld(r, 3) - pc) < 0.001 Then pc = -(sld(r, 3) - 0.001)
+      If (sld(r, 3) - pc) < 0.001 Then pc = sld(r, 3) - 0.001
 
-      If (sld(r, 4) - pr) < 0.001 Then pr = -(sld(r, 4) - 0.001)
+      If (sld(r, 4) - pr) < 0.001 Then pr = sld(r, 4) - 0.001
 
       agchg = pc + pr
 
@@ -591,9 +591,7 @@ Partial Public Module Agriculture
 
         For c = 1 To NR
           If sxc > 0 Then
-            For f = 1 To 3
-              xc(c, f) = xc(c, f) * wxc / sxc
-            Next f
+            xc(c, f) = xc(c, f) * wxc / sxc
           End If
         Next c
       End If
