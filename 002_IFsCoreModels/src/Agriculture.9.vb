@@ -91,7 +91,7 @@ Partial Public Module Agriculture
 				_p = CCLPCCV.Item(sCtry) ^ 2 + 1
 				_q = Math.Log(_p) ^ 0.5
 				' Inverts the MDER formula above to get the standard normal score.
-				_z = ((Math.Log(CCLPCMDER.Item(sCtry)) - Math.Log(CCLPC_Tot.Item(sCtry))) - ((_q ^ 2) / 2)) / _q
+				_z = ((Math.Log(CCLPCMDER.Item(sCtry)) - Math.Log(CCLPC_Tot.Item(sCtry))) + ((_q ^ 2) / 2)) / _q
 				CMALNPOPP.Item(sCtry) = Commons.CalcNormalCDF(_z, 0, 1) * 100
 				If CMALNPOPP2_5LIM.Item(sCtry) = True Then
 					' The cap applies only to a derived share, never to one already given.
