@@ -227,10 +227,10 @@ Public Module Automobile
         ' vehicles by POP times a million.
         DeclareVars.CarsTot(Cc) = CarstotI(Cc) * DeclareVars.POP(Cc) / POPI(Cc) + (vfpcratio - vfpcratioi) * DeclareVars.POP(Cc) * 1000000 'EQ16   'UNITS APPROPRIATE? IS POP (SHORT FOR GDP GROWTH TERM RIGHT?)    AMOUNT CALCULATED HERE WILL BE MULTIPLIED BY CUMULATIVE GROWTH RATE GRCTOT LATER
         ' The direct table value gains weight each year until IY reaches carsconv. With carsconv
-        ' 20 and IY 5, the result is 15/20 of the line above and 5/20 of vfpcratio; from year 20
-        ' on only vfpcratio is left.
+        ' 20 and IY 5, the result is 15/20 of the line above and 5/20 of vfpcratio times POP times
+        ' a million; from year 20 on only that count is left.
         TYRSADJ = Amin(CSng(IY), DeclareVars.carsconv)
-        DeclareVars.CarsTot(Cc) = (DeclareVars.CarsTot(Cc) * (DeclareVars.carsconv - TYRSADJ) + vfpcratio * TYRSADJ) / DeclareVars.carsconv 'EQ17
+        DeclareVars.CarsTot(Cc) = (DeclareVars.CarsTot(Cc) * (DeclareVars.carsconv - TYRSADJ) + vfpcratio * DeclareVars.POP(Cc) * 1000000 * TYRSADJ) / DeclareVars.carsconv 'EQ17
         DeclareVars.CarsTot(Cc) = AMAX(1, DeclareVars.CarsTot(Cc) * DeclareVars.Carstotm(Cc)) 'DETERMINED EXOGENOUSLY FROM SPREADSHEET 'PRESERVED 'EQ17
         ' Trucks Begin
         regiongroup = "GDP/Capita (PPP) Versus Total Trucks/Capita"
@@ -240,7 +240,7 @@ Public Module Automobile
         If vfpcratioi <= 0 Then vfpcratioi = 0
         DeclareVars.TrucksTot(Cc) = truckstotI(Cc) * DeclareVars.POP(Cc) / POPI(Cc) + (vfpcratio - vfpcratioi) * DeclareVars.POP(Cc) * 1000000 'EQ16   'UNITS APPROPRIATE? IS POP (SHORT FOR GDP GROWTH TERM RIGHT?)    AMOUNT CALCULATED HERE WILL BE MULTIPLIED BY CUMULATIVE GROWTH RATE GRCTOT LATER
         TYRSADJ = Amin(CSng(IY), DeclareVars.trucksconv)
-        DeclareVars.TrucksTot(Cc) = (DeclareVars.TrucksTot(Cc) * (DeclareVars.trucksconv - TYRSADJ) + vfpcratio * TYRSADJ) / DeclareVars.trucksconv 'EQ17
+        DeclareVars.TrucksTot(Cc) = (DeclareVars.TrucksTot(Cc) * (DeclareVars.trucksconv - TYRSADJ) + vfpcratio * DeclareVars.POP(Cc) * 1000000 * TYRSADJ) / DeclareVars.trucksconv 'EQ17
         DeclareVars.TrucksTot(Cc) = AMAX(1, DeclareVars.TrucksTot(Cc) * DeclareVars.TrucksTotm(Cc)) 'DETERMINED EXOGENOUSLY FROM SPREADSHEET 'PRESERVED 'EQ17
 
       ElseIf DeclareVars.vehfuncsw = 4 Then 'curved lines are used in reference to PPP GDP
@@ -997,13 +997,13 @@ Public Module Automobile
           applyLimit = True
           lowerLimit = 0
           upperLimit = 100000000.0F
-        ' The limits passed here are 0 and 10,000,000, a tenth of those of the other vehicle
+        ' The limits passed here are 0 and 100,000,000, the same as those of the other vehicle
         ' series.
         Case "CARSTOT"
           series = CCarsTotal
           applyLimit = True
           lowerLimit = 0
-          upperLimit = 10000000.0F
+          upperLimit = 100000000.0F
         Case "TRUCKSTOT"
           series = CTrucksTotal
           applyLimit = True
