@@ -65,7 +65,7 @@ Friend Class CENVPM2PT5Aggregator
         If cntx.HistoricMode Then
             For Each b In (From s In cntx.GetSlice("SeriesEnvPMWDI", cntx.FirstYear, Policy)
                            Select s.Key, Value = s.Value.GetValueOrDefault())
-                CENVPM2PT5.Add(b.Key, 0)
+                CENVPM2PT5.Add(b.Key, b.Value)
             Next
         Else
 
