@@ -111,8 +111,8 @@ Partial Public Module Commons
                 ' CountryOrg must hold every country in Regionalization with cohorts 0 to
                 ' NCohorts, or the lookup throws.
                 Missing = CountryOrg(Country)(c)
-                ' Only the first null is skipped. After Warned is set, later nulls reach the Else
-                ' branch, add zero to the sum and still add their weight.
+                ' Nulls are skipped and left out of the average. Only the first one is warned
+                ' about.
                 If Missing Is Nothing And Not Warned Then
                     msg = "Important Warning:  Value for " & VarName
                     msg = msg & " of " & Country & " is "
@@ -122,7 +122,7 @@ Partial Public Module Commons
                     Debug.Print(msg)
                     Warned = True
                     'Do Nothing
-                Else
+                ElseIf Missing IsNot Nothing Then
                     For Each Region In cntx.Regionalization _
                         .Where(Function(s) s.Key = Country) _
                         .Select(Function(s) New With {s.Key, s.Value})
@@ -170,9 +170,9 @@ Partial Public Module Commons
         Dim rr As Integer
 
 
+        ' DumArr only reaches cntx.NCohorts, so TotCohorts is limited to that.
+        If TotCohorts > cntx.NCohorts Then TotCohorts = cntx.NCohorts
         For r = 1 To NR
-            ' DumArr only reaches cntx.NCohorts. Callers must pass TotCohorts no higher than that,
-            ' because the default of 9999 overruns the array.
             For c = StartCohort To TotCohorts
                 RegionTarget(r, c) = 0
                 DumArr(r, c) = 0
@@ -191,7 +191,7 @@ Partial Public Module Commons
                     Debug.Print(msg)
                     Warned = True
                     'Do Nothing
-                Else
+                ElseIf Missing IsNot Nothing Then
                     For Each Region In cntx.Regionalization _
                         .Where(Function(s) s.Key = Country) _
                         .Select(Function(s) New With {s.Key, s.Value})
@@ -310,15 +310,21 @@ Partial Public Module Commons
                     ' Rows arrive sorted by uppercased region name, and i only moves forward.
                     ' Buckets must be in the same order, or later rows match nothing. Slots passed
                     ' over are set to Nothing.
+                    Dim j As Integer = i
                     Do
-                        i = i + 1
-                        ' Vals is indexed from 1 to Buckets.Count, so it needs at least
-                        ' Buckets.Count + 1 elements.
-                        Vals(i) = Nothing
-                    Loop Until Row.RegName = context.GetDimension(1).Buckets(i) Or i = context.GetDimension(1).Buckets.Count
+                        j = j + 1
+                    Loop Until j > context.GetDimension(1).Buckets.Count OrElse Row.RegName = context.GetDimension(1).Buckets(j)
+                    If j <= context.GetDimension(1).Buckets.Count Then
+                        Do
+                            i = i + 1
+                            ' Vals is indexed from 1 to Buckets.Count, so it needs at least
+                            ' Buckets.Count + 1 elements.
+                            Vals(i) = Nothing
+                        Loop Until i = j
 
-                    If CInt(Row.GrowthRate) > -9999 Then
-                        Vals(i) = Row.GrowthRate
+                        If CInt(Row.GrowthRate) > -9999 Then
+                            Vals(i) = Row.GrowthRate
+                        End If
                     End If
 
                 Next
@@ -328,13 +334,19 @@ Partial Public Module Commons
                                 And If(g.GrowthRate, -9999) > -9999 _
                                 Order By g.RegName.ToUpper
 
+                    Dim j As Integer = i
                     Do
-                        i = i + 1
-                        Vals(i) = Nothing
-                    Loop Until Row.RegName = context.GetDimension(1).Buckets(i) Or i = context.GetDimension(1).Buckets.Count
+                        j = j + 1
+                    Loop Until j > context.GetDimension(1).Buckets.Count OrElse Row.RegName = context.GetDimension(1).Buckets(j)
+                    If j <= context.GetDimension(1).Buckets.Count Then
+                        Do
+                            i = i + 1
+                            Vals(i) = Nothing
+                        Loop Until i = j
 
-                    If CInt(Row.GrowthRate) > -9999 Then
-                        Vals(i) = Row.GrowthRate
+                        If CInt(Row.GrowthRate) > -9999 Then
+                            Vals(i) = Row.GrowthRate
+                        End If
                     End If
 
                 Next
