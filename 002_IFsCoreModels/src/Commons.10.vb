@@ -117,6 +117,7 @@ Partial Public Module Commons
                     ' through AdditionalTermR, so the line is fitted through the driver-based
                     ' points and then shifted.
                     .Init()
+                    iAlYrs = 0
                     driverseries = cntx.GetYears(drivertblname).OrderByDescending(Function(yy) yy).ToArray()
 
                     dice = cntx.GetDice(drivertblname, driverseries)
