@@ -212,7 +212,7 @@ Partial Public Module Commons
             ' Limits apply only to driver and fallback estimates; exact and interpolated results
             ' are returned unlimited.
             If EstimateFromMostRecentRevBBH.HasValue And (MaxV.HasValue Or MinV.HasValue) Then
-                EstimateFromMostRecentRevBBH = ApplyLimits(EstimateFromMostRecentRevBBH, MinV.Value, MaxV.Value)
+                EstimateFromMostRecentRevBBH = ApplyLimits(EstimateFromMostRecentRevBBH, MinV.GetValueOrDefault(Single.MinValue), MaxV.GetValueOrDefault(Single.MaxValue))
             End If
 
         End If
@@ -233,8 +233,8 @@ Partial Public Module Commons
         ) As Single?
         EstimateFromMostRecentRevMTI = Nothing
 
-        ' Both year holders start at 0, so every non-exact value within Proximity reaches the
-        ' final branch.
+        ' Both year holders start at 0, so every non-exact value within Proximity reaches one of
+        ' the last two branches.
         Dim YrPrev2Est As Int16? = 0
         Dim ValPrev2Est As Single? = Nothing
         Dim ValExact2Est As Single? = Nothing
@@ -257,10 +257,14 @@ Partial Public Module Commons
                     ElseIf Not YrNextFollowingEst.HasValue Then
                         YrNextFollowingEst = H
                         ValNextFollowingEst = V
+                    ElseIf UseInterpolation AndAlso ValPrev2Est.HasValue AndAlso
+                           (YrPrev2Est.Value < Year2Estimate) <> (YrNextFollowingEst.Value < Year2Estimate) Then
+                        ' For interpolation, a pair on both sides of Year2Estimate is kept.
                     Else
-                        ' Slides the pair forward, so after the scan it holds the last two
-                        ' non-empty values within Proximity. These can both lie before or both
-                        ' after Year2Estimate. With values at 2010 and 2012 and Year2Estimate
+                        ' Slides the pair forward (when interpolating, until it lies on both
+                        ' sides of Year2Estimate); otherwise it ends as the last two non-empty
+                        ' values within Proximity. These can both lie before or both after
+                        ' Year2Estimate. With values at 2010 and 2012 and Year2Estimate
                         ' 2015, the step below extrapolates as V2010 + (V2012 - V2010) * 5 / 2.
                         YrPrev2Est = YrNextFollowingEst
                         ValPrev2Est = ValNextFollowingEst
@@ -351,7 +355,7 @@ Partial Public Module Commons
             End If
 
             If EstimateFromMostRecentRevMTI.HasValue And (MaxV.HasValue Or MinV.HasValue) Then
-                EstimateFromMostRecentRevMTI = ApplyLimits(EstimateFromMostRecentRevMTI, MinV.Value, MaxV.Value)
+                EstimateFromMostRecentRevMTI = ApplyLimits(EstimateFromMostRecentRevMTI, MinV.GetValueOrDefault(Single.MinValue), MaxV.GetValueOrDefault(Single.MaxValue))
             End If
 
         End If
