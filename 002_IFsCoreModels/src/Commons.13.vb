@@ -60,6 +60,7 @@ Partial Public Module Commons
 
         ' A zero Y1 value would divide by zero, and equal values would give zero growth, which
         ' the elasticity then divides by.
+        If ValIndepY1 Is Nothing OrElse ValIndepY2 Is Nothing OrElse ValIndepTargetYear Is Nothing Then GoTo ExitProc
         If ValIndepY1 = 0 OrElse ValIndepY2 = 0 OrElse ValIndepY1 = ValIndepY2 Then GoTo ExitProc
 
         Dim des As Double
@@ -201,7 +202,7 @@ ExitProc:
                 If y1 > 0 And (Years(i) - y1 > MaxRange) Then Exit For
                 If valtbl(sCtry)(i) IsNot Nothing Then i2 = i : y2 = Years(i) : v2 = valtbl(sCtry)(i) : Exit For
             Next
-            If i1 > 0 And i2 > 0 Then
+            If i1 >= 0 And i2 > 0 Then
                 d = (v2 - v1) / (y2 - y1)
                 d = d * (iYear - y1)
                 Return v1 + d
