@@ -76,7 +76,7 @@ Partial Public Module Commons
                                 ' the end value can serve as the start, so a falling series
                                 ' yields no start point.
                                 If valFin <= valEnd OrElse MinGrowthRate < 0 Then
-                                    If iYr >= iPeriodInit - MaxBackUpInit And iYr <= iPeriodInit + MaxForwardInit Then
+                                    If iPeriodInit = 9999 OrElse (iYr >= iPeriodInit - MaxBackUpInit And iYr <= iPeriodInit + MaxForwardInit) Then
                                         valInit = valFin
                                         valInityr = iYr
                                     End If
@@ -187,7 +187,7 @@ Partial Public Module Commons
                 End If
             ElseIf thisYr > iYr + iYrRange Then
                 Exit For
-            Else
+            ElseIf thisYr >= iYr Then
                 Dim v = tbl(sCtry)(i)
                 If v IsNot Nothing Then
                     result = v
@@ -439,7 +439,7 @@ Partial Public Module Commons
         ' For |X| above 1 the result comes from the complement DERFC. Beyond XBIG it is 1
         ' carrying the sign of X.
         If Y > 1.0 Then GoTo 1
-        If Y <= YMAX Then DERF = 2.0 * X * X / SQRTPI
+        If Y <= YMAX Then DERF = 2.0 * X / SQRTPI
         If Y > YMAX Then DERF = X * (1.0 + DCSEVL(2.0 * X * X - 1.0, CS, NTERF))
         Exit Function
 1:          If Y <= XBIG Then DERF = SIGN_(1.0 - DERFC(Y), X)
