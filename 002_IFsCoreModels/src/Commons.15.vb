@@ -215,9 +215,9 @@ Partial Public Module Commons
         ' Here 1 < |X| <= XBIG and Y now holds X². Each branch maps its range onto [-1, 1] for
         ' DCSEVL. For X² in (1, 4], (8/X² - 5)/3 gives 1 at X² = 1 and -1 at X² = 4. For X² >
         ' 4, 8/X² - 1 gives 1 at X² = 4 and tends to -1 as X grows.
-        If Y <= 4.0 Then DERFC = EXP_(-Y) / ABS_(CSng(X)) * _
+        If Y <= 4.0 Then DERFC = EXP_(-Y) / ABS_(X) * _
             (0.5 + DCSEVL((8.0 / Y - 5.0) / 3.0, ERC2CS, NTERC2))
-        If Y > 4.0 Then DERFC = EXP_(-Y) / ABS_(CSng(X)) * _
+        If Y > 4.0 Then DERFC = EXP_(-Y) / ABS_(X) * _
             (0.5 + DCSEVL(8.0 / Y - 1.0, ERFCCS, NTERFC))
         ' erfc(-x) = 2 - erfc(x), so a negative X reuses the value computed from |X|.
         If X < 0.0 Then DERFC = 2.0 - DERFC
