@@ -18,6 +18,7 @@ Partial Public Module Commons
 				' region buckets from index 1 in step, so the buckets must follow the same
 				' order. Each skipped region gets -9999.
 				For Each Grw In (From g In db.AnnualGrowthRates Where g.VarName.ToUpper() = sVar.ToUpper And (If(g.GrowthRate, -9999) > -9999) Order By g.RegName.ToUpper())
+					If Not context.GetDimension(1).Buckets.Any(Function(b) b.Key > iReg AndAlso b.Value = Grw.RegName) Then Continue For
 					Do
 						iReg += 1
 						Vals(iReg) = -9999
@@ -26,6 +27,7 @@ Partial Public Module Commons
 				Next
 			Else
 				For Each Grw In (From g In db.AnnualGrowthRatesHist Where g.VarName.ToUpper() = sVar.ToUpper And (If(g.GrowthRate, -9999) > -9999) Order By g.RegName.ToUpper())
+					If Not context.GetDimension(1).Buckets.Any(Function(b) b.Key > iReg AndAlso b.Value = Grw.RegName) Then Continue For
 					Do
 						iReg += 1
 						Vals(iReg) = -9999
@@ -33,6 +35,10 @@ Partial Public Module Commons
 					If (CInt(Grw.GrowthRate.GetValueOrDefault(-9999)) > -9999) Then Vals(iReg) = Grw.GrowthRate
 				Next
 			End If
+			Do While iReg < context.GetDimension(1).Buckets.Count
+				iReg += 1
+				Vals(iReg) = -9999
+			Loop
 		End Using
 	End Sub
 
@@ -50,6 +56,7 @@ Partial Public Module Commons
 		Using db As New IFs2Context()
 			If (Not context.HistoricMode) Then
 				For Each Grw In (From g In db.AnnualGrowthRates Where g.VarName.ToUpper() = sVar.ToUpper And (If(g.GrowthRate, -9999) > -9999) Order By g.RegName.ToUpper(), g.Dim2)
+					If Not context.GetDimension(1).Buckets.Any(Function(b) b.Key >= iReg1 AndAlso b.Value = Grw.RegName) Then Continue For
 					Do
 						' Stays on the same region while rows share its name, and starts a new
 						' Loaded set when it moves on.
@@ -79,6 +86,7 @@ Partial Public Module Commons
 				Next
 			Else
 				For Each Grw In (From g In db.AnnualGrowthRatesHist Where g.VarName.ToUpper() = sVar.ToUpper And (If(g.GrowthRate, -9999) > -9999) Order By g.RegName.ToUpper(), g.Dim2)
+					If Not context.GetDimension(1).Buckets.Any(Function(b) b.Key >= iReg1 AndAlso b.Value = Grw.RegName) Then Continue For
 					Do
 						If iReg1 = 0 OrElse Grw.RegName <> context.GetDimension(1).Buckets(iReg1) Then
 							iReg1 += 1
@@ -103,6 +111,14 @@ Partial Public Module Commons
 					End If
 				Next
 			End If
+			Do While iReg1 < context.GetDimension(1).Buckets.Count
+				iReg1 += 1
+				iReg2 = 0
+				Do While iReg2 < context.GetDimension(d2).Buckets.Count
+					iReg2 += 1
+					Vals(iReg1, iReg2) = -9999
+				Loop
+			Loop
 		End Using
 	End Sub
 End Module
