@@ -33,7 +33,7 @@ Partial Public Module Commons
                         ' ir only moves forward, so rows must arrive in the same order as the
                         ' region buckets of dimension 1. Every region that ir steps onto is filled
                         ' with -9999 first.
-                        If ir = 0 OrElse g.RegName <> context.GetDimension(1).Buckets(ir) Then _
+                        If ir = 0 OrElse g.RegName <> context.GetDimension(1).Buckets(ir) Then
                             ir += 1
                         iz = 0
                         Do
@@ -44,6 +44,7 @@ Partial Public Module Commons
                                 Vals(ir, iz, f) = -9999.0
                             Loop Until f = context.GetDimension(nFrom).Buckets.Count
                         Loop Until iz = context.GetDimension(nSector).Buckets.Count
+                        End If
                     Loop Until ir = context.GetDimension(1).Buckets.Count OrElse
                         g.RegName = context.GetDimension(1).Buckets(ir)
                     If CInt(If(g.GrowthRate, -9999.0F)) > -9999 Then
@@ -64,7 +65,7 @@ Partial Public Module Commons
                 For Each g In dc.AnnualGrowthRatesHist.Where(Function(x) x.VarName.ToUpper = sVar.ToUpper And
                     If(x.GrowthRate, -9999.0F) > -9999.0F).OrderBy(Function(x) x.RegName.ToUpper).ThenBy(Function(x) x.Dim2).ThenBy(Function(x) x.Dim3)
                     Do
-                        If ir = 0 OrElse g.RegName <> context.GetDimension(1).Buckets(ir) Then _
+                        If ir = 0 OrElse g.RegName <> context.GetDimension(1).Buckets(ir) Then
                             ir += 1
                         iz = 0
                         Do
@@ -75,6 +76,7 @@ Partial Public Module Commons
                                 Vals(ir, iz, f) = -9999.0
                             Loop Until f = context.GetDimension(nFrom).Buckets.Count
                         Loop Until iz = context.GetDimension(nSector).Buckets.Count
+                        End If
                     Loop Until ir = context.GetDimension(1).Buckets.Count OrElse
                         g.RegName = context.GetDimension(1).Buckets(ir)
                     If CInt(If(g.GrowthRate, -9999.0F)) > -9999 Then
