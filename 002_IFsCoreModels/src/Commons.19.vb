@@ -565,7 +565,7 @@ Partial Public Module Commons
 
                             If sVarName = "MIGRATEIN" Then
                                 If System.Math.Sign(TMPArray3(yStr)(iSaveYr).Value) <> Math.Sign(TMPArray3(yStr)(iSaveYr - 1).Value) Then
-                                    If Math.Sign(TMPArray3(yStr)(iSaveYr).Value) <> Math.Sign(smigrater(iReg)) Then
+                                    If Math.Sign(TMPArray3(yStr)(iSaveYr).Value) <> Math.Sign(sMigrateIn(iReg)) Then
                                         MIGRATEIN(iReg) = -1 * sMigrateIn(iReg)
                                     Else
                                         MIGRATEIN(iReg) = sMigrateIn(iReg)
@@ -579,7 +579,7 @@ Partial Public Module Commons
 
                             If sVarName = "MIGRATEOUT" Then
                                 If System.Math.Sign(TMPArray3(yStr)(iSaveYr).Value) <> Math.Sign(TMPArray3(yStr)(iSaveYr - 1).Value) Then
-                                    If Math.Sign(TMPArray3(yStr)(iSaveYr).Value) <> Math.Sign(smigrater(iReg)) Then
+                                    If Math.Sign(TMPArray3(yStr)(iSaveYr).Value) <> Math.Sign(sMigrateOut(iReg)) Then
                                         MIGRATEOUT(iReg) = -1 * sMigrateOut(iReg)
                                     Else
                                         MIGRATEOUT(iReg) = sMigrateOut(iReg)
