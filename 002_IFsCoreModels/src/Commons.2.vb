@@ -132,14 +132,14 @@ Partial Public Module Commons
         Using db As New IFsContext
             Try
                 ' Single needs exactly one row with the flag set. With none or several, the error
-                ' goes to the console and CurrencyVal keeps its earlier value, which is 0 on the
-                ' first run.
+                ' goes to the console and is thrown again, so the forecast does not go on.
                 CurrencyVal = (From g In db.Currency
                                Where g.CurrencyFlag = True Select g.CurrencyValue).Single
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
                 Console.WriteLine("---")
                 Console.WriteLine(ex.Message)
+                Throw
             End Try
         End Using
 
