@@ -351,7 +351,9 @@ Partial Public Module Commons
                 Loop
                 If intVarCounter = IndVarNames.Length Then
                     Debug.Print("InputVariable " & Regs(j).InputName & " not found in " & TFName)
+                    _logger.Error("InputVariable " & Regs(j).InputName & " not found in " & TFName)
                     Debugger.Break()
+                    Continue For
                 End If
 
                 ' All eight slots are rewritten on each pass, so no coefficient carries over
@@ -377,12 +379,13 @@ Partial Public Module Commons
             If tempb9 <> 0 Then DepVar = tempb9 / (1.0 + Exp(DepVar))
 
         Catch ex As Exception
-            ' Failures here are reported only through Debug.Print. DepVar keeps whatever
+            ' Failures here are reported through Debug.Print and the logger. DepVar keeps whatever
             ' partial sum was built before the error.
             Dim msg = "Error occurred processing AnalFunc, using Function " & TFName
             msg &= ".  You will need to reverse changes made in multivariate "
             msg &= "functions or reload the original AnalFunc.mdb."
             Debug.Print(msg)
+            _logger.Error(ex, msg)
         End Try
 
     End Sub
