@@ -37,6 +37,7 @@ Partial Public Module Commons
                 If nTried = IndVarNames.Length Then
                     Debug.Print("InputVariable " & regressions(iReg).InputName & " not found in " & TFName)
                     Debugger.Break()
+                    Continue For
                 End If
                 ' The intercept and b9 are always taken from the first regression. Later
                 ' regressions contribute only their own b1 to b8 terms.
@@ -64,6 +65,7 @@ Partial Public Module Commons
             msg &= ".  You will need to reverse changes made in multivariate "
             msg &= "functions or reload the original AnalFunc.mdb."
             Debug.Print(msg)
+            Throw New InvalidOperationException(msg, ex)
         End Try
     End Sub
 
@@ -106,6 +108,7 @@ Partial Public Module Commons
                 If nTried = IndVarNames.Length Then
                     Debug.Print("InputVariable " & regressions(iReg).InputName & " not found in " & TFName)
                     Debugger.Break()
+                    Continue For
                 End If
                 For iCoef = 1 To 8
                     If coeffs.ContainsKey(regressions(iReg).Seq.ToString() & "-b" & iCoef.ToString()) Then
@@ -125,6 +128,7 @@ Partial Public Module Commons
             msg &= ".  You will need to reverse changes made in multivariate "
             msg &= "functions or reload the original AnalFunc.mdb."
             Debug.Print(msg)
+            Throw New InvalidOperationException(msg, ex)
         End Try
     End Sub
 
@@ -200,13 +204,13 @@ Partial Public Module Commons
         pctDiff = (TargetLE - lifeExp) / lifeExp
         If Math.Abs(pctDiff) < 0.001 Then
             Return mFactor
-        ElseIf mFactorMin >= mFactorMax Then
+        ElseIf mFactorMin >= mFactorMax Or mFactor <= mFactorMin Or mFactor >= mFactorMax Then
             If Not bCancelMsg Then
                 Debug.Print("Not possible to find matching factor between Mortality and Life Expectancy for " & GRPS(1, R))
                 bCancelMsg = True
             End If
-            If mFactorMin = mFactorMax Then
-                Return mFactorMin
+            If mFactorMin <= mFactorMax Then
+                Return mFactor
             Else
                 Return 1
             End If
