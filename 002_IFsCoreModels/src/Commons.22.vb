@@ -33,9 +33,10 @@ Partial Public Module Commons
                 ' Advances indexnr until the bucket is not below sReg. This relies on the buckets
                 ' sorting in the same order as the query's Order By R.Region. A region with no
                 ' bucket is skipped without rewinding the index.
-                Do While sReg > context.GetDimension(1).Buckets(indexnr)
+                Do While indexnr < MaxVal(1) AndAlso sReg > context.GetDimension(1).Buckets(indexnr)
                     indexnr += 1
                 Loop
+                If indexnr >= MaxVal(1) Then Exit For
                 If sReg = context.GetDimension(1).Buckets(indexnr) Then
                     RegiontoSum(indexnr) = Reg.Value
                     apString = Reg.Key.Replace(context.GetDimension(1).Buckets(indexnr) & ";", "")
@@ -126,6 +127,7 @@ Partial Public Module Commons
 
     Function gRegionIdx(ByVal sReg As String) As Integer
         Dim indexofRegion As Integer = 0
+        If sReg Is Nothing Then Return indexofRegion
         For i As Integer = 1 To Commons.MaxVal(1)
             ' Case-insensitive match. The result is 0 when no group name matches.
             If sReg.ToUpper = GRPS(1, i).ToUpper Then
