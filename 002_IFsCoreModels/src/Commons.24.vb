@@ -176,7 +176,7 @@ Partial Public Module Commons
                         Do While varname.ToUpper = "COMMENT"
                             line = [with].ReadLine
                             words = line.Split(",")
-                            varname = words(1).Replace("""", "")
+                            varname = words(0).Replace("""", "")
                         Loop
                     End If
 
@@ -397,7 +397,7 @@ Partial Public Module Commons
                                     ' checked bucket is not named Total, the entry maps to
                                     ' bucket 1 and the writes below copy it to the other
                                     ' buckets.
-                                    If gname = "Total" And GRPS(nv, kxTot - 1) <> "Total" Then
+                                    If gname = "Total" And GRPS(nv, kxTot) <> "Total" Then
                                         'if the region is called Total but the last region's name is not Total then
                                         'use the first group and quit. 
                                         g = 1
@@ -880,7 +880,7 @@ Partial Public Module Commons
                                     If CommonTarget Then
                                         curr_var = 1
 
-                                        If pc.Currency.ToUpper = "TRUE" Then curr_var = CurrencyVal
+                                        If pc.Currency <> Nothing AndAlso pc.Currency.ToUpper = "TRUE" Then curr_var = CurrencyVal
 
                                         FindCommonTargetVars(CommonGoal, TargetValue, targetyear, templine)
                                         If yr >= targetyear And yr < CommonGoal Then
@@ -920,7 +920,7 @@ Partial Public Module Commons
                                     If CommonTarget Then
                                         For gg = 1 To gGroupTot
                                             iIdxAggCtry = gCountryGroupIdx(gg)
-                                            idx = getDataFrameIdxFromDims(Math.Max(yr + groupingReference, 1) + FirstYear - 1, FirstYear, iIdxAggCtry, KX, 0, 1, 0, 1)
+                                            idx = getDataFrameIdxFromDims(Math.Max(yr + groupingReference, 1) + FirstYear - 1, FirstYear, iIdxAggCtry, KX, sec, MX, 0, 1)
 
                                             If yr < CommonGoal Then
                                                 If yr >= targetyear Then
@@ -1045,7 +1045,7 @@ Partial Public Module Commons
                                         End If
 
                                         If g = 1 And grpname = "Total" Then
-                                            For gi As Integer = 2 To dimTot - 1
+                                            For gi As Integer = 2 To kxTot - 1
                                                 idx = getDataFrameIdxFromDims(Math.Max(yr + groupingReference, 1) + FirstYear - 1, FirstYear, gi, KX, sec, MX, 0, 1)
                                                 IFsResults(varname)(idx) = x0
                                             Next
@@ -1256,7 +1256,7 @@ Partial Public Module Commons
                                     End If
 
                                     If ti >= dimTot Then
-                                        gLoadCountries(grpname)
+                                        gLoadCountries(thirddimname)
 
                                         If gGroupTot > 0 Then
                                             trd = gCountryGroupIdx(1)
@@ -1299,7 +1299,7 @@ Partial Public Module Commons
 
                                     If CommonTarget Then
                                         curr_var = 1
-                                        If pc.Currency.ToUpper = "TRUE" Then curr_var = CurrencyVal
+                                        If pc.Currency <> Nothing AndAlso pc.Currency.ToUpper = "TRUE" Then curr_var = CurrencyVal
 
                                         FindCommonTargetVars(CommonGoal, TargetValue, targetyear, templine)
 
@@ -1312,7 +1312,7 @@ Partial Public Module Commons
                                             ReDim RatioAtYrT(gGroupTot)
                                             For gr = 1 To gGroupTot
                                                 RatioAtYrT(gr) = getSingleValue(pc, IFsHistoricResults(varname), yr + FirstYear - 1, context,
-                                                    gCountryGroupIdx(gr), 0, 0)
+                                                    gCountryGroupIdx(gr), sec, trd)
                                             Next
 
                                         End If
@@ -1331,7 +1331,7 @@ Partial Public Module Commons
                                     If CommonTarget Then
                                         For gg = 1 To gGroupTot
                                             iIdxAggCtry = gCountryGroupIdx(gg)
-                                            idx = getDataFrameIdxFromDims(Math.Max(yr + groupingReference, 1) + FirstYear - 1, FirstYear, iIdxAggCtry, KX, 1, MX, 1, RX)
+                                            idx = getDataFrameIdxFromDims(Math.Max(yr + groupingReference, 1) + FirstYear - 1, FirstYear, iIdxAggCtry, KX, sec, MX, trd, RX)
 
                                             If yr < CommonGoal Then
                                                 If yr >= targetyear Then
@@ -1995,7 +1995,7 @@ Partial Public Module Commons
                                         End If
 
                                         If ik >= dimTot Then
-                                            gLoadCountries(grpname)
+                                            gLoadCountries(thirddimname)
                                             If gGroupTot > 0 Then
                                                 trd = gCountryGroupIdx(1)
                                                 thirddim = trd.ToString
@@ -2070,7 +2070,7 @@ Partial Public Module Commons
                                             Using ParameterDB As New IFsForDyadicContext()
                                                 Dim Connection As System.Data.Common.DbConnection = ParameterDB.Database.GetDbConnection
                                                 If Connection.State = System.Data.ConnectionState.Closed Then Connection.Open()
-                                                ParameterDB.SingleInsertParametersDetail(x0, g, sec, yr + FirstYear - 1, varname, trd)
+                                                ParameterDB.SingleInsertParametersDetail(x0, g, sec, Math.Max(yr + groupingReference, 1) + FirstYear - 1, varname, trd)
                                             End Using
                                         End If
                                     End If
