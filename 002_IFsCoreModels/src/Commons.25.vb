@@ -136,7 +136,9 @@ Partial Public Module Commons
                     Exit For
                 End If
             Else
-                DumDif = CSng(sParts(i + 1)) - CSng(sParts(i))
+                Dim PrevVal As String = sParts(i)
+                If PrevVal.Contains(":") Then PrevVal = PrevVal.Substring(0, PrevVal.IndexOf(":"))
+                DumDif = CSng(sParts(i + 1)) - CSng(PrevVal)
                 CCVal = sParts(i + 1)
                 CYear += 1
             End If
@@ -387,8 +389,8 @@ Partial Public Module Commons
         Next
 
         If dType = "AVG" Then
-            ' gGroupTot now counts sDim2's group only.
-            getGroupXGroupValue /= gGroupTot
+            ' The average is taken over all NdL1 by NdL2 cells.
+            getGroupXGroupValue /= NdL1 * NdL2
         ElseIf dType = "GDP" Then
             getGroupXGroupValue /= contGDPWgt
         ElseIf dType = "POP" Then
@@ -602,6 +604,14 @@ Partial Public Module Commons
                 NL2(jx) = gCountryGroupIdx(jx)
             Next
 
+        ElseIf Not lRB1 And Not lRB2 Then
+            NdL1 = 1
+            NdL2 = 1
+            ReDim NL1(NdL1)
+            ReDim NL2(NdL2)
+            NL1(1) = AMAX(getDimIdx(1, sDim1, False, context), 0)
+            NL2(1) = AMAX(getDimIdx(1, sDim2, False, context), 0)
+
         Else
             ' When 1st and 2nd dim are regionalizations
             gLoadCountries(sDim1)
@@ -722,10 +732,11 @@ Partial Public Module Commons
                 Debug.Print(prnStr & "Null - Reassigning 0")
                 DumSingle = 0
             End If
+            i = -1
             For Each odp In From z In cntx.Regionalization Where z.Key = Cons.Key Select z.Key, z.Value
                 i = odp.Value
             Next
-            DumTwo(i, Sec) += DumSingle.Value
+            If i >= 0 Then DumTwo(i, Sec) += DumSingle.Value
         Next
 
 
