@@ -79,6 +79,7 @@ Partial Public Module Commons
                 SQLHistSerieConnection.Open()
                 SQLHistSerieCommand = SQLHistSerieConnection.CreateCommand
 
+                Try
                 Using ifsContext As New IFsContext
                     With ifsContext
                         Dim IFsExogenousVars = ifsContext.IFsExogenousVars
@@ -110,24 +111,30 @@ Partial Public Module Commons
                             Catch ex As Exception
                                 TableName = EV.TableNameOrg
                             End Try
-                            LoadTable4ExogenousForecast(EV.VarName, Dim2, Dim3, TableName, DefaultValues, context, EV.Adjustment, EV.AdjustmentTable)
                             Try
-                                ' Each table gets its old name back before the next row runs, so a
-                                ' later row that maps to the same general name can rename again. A
-                                ' failed restore is only printed, and the table keeps the general
-                                ' name in the file.
-                                If TableName <> EV.TableNameOrg Then
-                                    SQLHistSerieCommand.CommandText = "ALTER TABLE [" & EV.TableName.Replace("]", "]]") & "] RENAME TO [" & EV.TableNameOrg.Replace("]", "]]") & "]"
-                                    SQLHistSerieCommand.ExecuteNonQuery()
-                                End If
-                            Catch ex As Exception
-                                Debug.Print("There was an error restoring Exogenous Table " & TableName)
+                                LoadTable4ExogenousForecast(EV.VarName, Dim2, Dim3, TableName, DefaultValues, context, EV.Adjustment, EV.AdjustmentTable)
+                            Finally
+                                Try
+                                    ' Each table gets its old name back before the next row runs, so a
+                                    ' later row that maps to the same general name can rename again. A
+                                    ' failed restore is only printed, and the table keeps the general
+                                    ' name in the file.
+                                    If TableName <> EV.TableNameOrg Then
+                                        SQLHistSerieCommand.CommandText = "ALTER TABLE [" & EV.TableName.Replace("]", "]]") & "] RENAME TO [" & EV.TableNameOrg.Replace("]", "]]") & "]"
+                                        SQLHistSerieCommand.ExecuteNonQuery()
+                                    End If
+                                Catch ex As Exception
+                                    Debug.Print("There was an error restoring Exogenous Table " & TableName)
+                                End Try
                             End Try
                         Next
 
                     End With
                 End Using
-                SQLHistSerieConnection.Close()
+                Finally
+                    SQLHistSerieCommand.Dispose()
+                    SQLHistSerieConnection.Close()
+                End Try
             End If
         End With
     End Sub
