@@ -1,5 +1,6 @@
 Imports IFs.Data
 Imports System.IO
+Imports System.Globalization
 Imports Microsoft.Data.Sqlite
 
 Partial Public Module Commons
@@ -40,6 +41,8 @@ Partial Public Module Commons
             End If
 
             Dim IfsHistProjectCon = New SqliteConnection("DataSource=" & DataFileDir & "ifsHistSeriesAugment.db;")
+            Dim IfsHistCon As New SqliteConnection("DataSource=" & DataFileDir & "ifsHistSeries.db;")
+            Try
             IfsHistProjectCon.Open()
             Dim cmd As SqliteCommand
             Dim drCommand As SqliteDataReader
@@ -56,7 +59,6 @@ Partial Public Module Commons
             DT.DataSet.EnforceConstraints = False
             DT.Load(drCommand)
 
-            Dim IfsHistCon As New SqliteConnection("DataSource=" & DataFileDir & "ifsHistSeries.db;")
             IfsHistCon.Open()
             Dim cmdAct As SqliteCommand = IfsHistCon.CreateCommand()
 
@@ -149,6 +151,7 @@ Partial Public Module Commons
                         ' expression with quoted string literals.
                         Dim ProjRows = DTAct.Select("Country = '" & If(CList(iX), "").Replace("'", "''") & "'")
                         If ProjRows.Count > 0 Then
+                            SetStr = ""
                             Dim WhereStr As String = " WHERE Country = $Country"
                             cmdAct.Parameters.Clear()
                             cmdAct.Parameters.AddWithValue("$Country", If(CList(iX), ""))
@@ -162,7 +165,7 @@ Partial Public Module Commons
                                     If SetStr > "" Then
                                         SetStr = SetStr & ", "
                                     End If
-                                    SetStr = SetStr & "[" & DTAct.Columns(ip).ColumnName & "] = " & ProjRows(0)(ip).ToString
+                                    SetStr = SetStr & "[" & DTAct.Columns(ip).ColumnName & "] = " & Convert.ToString(ProjRows(0)(ip), CultureInfo.InvariantCulture)
                                 End If
                             Next
                             If "" < SetStr Then
@@ -176,7 +179,7 @@ Partial Public Module Commons
                             ds.Tables.Add(DTflds)
                             DTflds.Load(drAct)
 
-                            If drAct.HasRows Then
+                            If DTflds.Rows.Count > 0 Then
                                 SetStr = ""
                                 ' Columns 2 to Count-3 are the year columns; the last two are
                                 ' Earliest and MostRecent. Earliest takes the value of the first
@@ -184,14 +187,14 @@ Partial Public Module Commons
                                 ' 2002=7, 2003=null, Earliest is 5 and MostRecent is 7.
                                 For ip = 2 To DTflds.Columns.Count - 3
                                     If Not Convert.IsDBNull(DTflds.Rows(0)(ip)) Then
-                                        SetStr = "Earliest = " & DTflds.Rows(0)(ip).ToString
+                                        SetStr = "Earliest = " & Convert.ToString(DTflds.Rows(0)(ip), CultureInfo.InvariantCulture)
                                         Exit For
                                     End If
                                 Next
 
                                 For ip = DTflds.Columns.Count - 3 To 2 Step -1
                                     If Not Convert.IsDBNull(DTflds.Rows(0)(ip)) Then
-                                        SetStr = SetStr & ", MostRecent = " & DTflds.Rows(0)(ip).ToString
+                                        SetStr = SetStr & ", MostRecent = " & Convert.ToString(DTflds.Rows(0)(ip), CultureInfo.InvariantCulture)
                                         Exit For
                                     End If
                                 Next
@@ -210,9 +213,11 @@ Partial Public Module Commons
                 i += 1
             Loop
 
+            Finally
             IfsHistProjectCon.Close()
 
             IfsHistCon.Close()
+            End Try
             ' The updated main database is copied to the run folder after both connections are
             ' closed.
             FileCopyCheck(DataFileDir & "ifsHistSeries.db", PutFdrvRun & "ifsHistSeries.db")
@@ -251,6 +256,8 @@ Partial Public Module Commons
                 DT = Nothing
 
             End Try
+        Finally
+            ifsCon.Close()
         End Try
     End Sub
 
