@@ -33,7 +33,7 @@ Partial Public Module Commons
                     ' The cohort index comes from the key text, so "Cohort7" fills agedst(7, r,
                     ' ...); agedst must be sized for every index and RegionId that occurs.
                     i = CInt(dd.Key.Replace("Cohort", ""))
-                    ' Only the historic male rows skip cohort keys above NCohorts.
+                    ' Only the historic rows skip cohort keys above NCohorts.
                     If i > NCohorts Then
                         Continue For
                     Else
@@ -56,8 +56,12 @@ Partial Public Module Commons
                     VarTmp = dd.Value
                     If VarTmp Is Nothing Then VarTmp = 0.001
                     i = CInt(dd.Key.Replace("Cohort", ""))
-                    agedst(i, r, 2) = Math.Round(CSng(VarTmp / 1000), 6)
-                    CohtPop = CohtPop + agedst(i, r, 2)
+                    If i > NCohorts Then
+                        Continue For
+                    Else
+                        agedst(i, r, 2) = Math.Round(CSng(VarTmp / 1000), 6)
+                        CohtPop = CohtPop + agedst(i, r, 2)
+                    End If
                 Next
 
                 POPFemale(r) = CohtPop
