@@ -47,11 +47,16 @@ Partial Public Module Commons
             TNum = New Dictionary(Of String, Double?)
             TDen = New Dictionary(Of String, Double?)
             Dim NewValues = New Dictionary(Of String, Double?)
+            Dim Seeded As New HashSet(Of String)
             For Each ct In cntx.Regionalization.Where(Function(key) key.Value = Wgt)
                 For i = 0 To cntx.NCohorts
                     cohort = "Cohort" & i.ToString
                     If TNum.ContainsKey(cohort) Then
                         If CohortsByRegion(ct.Key).ContainsKey(cohort) Then
+                            If Seeded.Remove(cohort) Then
+                                TNum(cohort) = 0
+                                TDen(cohort) = 0
+                            End If
                             ' CWeightByAge must hold this country and cohort. A null weight makes
                             ' the running sum null, and a null denominator later gives Nothing.
                             TNum(cohort) += CohortsByRegion(ct.Key)(cohort) * CWeightByAge(ct.Key)(cohort)
@@ -62,11 +67,12 @@ Partial Public Module Commons
                             TNum.Add(cohort, CohortsByRegion(ct.Key)(cohort) * CWeightByAge(ct.Key)(cohort))
                             TDen.Add(cohort, CWeightByAge(ct.Key)(cohort))
                         Else
-                            ' The first country without this cohort seeds 0.001 over 1, and later
-                            ' countries add to that seed. Example: the seed plus value 2 at weight
-                            ' 3 gives 6.001/4 = 1.50025.
+                            ' The first country without this cohort seeds 0.001 over 1, which stays
+                            ' only if no country in the region has this cohort. Example: the seed
+                            ' then value 2 at weight 3 gives 6/3 = 2.
                             TNum.Add(cohort, 0.001)
                             TDen.Add(cohort, 1)
+                            Seeded.Add(cohort)
                         End If
                     End If
                 Next
