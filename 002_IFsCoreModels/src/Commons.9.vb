@@ -51,7 +51,7 @@ Partial Public Module Commons
                     ' The first country of a region seeds each age entry with a count of 1. If
                     ' that country lacks the age, the seed is 0.001. Later countries that lack the
                     ' age are skipped and do not raise the count. For example, with A = 0.001
-                    ' (missing) and B = 20, the result is 20.001 / 2 = 10.0005.
+                    ' (missing) and B = 20, the result is 20.001.
                     If SumPopReg.ContainsKey(AgeVarString) Then
                         If SumPopCtry(reg.Key).ContainsKey(AgeVarString) Then
                             SumPopReg(AgeVarString) += SumPopCtry(reg.Key)(AgeVarString)
@@ -81,15 +81,15 @@ Partial Public Module Commons
                 ' A region with no mapped countries never gets entries in tmpSumPopReg, so this
                 ' lookup throws. Every bucket needs at least one country in Regionalization.
                 If tmpSumPopReg(AgeVarString) > 0 Then
-                    ' This is the plain average of country values, not a sum. For example, Age5
-                    ' values of 10 and 20 give 30 / 2 = 15.
-                    VarPopRegion.Add(AgeVarString, SumPopReg(AgeVarString) / tmpSumPopReg(AgeVarString))
+                    ' This is the sum of country values. For example, Age5
+                    ' values of 10 and 20 give 30.
+                    VarPopRegion.Add(AgeVarString, SumPopReg(AgeVarString))
                 Else
                     VarPopRegion.Add(AgeVarString, Nothing)
                 End If
             Next eage
 
-            ' Only ages 0 to 100 have properties. With TotCohorts above 100, the extra averages
+            ' Only ages 0 to 100 have properties. With TotCohorts above 100, the extra totals
             ' are computed and then dropped. Below 100, the higher Age properties keep their
             ' defaults.
             For lage = 0 To TotCohorts
