@@ -396,7 +396,7 @@ Partial Public Module Education
             If (CType(cntx, IContext).HistoricMode) Then
                 Dim hist_yrs = cntx.GetYears("SeriesEdYearsAge2029Total").OrderBy(Function(yy) yy).ToArray()
                 Dim hist_TblCurr = cntx.GetDice("SeriesEdYearsAge2029Total", hist_yrs)
-                Dim regEqn2 = CType(cntx, IContext).GetRegression("GDP/Capita (PPP) Versus Years of Educ at 25+ (1960)")
+                Dim regEqn2 = CType(cntx, IContext).GetRegression("GDP/Capita (PPP) Versus Years of Educ at 20 to 29 (1960)")
                 Dim regEst = regEqn2.ToEstimator(CGDPPCP)
                 For Each p In cntx.GetSlice("SeriesEdYearsAge2029Total", CType(cntx, IContext).FirstYear).Select(Function(s) New With {Key s.Key, s.Value}) 'calculate first year region values based on linear regression for all regions where data (slice values) are available
                     Dim oVal = p.Value
