@@ -151,7 +151,7 @@ Partial Public Module Economy
                         gdpEnd = gdpEnd * CGDPAdj(country)
                         ' Compound annual growth as a fraction. For example, GDP going from
                         ' 100 to 150 over 20 years gives 1.5^(1/20) - 1 ≈ 0.0205.
-                        estimate = CSng((gdpEnd / gdpStart) ^ (1 / (YearEndHist - cntx.FirstYear)) - 1)
+                        estimate = CSng((gdpEnd / gdpStart) ^ (1 / (yrsGDP(YearEndGDPPC) - yrsGDP(YearStartGDPPC))) - 1)
                     End If
                     incShareLow20 = getYearOrMstRct(DiceSeriesIncShareL20, YearsIncShareL20, country, cntx.BaseYear)
                     If Not incShareLow20.HasValue Then incShareLow20 = secondaryEstimator.Invoke(country)
@@ -379,7 +379,7 @@ Partial Public Module Economy
                         bblposgreater20 = CalcNormalInverse(tmpreal1.Value, 0, 1)
                         bblreal1posr = CSng(Math.Sqrt(2) * CalcNormalInverse((CGINIDOM(country) + 1) / 2, 0, 1))
                         tmpreal2 = CSng(Math.Log(456.25) - bblreal1posr * bblposgreater20)
-                        tmpreal1 = CalcLogNormalCDF(760.0F, tmpreal2, bblreal1posr)
+                        tmpreal1 = CalcLogNormalCDF(730.0F, tmpreal2, bblreal1posr)
                         CINCOMELT2(country) = Amin(CSng(0.9 * CPOP(country)), tmpreal1 * CPOP(country))
                     End If
 
