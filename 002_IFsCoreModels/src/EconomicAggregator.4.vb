@@ -419,6 +419,7 @@ Partial Public Module Economy
                 ''of all contributions.
                 Dim dColSum As Single? = 0
                 For i = 1 To cntx.NSec()
+                    dColSum = 0
                     For row = 1 To cntx.NSec()
                         dColSum += AxMat(thisC)(row, i)
                     Next
@@ -436,6 +437,7 @@ Partial Public Module Economy
                 ''any other particular sector.  About 30% is the maximum share
                 Dim dRowSum As Single? = 0
                 For row = 1 To cntx.NSec()
+                    dRowSum = 0
                     For i = 1 To cntx.NSec()
                         dRowSum += AxMat(thisC)(row, i)  'Adds each row
                     Next
