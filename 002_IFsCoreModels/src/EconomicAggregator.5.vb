@@ -35,9 +35,9 @@ Partial Public Module Economy
                 'If Ksum(r) is zero or less, something is wrong and we'll probably get divsion by 0 in next block of code
                 If Ksum(r) <= 0 Then
                     Debug.Print("Important Warning:  No non-null members of Region " & cntx.GetDimension(1).Buckets(r) & " for IO computation ")
-                    ' Exit For leaves the region loop entirely, so this region and every later one
-                    ' get no record added.
-                    Exit For
+                    ' Continue For skips to the next region, so only this region gets no record
+                    ' added.
+                    Continue For
                 End If
 
                 For i = 1 To cntx.NSec
