@@ -273,7 +273,7 @@ Partial Public Module Economy
 			MFPKN(ID) = (MFPContribAdj(ex) + temp) * 100
 
 			temp = (MFPHC(ID) + MFPSC(ID) + MFPPCDEM(ID) + MFPKN(ID)) / 4 / 100
-			ex = MFPPC(ID) / 100 - temp
+			ex = MFPPCDEM(ID) / 100 - temp
 			MFPPCDEM(ID) = (MFPContribAdj(ex) + temp) * 100
 
 
