@@ -85,7 +85,8 @@ Partial Public Module Economy
         Array.Copy(sxdebtrpa, XDEBTRPA, NR + 1)
         Array.Copy(sxgovtdebt, XGOVTDEBT, NR + 1)
         Array.Copy(sxgovtdebtb, XGOVTDEBTB, NR + 1)
-        Dim gapini, gap2ini, wibb As Single
+        Dim gapini, wibb As Single
+        Static gap2ini As Single
         Dim lifexpgap, lifexpgapint As Single
         gapini = 0.005
         ' this next line seems like it explains too much variance in GDP difference out to 2020. Might want to come back to this later and try converging it over 20 years instead of 'about 69 years'.
@@ -197,6 +198,7 @@ Partial Public Module Economy
             Else
                 Dim wibb4 = Amin(SLIFEXP(R) - EX, SLifExpGapInt(R) + 2.0)
                 SLifExpGapInt(R) = wibb4
+                lifexpgapint = wibb4 - lifexpgapinti(R)
             End If
             ST2FDIINOLD += XFDIFIN(R)
             'This code accelerates change of fdi inflow if life exp gap is larger
