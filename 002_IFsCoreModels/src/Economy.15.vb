@@ -300,9 +300,6 @@ Partial Public Module Economy
                     ' There is a change in trade from ir to ig.  If initial value nonzero, adjust ratio with total change
                     If XDYAD(ir, ig, 0) <> 0 Then
                         For iv = 1 To Commons.NSec
-                            If IY = 18 And ir = 34 And ig = 178 And iv = 6 Then
-                                Stop
-                            End If
                             ' The total change is spread in proportion to each sector's share.
                             ' With a total of 120, a sector at 30 and a change of 12, that sector
                             ' gains 3.
@@ -361,7 +358,7 @@ Partial Public Module Economy
                               0.0569043 * Math.Log(GDPPCP(ir)) +
                               0.2907447 * Math.Log(GDPPCP(ig))
 
-                        STAT = tradeexportdyadm2(ir, ig, 5) * (Math.Exp(RSD) / Math.Exp(1 + RSD)) + loradd(ir, ig)
+                        STAT = tradeexportdyadm2(ir, ig, 5) * (Math.Exp(RSD) / (1 + Math.Exp(RSD))) + loradd(ir, ig)
                     End If
 
                     OXDYAD5.Add(ig, STAT)
