@@ -274,8 +274,8 @@ Partial Public Module Economy
                 PovRateVec(R, age, 1) = PovRateVec(R, age, 1) + (DespRatioNew / 2)
             ElseIf PovRateVec(R, age, 2) - PovRateVec(R, age, 1) < -1.5 * PovRateVec(R, age, 3) Then
                 DespRatioNew = PovRateVec(R, age, 2) - PovRateVec(R, age, 1) + 1.5 * PovRateVec(R, age, 3)
-                PovRateVec(R, age, 2) = PovRateVec(R, age, 2) + (DespRatioNew / 2)
-                PovRateVec(R, age, 1) = PovRateVec(R, age, 1) - (DespRatioNew / 2)
+                PovRateVec(R, age, 2) = PovRateVec(R, age, 2) - (DespRatioNew / 2)
+                PovRateVec(R, age, 1) = PovRateVec(R, age, 1) + (DespRatioNew / 2)
             End If
 
             ' Each rate is floored at 20% of the other. The second line uses the already
