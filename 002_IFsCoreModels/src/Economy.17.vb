@@ -330,9 +330,9 @@ PovGndDiff:
 		' Lognormal poverty gap: headcount less (mean / line) times the CDF at the line with
 		' shifted log mean, as a percentage.
 		PovGap = AMAX(0, PovHCC - ConsumeMean / (365.0 * PovThreshold) * tmp) * 100.0
-		' The supplied gap is kept only when the computed gap is zero, so the shift is nonzero
-		' only in that case.
-		If PovGap > 0 Then
+		' The supplied gap is replaced by a positive computed gap only when ComputePovGap is set;
+		' otherwise the shift holds the gap between data and the computed value.
+		If ComputePovGap AndAlso PovGap > 0 Then
 			PovGapVal = PovGap
 		End If
 		PovGapShiftVal = PovGapVal - PovGap
