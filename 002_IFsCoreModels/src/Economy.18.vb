@@ -57,10 +57,10 @@ Partial Public Module Economy
 
                     ' This stops at the first year with data. If no year has data, the region
                     ' gets Nothing and is filled by the population rule below.
-                    For yrs As Integer = 1 To cntx.LastYear - cntx.FirstYear + 1
+                    For yrs As Integer = 1 To histyrs.Length
 
-                        ' Index yrs - 1 assumes the year array holds every year from FirstYear
-                        ' to LastYear, in ascending order.
+                        ' Index yrs - 1 follows the year array, which holds only the years in
+                        ' range that have a column, in ascending order.
                         Dim testval = dte(r)(yrs - 1)
 
                         If testval.HasValue Then
@@ -68,9 +68,9 @@ Partial Public Module Economy
                             Dim d As Double? = testval
                             ' Back-fills the first year from the earliest year that has data,
                             ' shrinking it 3% per year of distance. For example, a value of
-                            ' 1000 found in the third year (yrs = 3) gives 1000 × 0.97^2 =
+                            ' 1000 found two years after the first year gives 1000 × 0.97^2 =
                             ' 940.9.
-                            Dim gr As Double = 0.97 ^ (yrs - 1)
+                            Dim gr As Double = 0.97 ^ (histyrs(yrs - 1) - cntx.FirstYear)
 
                             d = d * gr
 
