@@ -832,7 +832,7 @@ EIO:
                        VADD(n, j) = 0.0001
                    End If
 
-                   VADDRPA(n, j) = VADDRPA(n, j)
+                   VADDRPA(n, j) = VADD(n, j)
                Next j
                ' GDP is replaced here by the sum of sector value added. WGDP, GDPPOT, GDPPC,
                ' PPPCONV, GDPP and the PPP function ratio above were all computed from the
