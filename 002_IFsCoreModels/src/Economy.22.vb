@@ -78,6 +78,7 @@ Partial Public Module Economy
             ' Totals are rebuilt after regression estimates fill regions without data.
             cwr_in = 0.0F
             cwr_out = 0.0F
+            cwr_out_rich = 0.0F
             'Where no remittance data exist, estimate remittances from foreign workers with
             'regressions of remittances per worker on GDP per capita
             Dim pFrgRemitOut As SeriesEstimator =
@@ -314,7 +315,7 @@ Partial Public Module Economy
                     For year As Integer = 1 To 3
                         Dim yr1 As Short = CShort(startYear + year - 1)
                         Dim year_index As Integer = getYearIdx(exportYearsArr, yr1)
-                        Dim exports_temp As Single? = ExportVarDice(x)(year_index)
+                        Dim exports_temp As Single? = If(year_index >= 0, ExportVarDice(x)(year_index), Nothing)
                         If exports_temp IsNot Nothing Then
                             added(x) = added(x) + 1
                             exportSum = exportSum + exports_temp
@@ -325,7 +326,7 @@ Partial Public Module Economy
                     For year As Integer = 1 To 4
                         Dim yr1 As Short = CShort(eray + year - 1)
                         Dim year_index As Integer = getYearIdx(importYearsArr, yr1)
-                        Dim cimports_temp As Single? = ImportVarDice(x)(year_index)
+                        Dim cimports_temp As Single? = If(year_index >= 0, ImportVarDice(x)(year_index), Nothing)
                         If cimports_temp IsNot Nothing Then
                             addedc(x) = addedc(x) + 1
                             importSum = importSum + cimports_temp
