@@ -111,14 +111,14 @@ Partial Public Module Economy
 			' their mean. For example, exports of 90 and imports of 110 give a mean of 100, so
 			' exports grow by 100/90 and imports shrink by 100/110.
 			For Each r In cntx.Regionalization.Keys
-				AGXCropValueTrade(r) = (AGXCropValueTrade(r) * ValueExportCropAvg) / valueExportCropAgg
-				AGMCropValueTrade(r) = (AGMCropValueTrade(r) * ValueExportCropAvg) / valueImportCropAgg
+				If valueExportCropAgg <> 0 Then AGXCropValueTrade(r) = (AGXCropValueTrade(r) * ValueExportCropAvg) / valueExportCropAgg
+				If valueImportCropAgg <> 0 Then AGMCropValueTrade(r) = (AGMCropValueTrade(r) * ValueExportCropAvg) / valueImportCropAgg
 
-				AGXMeatValueTrade(r) = (AGXMeatValueTrade(r) * ValueImportMeatAvg) / valueExportMeatAgg
-				AGMMeatValueTrade(r) = (AGMMeatValueTrade(r) * ValueImportMeatAvg) / valueImportMeatAgg
+				If valueExportMeatAgg <> 0 Then AGXMeatValueTrade(r) = (AGXMeatValueTrade(r) * ValueImportMeatAvg) / valueExportMeatAgg
+				If valueImportMeatAgg <> 0 Then AGMMeatValueTrade(r) = (AGMMeatValueTrade(r) * ValueImportMeatAvg) / valueImportMeatAgg
 
-				AGXFishValueTrade(r) = (AGXFishValueTrade(r) * ValueExportFishAvg) / valueExportFishAgg
-				AGMFishValueTrade(r) = (AGMFishValueTrade(r) * ValueExportFishAvg) / valueImportFishAgg
+				If valueExportFishAgg <> 0 Then AGXFishValueTrade(r) = (AGXFishValueTrade(r) * ValueExportFishAvg) / valueExportFishAgg
+				If valueImportFishAgg <> 0 Then AGMFishValueTrade(r) = (AGMFishValueTrade(r) * ValueExportFishAvg) / valueImportFishAgg
 
 			Next
 
