@@ -185,15 +185,15 @@ Partial Public Module Economy
 
                 ' 2 of 4 are there - add up our inf by gender:
                 If temp2 IsNot Nothing And temp3 IsNot Nothing And temp8 IsNot Nothing And temp9 IsNot Nothing Then
-                    ' This is the male household plus formal-sector count as a fraction of the
+                    ' This is the male household plus formal-sector count as a percentage of the
                     ' household plus formal-sector totals. Only its ratio to the female value
                     ' matters, because of the rescaling below.
-                    CLABINFORMSECOTHTHANINFMALE.Add(dataRow.Key, (temp2 + temp3) / (temp8 + temp9))
+                    CLABINFORMSECOTHTHANINFMALE.Add(dataRow.Key, 100.0F * (temp2 + temp3) / (temp8 + temp9))
                 Else
                     CLABINFORMSECOTHTHANINFMALE.Add(dataRow.Key, 30.0F)
                 End If
                 If temp6 IsNot Nothing And temp7 IsNot Nothing And temp8 IsNot Nothing And temp9 IsNot Nothing Then
-                    CLABINFORMSECOTHTHANINFFEMALE.Add(dataRow.Key, (temp6 + temp7) / (temp8 + temp9))
+                    CLABINFORMSECOTHTHANINFFEMALE.Add(dataRow.Key, 100.0F * (temp6 + temp7) / (temp8 + temp9))
                 Else
                     CLABINFORMSECOTHTHANINFFEMALE.Add(dataRow.Key, 70.0F)
                 End If
