@@ -149,7 +149,7 @@ Partial Public Module Economy
                             RESMEAN = 0
                             For n = 1 To L2
                                 If Y(n) > 0.0 And X(n) > 0.0 Then
-                                    RES(n) = Y(n) - YFIT(n)
+                                    RES(n) = Math.Log(Y(n)) - YFIT(n)
                                     RESMEAN = RESMEAN + RES(n)
                                 End If
                             Next n
@@ -174,7 +174,7 @@ Partial Public Module Economy
 
                 ErrMSG = "Error opening TablFunc.mdb in the Economic pre-processor."
 
-                Dim tablfunc As New SqliteConnection("DataSource=" & PutFdrvRun & "TablFunc.db")
+                Using tablfunc As New SqliteConnection("DataSource=" & PutFdrvRun & "TablFunc.db")
                 tablfunc.Open()
 
                 Dim cmd As SqliteCommand = tablfunc.CreateCommand()
@@ -312,6 +312,7 @@ Partial Public Module Economy
                         End If
                     Next M2
                 Next ss
+                End Using
 
                 ErrMSG = "Error copying TablFunc from runfiles to Datafiles."
                 ' The copy replaces any existing file and runs only after all rows are
