@@ -36,7 +36,7 @@ Partial Public Module Economy
                 End If
 
                 If CXDYADMIGRANTYRS.ContainsKey(cs) Then
-                    For Each cr In CXDYADMIGRANT(cs).Keys.ToList
+                    For Each cr In CXDYADMIGRANTYRS(cs).Keys.ToList
                         If MigrationOutFlows(cs) > 0 Then
                             ' The clamp limits each pass to a 10% move. A ratio of 1.5 still
                             ' only scales a flow by 1.1, so large gaps take several passes.
