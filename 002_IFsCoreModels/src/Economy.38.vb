@@ -134,6 +134,9 @@ Partial Public Module Economy
                     CDYADTRADECOMPLEMENTMAT, CGDP, XDYADTRADECOMPLEMENTMAT, sReg, "CDYADTRADECOMPLEMENTMAT",
                     OVERWRITEWITHNONNULL, cntx)
                 Call RegXRegAvgTwoDimInMem(
+                    CDYADTRADECOMPLEMENTSER, CGDP, XDYADTRADECOMPLEMENTSER, sReg, "CDYADTRADECOMPLEMENTSER",
+                    OVERWRITEWITHNONNULL, cntx)
+                Call RegXRegAvgTwoDimInMem(
                     CDYADTRADEAGREEMENTINDEX, CGDP, XDYADTRADEAGREEMENTINDEX, sReg, "CDYADTRADEAGREEMENTINDEX",
                     OVERWRITEWITHNONNULL, cntx)
             Next
