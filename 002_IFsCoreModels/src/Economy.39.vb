@@ -79,44 +79,44 @@ Partial Public Module Economy
                             CDYADTRADECOMPLEMENTSER(reg)(reg2) = 0.02F
                         Else
                             ' Example: AGR 0.3 and ENE 0.5 known, and MAT, MAN and ICT missing.
-                            ' That gives somma 0.8 and nanCount 3+1=4, so each gap gets 0.2. The
-                            ' divisor is the missing count, not the known count.
+                            ' That gives somma 0.8 and nanCount 3+1=4, so each gap gets 0.8/2=0.4. The
+                            ' divisor is the known count, 6 - nanCount.
                             If Not CDYADTRADECOMPLEMENTAGR(reg).ContainsKey(reg2) Then
-                                CDYADTRADECOMPLEMENTAGR(reg).Add(reg2, somma / nanCount)
+                                CDYADTRADECOMPLEMENTAGR(reg).Add(reg2, somma / (6 - nanCount))
                             ElseIf Not CDYADTRADECOMPLEMENTAGR(reg)(reg2).HasValue Then
-                                CDYADTRADECOMPLEMENTAGR(reg)(reg2) = somma / nanCount
+                                CDYADTRADECOMPLEMENTAGR(reg)(reg2) = somma / (6 - nanCount)
                             End If
 
                             If Not CDYADTRADECOMPLEMENTENE(reg).ContainsKey(reg2) Then
-                                CDYADTRADECOMPLEMENTENE(reg).Add(reg2, somma / nanCount)
+                                CDYADTRADECOMPLEMENTENE(reg).Add(reg2, somma / (6 - nanCount))
                             ElseIf Not CDYADTRADECOMPLEMENTENE(reg)(reg2).HasValue Then
-                                CDYADTRADECOMPLEMENTENE(reg)(reg2) = somma / nanCount
+                                CDYADTRADECOMPLEMENTENE(reg)(reg2) = somma / (6 - nanCount)
                             End If
 
                             If Not CDYADTRADECOMPLEMENTMAT(reg).ContainsKey(reg2) Then
-                                CDYADTRADECOMPLEMENTMAT(reg).Add(reg2, somma / nanCount)
+                                CDYADTRADECOMPLEMENTMAT(reg).Add(reg2, somma / (6 - nanCount))
                             ElseIf Not CDYADTRADECOMPLEMENTMAT(reg)(reg2).HasValue Then
-                                CDYADTRADECOMPLEMENTMAT(reg)(reg2) = somma / nanCount
+                                CDYADTRADECOMPLEMENTMAT(reg)(reg2) = somma / (6 - nanCount)
                             End If
 
                             If Not CDYADTRADECOMPLEMENTMAN(reg).ContainsKey(reg2) Then
-                                CDYADTRADECOMPLEMENTMAN(reg).Add(reg2, somma / nanCount)
+                                CDYADTRADECOMPLEMENTMAN(reg).Add(reg2, somma / (6 - nanCount))
                             ElseIf Not CDYADTRADECOMPLEMENTMAN(reg)(reg2).HasValue Then
-                                CDYADTRADECOMPLEMENTMAN(reg)(reg2) = somma / nanCount
+                                CDYADTRADECOMPLEMENTMAN(reg)(reg2) = somma / (6 - nanCount)
                             End If
 
                             If Not CDYADTRADECOMPLEMENTICT(reg).ContainsKey(reg2) Then
-                                CDYADTRADECOMPLEMENTICT(reg).Add(reg2, somma / nanCount)
+                                CDYADTRADECOMPLEMENTICT(reg).Add(reg2, somma / (6 - nanCount))
                             ElseIf Not CDYADTRADECOMPLEMENTICT(reg)(reg2).HasValue Then
-                                CDYADTRADECOMPLEMENTICT(reg)(reg2) = somma / nanCount
+                                CDYADTRADECOMPLEMENTICT(reg)(reg2) = somma / (6 - nanCount)
                             End If
 
                             ' A services entry that already has a value is left unchanged here,
                             ' even though it was counted as missing above.
                             If Not CDYADTRADECOMPLEMENTSER(reg).ContainsKey(reg2) Then
-                                CDYADTRADECOMPLEMENTSER(reg).Add(reg2, somma / nanCount)
+                                CDYADTRADECOMPLEMENTSER(reg).Add(reg2, somma / (6 - nanCount))
                             ElseIf Not CDYADTRADECOMPLEMENTSER(reg)(reg2).HasValue Then
-                                CDYADTRADECOMPLEMENTSER(reg)(reg2) = somma / nanCount
+                                CDYADTRADECOMPLEMENTSER(reg)(reg2) = somma / (6 - nanCount)
                             End If
                         End If
                     End If
