@@ -13,7 +13,7 @@ Partial Public Module Economy
         PrevsErrorSub = sErrorSub
         sErrorSub = "IFsEcoSAMRev First Year: Taxes: "
         For r As Integer = 1 To NR
-            sErrorSub = sErrorSub & GRPS(1, r)
+            sErrorSub = "IFsEcoSAMRev First Year: Taxes: " & GRPS(1, r)
             TbName = "GDP/Capita (PPP 2011) Versus Firm Tax Rate as a Percentage of Firm Income (2014) Log"
             ' GDP per capita is capped at 60 before each table lookup, so richer regions all read
             ' the table at 60. Each shift is the region's rate minus the table value, so a firm
@@ -245,7 +245,7 @@ Partial Public Module Economy
         For R As Integer = 1 To NR
             ' Negative balances are stored as positive amounts.
             If XIMFCREDIT(R) < 0 Then
-                XWBLOANSUBI(R) = -XIMFCREDIT(R)
+                XIMFCREDITSUBI(R) = -XIMFCREDIT(R)
                 SXIMFSUBF(R) = XIMFSUBF(R)
             End If
             XIMFCRFINI(R) = XIMFCRFIN(R)
@@ -305,22 +305,22 @@ Partial Public Module Economy
             If XWBFLOWS(R, 1) > 0.9 * GDS(R, 3) Then
                 transit = XWBFLOWS(R, 1) - 0.9 * GDS(R, 3)
                 xwbflowsI(R, 1) = XWBFLOWS(R, 1) - transit
-                xwbflowsI(R, 5) = XWBFLOWS(R, 5) + transit
+                xwbflowsI(R, 5) = xwbflowsI(R, 5) + transit
             End If
             If XWBFLOWS(R, 2) > 0.9 * GDS(R, 2) Then
                 transit = XWBFLOWS(R, 2) - 0.9 * GDS(R, 2)
                 xwbflowsI(R, 2) = XWBFLOWS(R, 2) - transit
-                xwbflowsI(R, 5) = XWBFLOWS(R, 5) + transit
+                xwbflowsI(R, 5) = xwbflowsI(R, 5) + transit
             End If
             If XWBFLOWS(R, 3) > 0.9 * GOVHHTRNWEL(R, 1) Then
                 transit = XWBFLOWS(R, 3) - 0.9 * GOVHHTRNWEL(R, 1)
                 xwbflowsI(R, 3) = XWBFLOWS(R, 3) - transit
-                xwbflowsI(R, 5) = XWBFLOWS(R, 5) + transit
+                xwbflowsI(R, 5) = xwbflowsI(R, 5) + transit
             End If
             If XWBFLOWS(R, 4) > 0.9 * GOVHHTRNWEL(R, 2) Then
                 transit = XWBFLOWS(R, 4) - 0.9 * GOVHHTRNWEL(R, 2)
                 xwbflowsI(R, 4) = XWBFLOWS(R, 4) - transit
-                xwbflowsI(R, 5) = XWBFLOWS(R, 5) + transit
+                xwbflowsI(R, 5) = xwbflowsI(R, 5) + transit
             End If
             For s = 1 To NWBTar
                 ' This ratio is the adjusted flow over the raw flow, and it is 1 when the raw flow
