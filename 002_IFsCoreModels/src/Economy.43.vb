@@ -252,7 +252,7 @@ Partial Public Module Economy
                                 Else
                                     PopAg = cagedstF(key)("Cohort" + (i - 1).ToString)
                                 End If
-                                If i = arry - 2 Then
+                                If i = arry - 1 Then
                                     For pp = i To NCohorts
                                         Dim popN As Single?
                                         If gndr = 1 Then
@@ -268,14 +268,14 @@ Partial Public Module Economy
                                 ' / 100, for the chosen sex. A Nothing population turns the
                                 ' running total into Nothing, because nullable arithmetic
                                 ' carries it through.
-                                PovRateArr(key)(j) = PovRateArr(key)(j) + ((If(gndr = 1, cagedstM(key)("Cohort" + (i - 1).ToString), cagedstF(key)("Cohort" + (i - 1).ToString)) * Povrte) / 100)
+                                PovRateArr(key)(j) = PovRateArr(key)(j) + ((PopAg * Povrte) / 100)
                                 ' The headcount becomes a percentage only on the group's last
-                                ' band, or on i = 16 (75-79) whatever the group. Example:
+                                ' band, or on i = 17 (80 and over) whatever the group. Example:
                                 ' cohorts 3 and 4 with 100 and 200 people at 10% and 20% give
                                 ' 10 + 40 = 50, and with PopPovArr at 300 that is 100 * 50 /
                                 ' 300 = 16.67. If that band's rate is missing, this step is
                                 ' skipped and the slot keeps a raw headcount.
-                                If i - 1 = agEnd(j) Or i = arry - 2 Then
+                                If i - 1 = agEnd(j) Or i = arry - 1 Then
                                     PovRateArr(key)(j) = CSng((100 * PovRateArr(key)(j)) / AMAX(1 * 10 ^ -6, PopPovArr(key)(j)))
                                 End If
                             End If
