@@ -283,7 +283,7 @@ Partial Public Module Economy
         Dim WPoP15 As Single
         ' The value is 10 percent of WPOP.
         WPoP15 = 0.1 * WPOP
-        Dim Popc As Integer
+        Dim Popc As Single
         Popc = 0
         For Rgn1 = 1 To NR
             ' Regions are taken from the poorest upward until the population slice reaches WPoP15.
@@ -291,7 +291,7 @@ Partial Public Module Economy
             If Popc + POP(gdppcrank(Rgn1)) < WPoP15 Then
                 GDPsum = GDPsum + GDPPOT(gdppcrank(Rgn1))
                 PopSum = PopSum + POP(gdppcrank(Rgn1))
-                Popc = Popc + CInt(POP(gdppcrank(Rgn1)))
+                Popc = Popc + POP(gdppcrank(Rgn1))
             Else
                 ' With WPoP15 = 700, Popc = 600 and POP = 400, only a quarter of that region is
                 ' counted.
