@@ -39,7 +39,7 @@ Partial Public Module Economy
 
             'bound unskilled wages
             LABWAGES(R, 1, 1) = CSng(Amin(0.5 * LABWAGES(R, 5, 1), Amin(0.5 * LABWAGES(R, 4, 1), LABWAGES(R, 1, 1))))
-            LABWAGES(R, 1, 2) = CSng(Amin(0.5 * LABWAGES(R, 5, 2), Amin(0.9 * LABWAGES(R, 4, 2), LABWAGES(R, 4, 2))))
+            LABWAGES(R, 1, 2) = CSng(Amin(0.5 * LABWAGES(R, 5, 2), Amin(0.9 * LABWAGES(R, 4, 2), LABWAGES(R, 1, 2))))
 
             For secIndex = 1 To nsecLocal
                 ' A skilled wage is kept at no less than 1.2 times the unskilled wage of the same
@@ -429,7 +429,7 @@ Partial Public Module Economy
         If RetirementNeedPeriods <= 0.0 Then GoTo 50
 
         If DiscountRt = 0.0 Then
-            WorkingAgeSavings = RetirementNeedPeriods / WorkingAgePeriods
+            WorkingAgeSavings = 100.0 * RetirementNeedPeriods / WorkingAgePeriods
 
         Else
             ' This divides the annuity factor for the retirement years by the accumulation factor
