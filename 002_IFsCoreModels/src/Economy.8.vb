@@ -214,10 +214,9 @@ Partial Public Module Economy
             ICTCYBEVTCOST(r) = 0
             For iEV = 1 To 4
                 For iEVT = 1 To 3
-                    ICTCYBEVTCOST(r) = ICTCYBEVTCOST(r) + ictcybevprob(iEV, iEVT) * ictcybevcost(iEV, iEVT)
+                    ' Each multiplier scales only the types of its own event.
+                    ICTCYBEVTCOST(r) = ICTCYBEVTCOST(r) + ictcybevprob(iEV, iEVT) * ictcybevcost(iEV, iEVT) * ictcybevtcostm(r, iEV)
                 Next iEVT
-                ' Each multiplier scales the running total, including event types already summed.
-                ICTCYBEVTCOST(r) = ICTCYBEVTCOST(r) * ictcybevtcostm(r, iEV)
             Next iEV
             ICTCYBEVTCOST(r) = AMAX(0.01, ICTCYBEVTCOST(r) * idelICTearly - idelICTL4)
 
