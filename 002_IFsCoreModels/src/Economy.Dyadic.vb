@@ -329,6 +329,7 @@ Partial Public Module Economy
                 If XTOT(iiR) > 0 Then XDYAD(iiR, iR, iSector) = XDYAD(iiR, iR, iSector) * XS(iiR, iSector) * 1000000000 / XTOT(iiR)
             Next
         Next
+        If Ntot = 0 Then Return
         MultX = MultX / Ntot
         MTot = New Single(NR) {}
         Dim nrold2 As Integer = nrOld
@@ -427,6 +428,7 @@ Partial Public Module Economy
                 If XTOT(iiR) > 0 Then XDYAD2(iiR, iR, DyadType.ddyadfdi) = XDYAD2(iiR, iR, DyadType.ddyadfdi) * XFDIFOUT(iiR) * 1000000000 / XTOT(iiR)
             Next
         Next
+        If Ntot = 0 Then Return
         MultX = MultX / Ntot
         MTot = New Single(NR) {}
         Dim nrold2 As Integer = nrOld
@@ -485,6 +487,7 @@ Partial Public Module Economy
                 If XTOT(iiR) > 0 Then XDYAD2(iiR, iR, DyadType.ddyadmil) = XDYAD2(iiR, iR, DyadType.ddyadmil) * XARMS(iiR) * 1000000000 / XTOT(iiR)
             Next
         Next
+        If Ntot = 0 Then Return
         MultX = MultX / Ntot
         MTot = New Single(NR) {}
         Dim nrold2 As Integer = nrOld
