@@ -32,6 +32,7 @@ Partial Public Module Economy
                 If MTot(s) > 0 Then XDYAD2(r, s, 3) = XDYAD2(r, s, 3) * AIDRECEIPT(s) * 1.0E+9F / MTot(s)
             Next
         Next
+        If tmp = 0 OrElse i = 0 Then Exit Sub
         sum1 /= i
 
         ' Repeat while the gap between donation and receipt keeps shrinking by more than 0.01
