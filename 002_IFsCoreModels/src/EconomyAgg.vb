@@ -270,7 +270,7 @@ Partial Public Module Economy
             trans = pro + val
             f1 = MSTIME
             trans = trans / f1
-            EIOMatComp = trans.Value
+            EIOMatComp = trans
             If (EIOMatComp Is Nothing) Then
                 Mess = "There is a null coeficient for country " + key
                 Mess = Mess + "," + s1.ToString + "," + s2.ToString
