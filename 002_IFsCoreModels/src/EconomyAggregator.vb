@@ -521,11 +521,12 @@ Partial Public Module Economy
         Dim dta = cntx.GetDiceDyad("SeriesDistanceCEPII", yrs)
 
         For Each r In cntx.Regionalization.Keys
-          CDistance.Add(r, New Generic.Dictionary(Of String, Single?))
+          If Not CDistance.ContainsKey(r) Then CDistance.Add(r, New Generic.Dictionary(Of String, Single?))
           For Each c In cntx.Regionalization.Keys
             ' Distance is symmetric. Each unordered pair is read once, from the key with r < c in
             ' string order, and copied to the reverse direction.
             If r < c Then
+              If Not CDistance.ContainsKey(c) Then CDistance.Add(c, New Generic.Dictionary(Of String, Single?))
               CDistance(r).Add(c, Commons.getYearOrEarliestWithinRange(dta, yrs, r + ";" + c, cntx.FirstYear, 20))
               CDistance(c).Add(r, CDistance(r)(c))
             End If
@@ -591,10 +592,10 @@ Partial Public Module Economy
               nancool(r)(c)(4) = CXDYADMAN(r)(c).HasValue AndAlso CXDYADMAN(r)(c) = 0
             End If
             If CXDYADICT.ContainsKey(r) AndAlso CXDYADICT(r).ContainsKey(c) Then
-              nancool(r)(c)(5) = CXDYADICT(r)(c).HasValue AndAlso CXDYADICT(r)(c) = 0
+              nancool(r)(c)(6) = CXDYADICT(r)(c).HasValue AndAlso CXDYADICT(r)(c) = 0
             End If
             If CXDYADSER.ContainsKey(r) AndAlso CXDYADSER(r).ContainsKey(c) Then
-              nancool(r)(c)(6) = CXDYADSER(r)(c).HasValue AndAlso CXDYADSER(r)(c) = 0
+              nancool(r)(c)(5) = CXDYADSER(r)(c).HasValue AndAlso CXDYADSER(r)(c) = 0
             End If
           End If
         Next
