@@ -581,7 +581,8 @@ Partial Public Module Economy
                     "DYADINF_LOR_AVG",
                     "DYADINF_TOTALTRADE_PCTGDP",
                     "DYADINF_TOTALTRADE_PCTMONADICTRADE",
-                    "DYADINF_TRADEBANDWIDTH"
+                    "DYADINF_TRADEBANDWIDTH",
+                    "DYADTRADEAGREEMENTINDEX"
                 }
                     ' Table names come only from the fixed list above and are concatenated in,
                     ' because a table name cannot be bound as a parameter.
