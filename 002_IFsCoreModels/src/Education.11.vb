@@ -58,7 +58,7 @@ Partial Public Module Education
 
       ShiftAdditive = EDSECPER(R, gndr) - EdSecNFor
 
-      EdSecTemp1 = EdSecPopPer(6, R, gndr) * agedst(6, R, gndr)
+      EdSecTemp1 = EdSecPopPer(5, R, gndr)
       ShiftAdditive20to24 = EDSECPER20TO24(R, gndr) - EdSecTemp1
 
       cSecEndPopPerRI = EdSecPopPer(secendcohort + 1, R, gndr) / EdSecPopPer(secendcohort + 1, R, gndr)
@@ -374,6 +374,12 @@ Partial Public Module Education
       For cohortcount = 4 To terendcohort(R) - 1
          EdTerPopPer(cohortcount, R, gndr) = 0
       Next cohortcount
+
+      EdTerTot = 0
+      For cohortcount = terendcohort(R) To NCohorts
+         EdTerTot = EdTerTot + EdTerPopPer(cohortcount, R, gndr) * agedst(cohortcount, R, gndr)
+      Next cohortcount
+      EdTerNFor = EdTerTot / AMAX(0.0000001, AdultPop)
 
       Dim ratter = EdTerPopPer(terendcohort(R) + 1, R, gndr) / AdultTotPop2
       ratter = Amin(3, ratter)
