@@ -289,9 +289,9 @@ Partial Public Module Education
       sEdSecUpprEnrNewPct = AMAX(1.0!, Amin(100.0!, sEdSecUpprEnrNewPct * ConvergeOverTime(TEPPRI(R, gender), 1.0!, 15)))
       EdTerPopPer(CInt(terendcohort(R)) + 1, R, gender) = AMAX(0.001, Amin(100.0!, (EdTerPopPer(CInt(terendcohort(R)) + 1, R, gender) * 4.0! + sEdSecUpprEnrNewPct) / 5.0!))
       If EnPopApSe = 0.0! Then
-        EdTerPopPer(CInt(usec(R)), R, gender) = 0.0!
+        EdTerPopPer(CInt(terendcohort(R)), R, gender) = 0.0!
       Else
-        EdTerPopPer(CInt(usec(R)), R, gender) = Amin(100.0!, AMAX(0.001, EnPopApSe * sEdSecUpprEnrNewPct))
+        EdTerPopPer(CInt(terendcohort(R)), R, gender) = Amin(100.0!, AMAX(0.001, EnPopApSe * sEdSecUpprEnrNewPct))
       End If
       For ys As Int32 = 4 To CInt(terendcohort(R)) - 1
         EdTerPopPer(ys, R, gender) = 0.0!
