@@ -11,7 +11,7 @@ Partial Public Module Education
 
         For ic = 1 To NR
             Dim countryName = context.GetDimension(1).Buckets(CShort(ic))
-            sErrorSub &= countryName
+            sErrorSub = "IFsEducPri All years but First After Budget: Primary: " & countryName
 
             ' With the budget off, the rates are left as they are and only the flows are updated.
             If edbudgon(ic) = 0 Then
@@ -233,7 +233,7 @@ Partial Public Module Education
             EDPRIPER(R, gend) = AMAX(1.0F, Amin(100.0F, sEDPRIPER / AMAX(0.0000001, AdultPop(R, gend)) +
                                     ConvergeOverTime(EPPShft(R, gend), 0.0F, 70)))
 
-            EDPRIPER15TO24(R, gend) = AMAX(1.0F, Amin(100.0F, CSng(EdPriPopPer(4, R, gend) * agedst(4, R, gend) + EdPriPopPer(5, R, gend) * agedst(5, R, gend))))
+            EDPRIPER15TO24(R, gend) = CSng(EdPriPopPer(4, R, gend) * agedst(4, R, gend) + EdPriPopPer(5, R, gend) * agedst(5, R, gend))
 
             EDPRIPER15TO24(R, gend) = AMAX(1.0F, Amin(100.0F, EDPRIPER15TO24(R, gend) / AMAX(0.0000001, AdultPop15to24(R, gend)) + ConvergeOverTime(EPPShft15to24(R, gend), 0.0F, 70)))
 
