@@ -22,8 +22,7 @@ Public Sub IFsEducQual1AllButFirstYear(context As IFs.Data.IForecastContext)
 	TbName2 = getFunctionNameYrOrMstRct(TbName2, BaseYear, context)
 
 	For R = 1 To NR
-		' Each pass appends, so the label grows with every region until it is restored at 403.
-		sErrorSub += context.GetDimension(1).Buckets(R)
+		sErrorSub = "IFs_Educ_Qual All years but First: " & context.GetDimension(1).Buckets(R)
 
 		UNESCOCOLL = 0
 		XYTABL(TbName, SEDYRSAG25(R, 3), UNESCOCOLL, context)
@@ -448,7 +447,7 @@ Private Sub OverAgeCalcNew(R As Integer, gndr As Integer)
 	For A = 1 To CInt(edprilen(R))
 
 		DROPOUTNNMSNG = pristudents(A, R, gndr) * drpoutgr(A) * sfagedst(edpristart(R) + A - 1, R, gndr) / 100
-		DROPOUTNNMNG = PristudentsNet(A, R, gndr)
+		DROPOUTNNMNG = 0
 
 		' This is the weight total for spreading grade A's dropouts. Ages past the cycle continue
 		' from last-grade enrolment, falling by DROPOUTN per year. Example: 500 and DROPOUTN 50
