@@ -25,7 +25,7 @@ Partial Public Module Education
         For R = 1 To NR
             Dim cCountryName As String = context.GetDimension(DimensionType.Region).Buckets(CShort(R))
 
-            sErrorSub += cCountryName
+            sErrorSub = "IFsEducPri All years but First Before Budget: Primary: " + cCountryName
 
             'Variables
             'edpriintn Gross Intake Percentage for Primary (%)
@@ -288,15 +288,8 @@ Partial Public Module Education
         PrG = (ETot) / (PrWt + WtNonRecWorking)
         Totalweight = PrG * 3
 
-        For cagegrp = 5 To 7
-            EdPriPopPerTotWIC(cagegrp, R, gndr) = EdPriPopPerTotWIC(cagegrp, R, gndr) * PrG
-        Next
-        For cagegrp = 8 To NCohorts
-            EdPriPopPerTotWIC(cagegrp, R, gndr) = EdPriPopPerTotWIC(cagegrp, R, gndr) * Totalweight
-        Next
-        ' Cohort 4 and up are scaled again by NPG, so cohorts 5 to 7 end up multiplied by PrG *
-        ' NPG and cohorts 8 up by 3 * PrG * NPG.
-        For cagegrp = 4 To NCohorts
+        ' Cohort 5 and up are scaled once by NPG; cohort 4 keeps its share.
+        For cagegrp = 5 To NCohorts
             EdPriPopPerTotWIC(cagegrp, R, gndr) = EdPriPopPerTotWIC(cagegrp, R, gndr) * NPG
 
         Next
