@@ -475,6 +475,7 @@ Partial Public Module Education
                     Else
                         cCheckTotalinLog = "GDP/Capita (PPP) Versus Tertiary Gross Intake Rate Female (2000)"
                     End If
+                    XYTABL(cCheckTotalinLog, GDPPCP(r), sTerIntI, context)
                 Else
                     If c = 1 Then
 
