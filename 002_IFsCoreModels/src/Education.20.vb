@@ -189,7 +189,7 @@ Partial Public Module Education
             GrossLenCycl = GrossEnrol / CEdPriEnrGGrd(sCountryName)(CEdprilen(sCountryName), gndr)
             NetIntake = Amin(100, GrossLenCycl * CEDSECLowrTRANT(sCountryName))
             B1 = CEDSECLowrGRateT(sCountryName)
-            WD = AMAX(CSng(1), Amin(CSng(100), (100 - CEdSecLowrVocF(sCountryName)) / 100))       ' Only have female data for vocational dataset
+            WD = AMAX(CSng(0), Amin(CSng(1), (100 - CEdSecLowrVocF(sCountryName)) / 100))       ' Only have female data for vocational dataset
          End If
 
          If GradeEnr(sCountryName)(CEdseclowrlen(sCountryName), gndr) Is Nothing Then
@@ -233,7 +233,7 @@ Partial Public Module Education
 
       Public Sub FillInEdSecLowrGross(ByRef Transition As Single?, ByRef Enrol As Single?, ByRef GradRate As Single?, lencycle As Single?, sCountryName As String, gndrInd As Integer,
                                   MaxTran As Single?, MinTran As Single?, MaxEnrl As Single?, MinEnrl As Single?, MaxGrad As Single?, MinGrad As Single?,
-                                      Transition_Imputed As Boolean?, Enroll_Imputed As Boolean?, GradRate_Imputed As Boolean?, cntx As IRebuildFacade)
+                                      ByRef Transition_Imputed As Boolean?, ByRef Enroll_Imputed As Boolean?, ByRef GradRate_Imputed As Boolean?, cntx As IRebuildFacade)
          Dim loopvar As Integer
 
          Try
@@ -293,7 +293,7 @@ Partial Public Module Education
       End Sub
 
       Public Sub FillInEdPriNet(ByRef IntakeNet As Single?, ByRef IntakeGross As Single?, ByRef EnrolNet As Single?, EnrolGross As Single?, Survival As Single?, lencycle As Single?,
-                                sCountryName As String, gndrInd As Integer, IntakeNet_Imputed As Boolean, EnrolNet_Imputed As Boolean, cntx As IRebuildFacade)
+                                sCountryName As String, gndrInd As Integer, ByRef IntakeNet_Imputed As Boolean, ByRef EnrolNet_Imputed As Boolean, cntx As IRebuildFacade)
 
          Try
             'Fill in net gross ratio using either net or gross values
