@@ -188,7 +188,7 @@ Partial Public Class EDUAggregator
           XYTABL(vFuncImputed,
                    CGDPPCP(sCountryName), SingleVariable, cntx)
         ElseIf gndr = NGender Then
-          vFuncImputed = "GDP/Capita (PPP) Versus Primary Apparent (Gross) Intake Rate (1970)"
+          vFuncImputed = "GDP/Capita (PPP) Versus Primary Gross Enrollment Total (1970)"
           XYTABL(vFuncImputed,
                    CGDPPCP(sCountryName), SingleVariable, cntx)
         End If
