@@ -1897,7 +1897,8 @@ Partial Public Module Education
 			End Select
 
 			' Joins each state's value with its region and its CPOP weight, then groups by region
-			' id. The result is the sum of value times weight, divided by the sum of weights.
+			' id. Except for the POPED counts, the result is the sum of value times weight, divided
+			' by the sum of weights of the states that have a value.
 			' Example: a region holds one state with value 90 and weight 20, and another with
 			' value 60 and weight 10. That gives (90*20 + 60*10) / 30 = 2400 / 30 = 80. A region
 			' whose total weight is Nothing or not above zero gets Nothing instead of a division.
@@ -1906,15 +1907,16 @@ Partial Public Module Education
 				' CPOP. Its value and its weight both stay out of the region.
 				Return (From c In (From s In series Join r In cntx.Regionalization On s.Key Equals r.Key) _
 						Join w In CPOP On c.s.Key Equals w.Key _
-						Group Value = c.s.Value, Weight = w.Value By RegionId = c.r.Value Into Data = Group, TotalWeight = Sum(Weight)) _
+						Group Value = c.s.Value, Weight = w.Value By RegionId = c.r.Value Into Data = Group, TotalWeight = Sum(If(Value.HasValue, Weight, Nothing))) _
 						.ToDictionary(Function(grp) grp.RegionId, Function(grp) If(grp.TotalWeight.HasValue AndAlso grp.TotalWeight > 0, grp.Data.Sum(Function(v) v.Value * v.Weight) / grp.TotalWeight, Nothing))
 			Else
-				' Uses the same value-times-weight sum divided by the total weight as the branch
-				' above, but has no check on TotalWeight before the division.
+				' The POPED population counts are summed per region. Other series use the
+				' value-times-weight sum divided by the total weight, with no check on
+				' TotalWeight before the division.
 				Return (From c In (From s In series Join r In cntx.Regionalization On s.Key Equals r.Key) _
 						Join w In CPOP On c.s.Key Equals w.Key _
 						Group Value = c.s.Value, Weight = w.Value By RegionId = c.r.Value Into Data = Group, TotalWeight = Sum(Weight)) _
-						.ToDictionary(Function(grp) grp.RegionId, Function(grp) grp.Data.Sum(Function(v) v.Value * v.Weight) / grp.TotalWeight)
+						.ToDictionary(Function(grp) grp.RegionId, Function(grp) If(seriesName.StartsWith("POPED", StringComparison.Ordinal), grp.Data.Sum(Function(v) v.Value), grp.Data.Sum(Function(v) v.Value * v.Weight) / grp.TotalWeight))
 			End If
 
 		End Function
