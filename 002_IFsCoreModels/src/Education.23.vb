@@ -330,7 +330,7 @@ Partial Public Module Education
                 For Each reg In cntx.Regionalization.Keys
                     Dim result As Single? = Commons.getClosestYrVal(gdpvalues, x1, reg, cntx.FirstYear, HistDist, 0)
                     SurvTotFromData.Add(reg, result.HasValue)
-                    CEDPRISURT.Add(reg, If(result.HasValue, result, FuncPPP(reg)))
+                    CEDPRISURT.Add(reg, ApplyLimits(If(result.HasValue, result, FuncPPP(reg)), 5, 100))
                 Next reg
             Else
 
@@ -392,7 +392,7 @@ Partial Public Module Education
                     Dim result = FuncPPP(reg)
 
                     CEdPriCRT.Add(reg, ApplyLimits(result, 5, 120))
-                    PriCRTFromData.Add(reg, True)
+                    PriCRTFromData.Add(reg, False)
                 Next
 
             Else
