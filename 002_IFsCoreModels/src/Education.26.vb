@@ -154,8 +154,8 @@ Partial Module Education
 						Else
 							Enrollment(r) = CSng(AMAX(5, Amin(130, CalcEnrfromIntakeNSurv(lencycle(r), Intake(r), Survival(r)))))
 						End If
-					ElseIf EnrollFromData(r) And (Not IntakefromData(r)) Then
-						' With only enrollment from data, intake is set 5 points above it.
+					ElseIf EnrollFromData(r) Or (Not IntakefromData(r)) Then
+						' When enrollment comes from data or intake does not, intake is set 5 points above it.
 						Intake(r) = Enrollment(r) + 5
 						Dim DropoutRateEnr As Double? = AMAX(0, CalcDropoutFromEnrNIntk(lencycle(r), Intake(r), Enrollment(r)))
 						Survival(r) = CSng(Amin(100, 100 * (1 - DropoutRateEnr) ^ (lencycle(r) - 1)))
