@@ -32,7 +32,7 @@ Partial Public Module Education
 
                 If lencycle = 3 Then
                     'Three-year cycles: move students from the first and last grades into the middle one when it falls short
-                    If (a2 / Intake < Survival) AndAlso ((Enrollment - a2) > 0) Then
+                    If (a2 / Intake < Survival / 100) AndAlso ((Enrollment - a2) > 0) Then
                         Stocks(1) = Stocks(1) - CSng(0.5 * (Enrollment - a2))
                         Stocks(lencycle) = Stocks(lencycle) - CSng(0.5 * (Enrollment - a2))
                         a2 = Enrollment
