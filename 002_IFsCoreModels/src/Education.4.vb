@@ -79,7 +79,7 @@ Partial Public Module Education
                 For Reg = 1 To NR
 
                     ' The region name is appended so errors show which region was running.
-                    sErrorSub = sErrorSub & " : " & GRPS(1, Reg)
+                    sErrorSub = "IFsEduc " & SECFUN & " : First Year: Lower and Upper Sec : " & GRPS(1, Reg)
 
                     '     ***SECONDARY LOWER***
 
@@ -319,7 +319,7 @@ Partial Public Module Education
 
                 For Reg = 1 To NR
 
-                    sErrorSub = sErrorSub & SECFUN & " : " & GRPS(1, Reg)
+                    sErrorSub = "IFsEduc All years but First Before Budget: Secondary " & SECFUN & " : " & GRPS(1, Reg)
 
                     InitTots(Reg, "Sec")
 
@@ -543,7 +543,9 @@ Partial Public Module Education
                             ' one.
                             seclowrstudents(i, Reg, MM) = seclowrstudents(i, Reg, MM) * Amin(3, AMAX(0.05, If(edseclowrenrm(Reg, NGender) <> 1, edseclowrenrm(Reg, NGender), edseclowrenrm(Reg, MM))))
                         Next i
-                        seclowrstudents(i, Reg, MM) = seclowrstudents(i, Reg, MM) * If(edseclowrenrgrdm(Reg, NGender) <> 1, edseclowrenrgrdm(Reg, NGender), edseclowrenrgrdm(Reg, MM))
+                        For i = 1 To EdSecLowrLen(Reg)
+                            seclowrstudents(i, Reg, MM) = seclowrstudents(i, Reg, MM) * If(edseclowrenrgrdm(Reg, NGender) <> 1, edseclowrenrgrdm(Reg, NGender), edseclowrenrgrdm(Reg, MM))
+                        Next i
 
                         'SECLOWER VOCATIONAL MAIN SCHOOL ENROLLMENT AS PERCENT OF SECLOWER EDUCATION
                         sectoto = 0
@@ -698,7 +700,7 @@ Partial Public Module Education
 
             For Reg = 1 To NR
 
-                sErrorSub = sErrorSub & SECFUN & " " & GRPS(1, Reg)
+                sErrorSub = "IFsEduc All years but First After Budget: Secondary " & SECFUN & " " & GRPS(1, Reg)
                 ' With the budget off, only the after-budget cost step runs. Otherwise rates are
                 ' adjusted first, then the same step runs.
                 If edbudgon(Reg) = 0 Then
