@@ -85,8 +85,10 @@ Partial Public Module Education
                       Amin(3.0, AMAX(0.05, If(edseclowrenrm(R, NGender) <> 1.0, edseclowrenrm(R, NGender), edseclowrenrm(R, G))))
             Next i
             'Calculate net enr
-            seclowrstudents(i, R, G) = seclowrstudents(i, R, G) *
+            For i = 1 To edseclowrlen(R)
+                seclowrstudents(i, R, G) = seclowrstudents(i, R, G) *
                    If(edseclowrenrgrdm(R, NGender) <> 1.0, edseclowrenrgrdm(R, NGender), edseclowrenrgrdm(R, G))
+            Next i
             Dim Totsec1 As Single = 0
             For i = 1 To edseclowrlen(R)
                 ' Column 1 keeps this year's grades; the upper secondary entrants are taken from
@@ -258,7 +260,7 @@ Partial Public Module Education
 
 
         For R = 1 To NR
-            sErrorSub = sErrorSub & GRPS(1, R)
+            sErrorSub = "IFsEducPri First Year: Primary: " & GRPS(1, R)
             'This routine initializes those variables that will be recomputed by the child programs
             InitTots(R, "Pri")
             For G = 1 To NGender - 1
