@@ -10,7 +10,7 @@ Partial Public Module Education
         Dim temporary_eqn As Single
 
         For gd = 1 To NR
-            sErrorSub = sErrorSub & GRPS(1, gd)
+            sErrorSub = "IFsEducPri All years but First After Budget: Primary: " & GRPS(1, gd)
             If edbudgon(gd) <> 0 Then
                 BudgetImpactParam = CalcBudgetImpact("Primary", gd, spendcostRI(gd))
                 EXTRASTDRATIO(gd, 1) = BudgetImpactParam
@@ -250,7 +250,7 @@ Partial Public Module Education
                 ' Weighted shares are divided by adult population. The shift added to this share
                 ' fades to 0 over 70 years.
                 EDPRIPER(gd, g) = AMAX(1, Amin(100, EDPRIPER(gd, g) / AMAX(0.0000001, AdultPop(gd, g)) + ConvergeOverTime(EPPShft(gd, g), 0, 70)))
-                EDPRIPER15TO24(gd, g) = AMAX(1, Amin(100, EdPriPopPer(4, gd, g) * agedst(4, gd, g) + EdPriPopPer(5, gd, g) * agedst(5, gd, g)))
+                EDPRIPER15TO24(gd, g) = EdPriPopPer(4, gd, g) * agedst(4, gd, g) + EdPriPopPer(5, gd, g) * agedst(5, gd, g)
                 EDPRIPER15TO24(gd, g) = AMAX(1, Amin(100, EDPRIPER15TO24(gd, g) / AMAX(0.0000001, AdultPop15to24(gd, g)) + ConvergeOverTime(EPPShft15to24(gd, g), 0, 70)))
             Next
             ' Runs once per region, after all genders are done.
