@@ -18,7 +18,7 @@ Partial Public Module Education
         sErrorSub = "IFsEducPri All years but First Before Budget: Primary: "
 
         For R = 1 To NR
-            sErrorSub = sErrorSub & GRPS(1, R)
+            sErrorSub = "IFsEducPri All years but First Before Budget: Primary: " & GRPS(1, R)
             Call InitTots(R, "Pri")
 
             For gndr = 1 To NGender - 1
