@@ -232,7 +232,7 @@ Partial Public Module Education
 
         For R As Integer = 1 To Commons.NR
 
-            Commons.sErrorSub = Commons.sErrorSub & Commons.GRPS(1, R)
+            Commons.sErrorSub = "IFsEducPri First Year: Primary: " & Commons.GRPS(1, R)
             'Zero out aggregate values
 
             InitTots(R, "Pri")
@@ -333,7 +333,7 @@ Partial Public Module Education
                         If primaryentrants = 0 Then
                             GradeXOverage = 0
                         Else
-                            tomato = Commons.AMAX(0, pristudents(edprilen(R), R, g) - (primarydirectentryrate * EDPRICR(R, g) - retention * (pr - (edprilen(R) + 1))))
+                            tomato = Commons.AMAX(0, pristudents(edprilen(R), R, g) - primarydirectentryrate * EDPRICR(R, g) - retention * (pr - (edprilen(R) + 1)))
                             GradeXOverage = OverageInGr1Currtot * tomato / primaryentrants
                         End If
                         pristudentsbyage(pr, R, g) = (pristudentsbyage(pr, R, g) + GradeXOverage)    'and add to the number that progress from the grade below
@@ -365,8 +365,8 @@ Partial Public Module Education
                     ' graduates.
                     FrontLoadingOverage = EDPRICR(R, g) * (1 - primarydirectentryrate) / 100 / 10
                     For mace As Integer = CInt(edprilen(R) + 2) To 10
-                        GradeXOverage = CSng(Commons.AMAX(0, (CurrentPopY0toNCP_propn - retention * (mace - (edprilen(R) + 1)))) * Population.fagedst(edpristart(R) + mace, R, g) / 100)
-                        CGradeXOverage = FrontLoadingOverage * Population.fagedst(CInt(edpristart(R) + mace), R, g)
+                        GradeXOverage = CSng(Commons.AMAX(0, (CurrentPopY0toNCP_propn - retention * (mace - (edprilen(R) + 1)))) * Population.fagedst(edpristart(R) + mace - 1, R, g) / 100)
+                        CGradeXOverage = FrontLoadingOverage * Population.fagedst(CInt(edpristart(R) + mace - 1), R, g)
                         prigradsbyage(mace, R, g) = (GradeXOverage + CGradeXOverage)
 
                     Next
