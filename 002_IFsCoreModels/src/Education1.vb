@@ -281,7 +281,7 @@ Partial Public Module Education
         ' It is 0 for an empty cohort.
         If AdultAgeEnd = 9999 And AdultAge = 25 Then
             For j = Y To YEnd
-                counter = (EdYears(j, R, 2) * Population.agedst(j, R, 2) + EdYears(j, R, 1) * Population.agedst(j, R, 1))
+                counter = (EdYears25(j, R, 2) * Population.agedst(j, R, 2) + EdYears25(j, R, 1) * Population.agedst(j, R, 1))
                 If Population.agedst(j, R, 2) + Population.agedst(j, R, 1) > 0 Then counter = counter / (Population.agedst(j, R, 2) + Population.agedst(j, R, 1)) Else counter = 0
                 If AdultAge = 15 Then EdYears(j, R, 3) = counter
                 If AdultAge = 25 Then EdYears25(j, R, 3) = counter
@@ -461,7 +461,7 @@ Partial Public Module Education
 
         Commons.sErrorSub = "IFs_Educ_Qual First Year: "
         For R = 1 To Commons.NR
-            Commons.sErrorSub = Commons.sErrorSub & Commons.GRPS(1, R)
+            Commons.sErrorSub = "IFs_Educ_Qual First Year: " & Commons.GRPS(1, R)
             EX = "Educational Years (25+) Versus Education Quality Scores, Primary, All (" & Commons.BaseYear & ") Lin"
             EX = Commons.getFunctionNameYrOrMstRct(EX, CInt(Commons.BaseYear), context)
             Commons.XYTABL(EX, Population.SEDYRSAG25(R, 3), EdQualAg25, context)
