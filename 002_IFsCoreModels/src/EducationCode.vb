@@ -10,11 +10,14 @@ Partial Public Module Education
 
         If MultiThreading Then
 
-            ' The posted lambdas read these arrays and IY when the buffer runs them, not when
-            ' posted, so they must hold this year's values until then.
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertEdGrads(EdPriPopPer, EdUpprSecPopPer, EdTerPopPer, agedst, NCohorts, NR, IY + FirstYear - 1))
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertEdYrs15(EdYears, NCohorts, NR, IY + FirstYear - 1))
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertEdYrs25(EdYears25, NCohorts, NR, IY + FirstYear - 1))
+            ' The posted lambdas run later, so they get the year and copies of these arrays as
+            ' they are now.
+            Dim edYear = IY + FirstYear - 1, agedstCopy = DirectCast(agedst.Clone(), Double(,,))
+            Dim priCopy = DirectCast(EdPriPopPer.Clone(), Single(,,)), secCopy = DirectCast(EdUpprSecPopPer.Clone(), Single(,,)), terCopy = DirectCast(EdTerPopPer.Clone(), Single(,,))
+            Dim yrsCopy = DirectCast(EdYears.Clone(), Single(,,)), yrs25Copy = DirectCast(EdYears25.Clone(), Single(,,))
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertEdGrads(priCopy, secCopy, terCopy, agedstCopy, NCohorts, NR, edYear))
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertEdYrs15(yrsCopy, NCohorts, NR, edYear))
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertEdYrs25(yrs25Copy, NCohorts, NR, edYear))
 
         Else
 
@@ -107,7 +110,7 @@ Partial Public Module Education
             ' chgptr equals old PTR / new PTR - 1: 0.25 when PTR falls from 40 to 32, and negative
             ' when it rises.
             Dim chgptr = (nom - denom) / denom
-            EDEXPERPRI(R) = EDEXPERPRI(R) * chgptr * 0.9 ' dampen that change by 0.9
+            EDEXPERPRI(R) = EDEXPERPRI(R) * (1 + chgptr * 0.9) ' dampen that change by 0.9
         End If
 
         ' The ByRef outputs take the value before psCostPerDelta scaling, so this line must run
