@@ -155,9 +155,9 @@ Partial Public Module Energy
 
                 ' The bound moves 10% of the way toward this year's reserve-years each year.
                 SENP_UpBnd(xr, en) = SENP_UpBnd(xr, en) * 0.9 + sSresp * 0.1 'create a smoothing mechanism for the resource constrait
-                SResProdR(xr, en) = RESER(xr, en) / Amax(ENP(xr, en), 0.001)
+                Dim curResProdR As Single = RESER(xr, en) / Amax(ENP(xr, en), 0.001)
 
-                SResProdR(xr, en) = SResProdR(xr, en) * 0.9 + RESER(xr, en) / Amax(ENP(xr, en), 0.001) * 0.1 'smooths out the impact of small variations
+                SResProdR(xr, en) = SResProdR(xr, en) * 0.9 + curResProdR * 0.1 'smooths out the impact of small variations
             Next
         Next
 
