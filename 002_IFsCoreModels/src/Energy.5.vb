@@ -270,7 +270,7 @@ Partial Public Module Energy
                     values.Add(bucket.Key, QEHold(5))
                 Next
                 Return values
-            ElseIf seriesName = "QE_OthRenew" Then
+            ElseIf seriesName = "QE_OthRenew" OrElse seriesName = "QE_Renew" Then
                 Dim values As New Dictionary(Of Integer, Single?)
                 For Each bucket In CType(cntx, IFs.Data.IContext).GetDimension(1).Buckets
                     values.Add(bucket.Key, QEHold(6))
