@@ -60,6 +60,10 @@ Partial Public Module Energy
         For j = 1 To NEP
             WENP(j) = 0
         Next
+        TENP = 0
+        TENPRI = 0
+        WorldKen = 0
+        WorldEnp = 0
 
         ' ReDim clears ENST and ENDEM to zero, which the sums over the six production types below
         ' rely on.
