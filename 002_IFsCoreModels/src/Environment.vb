@@ -457,10 +457,10 @@ Public Module Environment
                     CARANNShift(ii) = (ENP(ii, 1) * carfuel1 + ENP(ii, 2) * carfuel2 + ENP(ii, 3) * carfuel3) * WCarbM * ENDEM(ii) /
                         SumProd(ii)
                 End If
-                enpool(1) = enpool(1) + ENP(ii, 1) * (SumProd(ii) - ENDEM(ii)) / ENDEM(ii)
-                enpool(2) = enpool(2) + ENP(ii, 2) * (SumProd(ii) - ENDEM(ii)) / ENDEM(ii)
-                enpool(3) = enpool(3) + ENP(ii, 3) * (SumProd(ii) - ENDEM(ii)) / ENDEM(ii)
-                enpool(4) = enpool(4) + Comp1 * (SumProd(ii) - ENDEM(ii)) / ENDEM(ii)
+                enpool(1) = enpool(1) + ENP(ii, 1) * (SumProd(ii) - ENDEM(ii)) / SumProd(ii)
+                enpool(2) = enpool(2) + ENP(ii, 2) * (SumProd(ii) - ENDEM(ii)) / SumProd(ii)
+                enpool(3) = enpool(3) + ENP(ii, 3) * (SumProd(ii) - ENDEM(ii)) / SumProd(ii)
+                enpool(4) = enpool(4) + Comp1 * (SumProd(ii) - ENDEM(ii)) / SumProd(ii)
             Else
                 If IY > 1 Then
                     CARANN(ii) = (ENP(ii, 1) * carfuel1 + ENP(ii, 2) * carfuel2 + ENP(ii, 3) * carfuel3) * WCarbM
