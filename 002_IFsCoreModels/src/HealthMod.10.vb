@@ -62,6 +62,9 @@ Partial Public Module HealthMod
 
 		End If
 
+		Dim incm0 As Single = hlsmokingincm
+		Dim decm0 As Single = hlsmokingdecm
+
 		For nc = 1 To NR
 
 			If IY = 2 Then
@@ -92,6 +95,11 @@ Partial Public Module HealthMod
 
 				REL_GROWTH = (((RTCS(nc) - hlsmokingtcs(nc)) / 100!)) * hlsmokingtcsel
 				hlsmokingdecm = 1! - REL_GROWTH
+
+			Else
+
+				hlsmokingincm = incm0
+				hlsmokingdecm = decm0
 
 			End If
 
@@ -178,7 +186,7 @@ Partial Public Module HealthMod
 							' peak-year branch, not the ceiling test.
 							Do While TCFAV < hlsmokingceiling(1) Or hlsmokingpeakyr > FirstYear And count_var < 5
 								TCFAV = TCFAV * HLSMOKING(nc, 1) / SHLSMOKING(nc, 1, 10)
-								If Math.Abs(HLSMOKING(nc, 1) - SHLSMOKING(nc, 1, 10)) < 0.0001 Then Exit Do
+								If Math.Abs(HLSMOKING(nc, 1) - SHLSMOKING(nc, 1, 10)) < 0.0001 Or HLSMOKING(nc, 1) < SHLSMOKING(nc, 1, 10) Then Exit Do
 								count_var = count_var + 1
 							Loop
 
@@ -280,6 +288,7 @@ Partial Public Module HealthMod
 							' For ten years after a recent peak the decline is only 0.1% a
 							' year: anchor 30 gives about 29.70 at time 10.
 							HLSMOKING(nc, 1) = SHLSMOKING(nc, 1, 11) * Math.Exp(-0.001 * SMOKINGTIME(nc, 1))
+							SHLSMOKING(nc, 1, 12) = HLSMOKING(nc, 1)
 							If hlsmokingdecm <> 1 Then
 								delta_loc = (HLSMOKING(nc, 1) - SHLSMOKING(nc, 1, 11)) * hlsmokingdecm
 								' The decline multiplier phases in over the first five years
@@ -383,7 +392,7 @@ Partial Public Module HealthMod
 							Do While TCFAV < hlsmokingceiling(2) Or hlsmokingpeakyr > FirstYear And count_var < 5
 								TCFAV = TCFAV * HLSMOKING(nc, 2) / SHLSMOKING(nc, 2, 10)
 								count_var = count_var + 1
-								If Math.Abs(HLSMOKING(nc, 2) - SHLSMOKING(nc, 2, 10)) < 0.0001 Then Exit Do
+								If Math.Abs(HLSMOKING(nc, 2) - SHLSMOKING(nc, 2, 10)) < 0.0001 Or HLSMOKING(nc, 2) < SHLSMOKING(nc, 2, 10) Then Exit Do
 							Loop
 
 							If Math.Abs(HLSMOKING(nc, 2) - SHLSMOKING(nc, 2, 10)) >= 0.0001 And Math.Abs(HLSMOKING(nc, 2) - TCFAV) > 0! Then
