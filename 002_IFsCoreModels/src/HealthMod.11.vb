@@ -361,7 +361,7 @@ Partial Public Module HealthMod
             ' wholly under 21 sums to about 1. Above 21 the step's weight is scaled by an
             ' exponential in LogRR.
             If bmimid > 21 Then    'Bounds the relationship between BMI of 21 and 40
-                expected_RR = expected_RR + Math.Exp((bmimid - ((bmimid - avgBMI) / stdBMI + 21)) * LogRR) * pr * exposureWidth
+                expected_RR = expected_RR + Math.Exp((bmimid - 21) * LogRR) * pr * exposureWidth
             Else
                 expected_RR = expected_RR + pr * exposureWidth        'Risk of 1 for BMI < 21
             End If
