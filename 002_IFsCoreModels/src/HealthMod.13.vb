@@ -43,7 +43,7 @@ Partial Public Module HealthMod
                                 ' sum, because the sum itself is not kept.
                                 denom1 = denom1 / (modmordst(a, r, 1) - modmordstdet(a, r, 21))
                                 modmordstdet(a, r, 21) = CSng(modmordst(a, r, 1) * 0.95)
-                                denom1 = (modmordst(a, r, 1) - modmordstdet(a, r, 21)) / denom1
+                                denom1 = (modmordst(a, r, 1) - modmordstdet(a, r, 21)) * denom1
                                 ' The moved amount is scaled by the ratio of the two agedst
                                 ' columns when the divisor is positive, and moved unscaled
                                 ' otherwise.
@@ -73,7 +73,7 @@ Partial Public Module HealthMod
                                 F = modmordstdet(a, r, 22)
                                 denom2 = denom2 / (modmordst(a, r, 2) - modmordstdet(a, r, 22))
                                 modmordstdet(a, r, 22) = CSng(modmordst(a, r, 2) * 0.95)
-                                denom2 = (modmordst(a, r, 2) - modmordstdet(a, r, 22)) / denom2
+                                denom2 = (modmordst(a, r, 2) - modmordstdet(a, r, 22)) * denom2
                                 ' Guards the division when the male residual is exactly zero.
                                 bflag = (modmordst(a, r, 1) - modmordstdet(a, r, 21) <> 0.0)
                                 If bflag Then denom1 = denom1 / (modmordst(a, r, 1) - modmordstdet(a, r, 21))
@@ -83,7 +83,7 @@ Partial Public Module HealthMod
                                     modmordstdet(a, r, 21) = modmordstdet(a, r, 21) + (F - modmordstdet(a, r, 22))
                                 End If
                                 If bflag Then
-                                    denom1 = (modmordst(a, r, 1) - modmordstdet(a, r, 21)) / denom1
+                                    denom1 = (modmordst(a, r, 1) - modmordstdet(a, r, 21)) * denom1
                                     ' A male residual still negative after the transfer falls back
                                     ' to a factor of 1.
                                     If denom1 < 0 Then
@@ -155,26 +155,29 @@ Partial Public Module HealthMod
 
                 Next r
                 If (MultiThreading) Then
-                    ' Queued actions read these module-level arrays when they run, not when
-                    ' posted. Any later write before execution reaches the database.
+                    ' Queued actions run later, so they get the year and copies of the driver
+                    ' arrays as they are now. NormFactors and Factors are set only here.
+                    Dim pyear = IY + FirstYear - 1
+                    Dim malnCopy = CopyOfArray(MALNCHP), bmiCopy = CopyOfArray(HLBMI), popgdrCopy = CopyOfArray(popgdr)
+                    Dim solfuelCopy = CopyOfArray(ENSOLFUEL), pm25Copy = CopyOfArray(ENVPM2PT5), stuntchlCopy = CopyOfArray(HLSTUNTCHL)
                     Dim gaction = New Action(Sub() ifsPopWorkDB.BulkInsertMorDetNormFactors(NormFactors, NCohorts, NR))
                     ifs_buffer.Post(gaction)
                     Dim getMortalityDetail = New Action(Sub() ifsPopWorkDB.BulkInsertMorDetFactors(Factors, NCohorts, NR))
                     ifs_buffer.Post(getMortalityDetail)
                     ' The year argument is the calendar year of step IY. Example: FirstYear 2015
                     ' and IY 1 give 2015.
-                    Dim getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(MALNCHP, NR, IY + FirstYear - 1, "MALNCHP"))
+                    Dim getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(malnCopy, NR, pyear, "MALNCHP"))
                     ifs_buffer.Post(getHLproxDrivers)
-                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(HLBMI, NR, IY + FirstYear - 1, "HLBMI", 2))
+                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(bmiCopy, NR, pyear, "HLBMI", 2))
                     ifs_buffer.Post(getHLproxDrivers)
-                    ifs_buffer.Post(New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDriversT(HLBMI, popgdr, NR, IY + FirstYear - 1, "HLBMI")))
-                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(ENSOLFUEL, NR, IY + FirstYear - 1, "ENSOLFUEL"))
+                    ifs_buffer.Post(New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDriversT(bmiCopy, popgdrCopy, NR, pyear, "HLBMI")))
+                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(solfuelCopy, NR, pyear, "ENSOLFUEL"))
                     ifs_buffer.Post(getHLproxDrivers)
-                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(1.0F, NR, IY + FirstYear - 1, "ensfvent"))
+                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(1.0F, NR, pyear, "ensfvent"))
                     ifs_buffer.Post(getHLproxDrivers)
-                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(ENVPM2PT5, NR, IY + FirstYear - 1, "ENVPM2PT5"))
+                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(pm25Copy, NR, pyear, "ENVPM2PT5"))
                     ifs_buffer.Post(getHLproxDrivers)
-                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(HLSTUNTCHL, NR, IY + FirstYear - 1, "HLSTUNTCHL"))
+                    getHLproxDrivers = New Action(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(stuntchlCopy, NR, pyear, "HLSTUNTCHL"))
                     ifs_buffer.Post(getHLproxDrivers)
                 Else
                     ifsPopWorkDB.BulkInsertMorDetNormFactors(NormFactors, NCohorts, NR)
