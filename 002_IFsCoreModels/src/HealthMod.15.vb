@@ -67,7 +67,7 @@ Public Function PAF(Pm2 As Single, SAM As Single, rr() As Single) As Single ''Ca
         B = 0
         For i = 1 To 4
             Tt = Tt + cat(i) * rr(i)
-            B = B + NHI2005(i) * rr(1)
+            B = B + NHI2005(i) * rr(i)
         Next i
 
         ' A zero Tt divides by zero.
