@@ -608,7 +608,7 @@ Partial Public Module HealthMod
                             coge = Math.Floor((aye + 1) / 2)
                         Else
                             agepopsum = 0
-                            For d = 1 To Commons.NCohorts
+                            For d = 17 To Commons.NCohorts
                                 agepopsum = agepopsum + Population.agedst(d, yr, 1) + Population.agedst(d, yr, 2)
                             Next d
                             coge = 9
@@ -782,6 +782,7 @@ Partial Public Module HealthMod
                 DeclareVars.LIFEXPHLM(yr, sx) = 0
                 m0 = dtmp(0, sx) / Commons.AMAX(0.00001, Population.agedst(0, yr, sx))
                 lx = 1
+                CumMortTMP = 0
                 For aye = 0 To Commons.NCohorts
                     If aye = 0 Then
                         nx = 1
@@ -978,9 +979,10 @@ Partial Public Module HealthMod
 
         If DeclareVars.hlmodelsw = 1 And (Commons.IY > 1 Or Commons.NCohorts > 21) Then
             If Commons.MultiThreading Then
-                ' With multithreading, the write is posted to ifs_buffer and runs later. It
-                ' reads the contents of Population.d and agedst at that time, not at posting.
-                Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMor(Population.d, Population.agedst, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1))
+                ' With multithreading, the write is posted to ifs_buffer and runs later, so it
+                ' takes copies of Population.d and agedst and the year made at posting.
+                Dim dCopy = CopyOfArray(Population.d), agedstCopy = CopyOfArray(Population.agedst), morYear = Commons.IY + Commons.FirstYear - 1
+                Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMor(dCopy, agedstCopy, Commons.NCohorts, Commons.NR, morYear))
             Else
                 Commons.ifsPopWorkDB.BulkInsertMor(Population.d, Population.agedst, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1)
             End If
@@ -1194,16 +1196,17 @@ Partial Public Module HealthMod
                 Next f
                 If aye > 4 And aye < 14 Then
                     For e = 1 To 2
-                        DeclareVars.HLYLDWORK(yr, 15, e) = DeclareVars.HLYLDWORK(yr, 15, e) + Population.agedst(aye, yr, e) * YLDtoPOPratio(yr, e)
                         If Commons.IY > 1 And DeclareVars.hlmorbm > -1 Then
                             If DeclareVars.hlmorbconv + 1 > Commons.IY Then
-                                DeclareVars.HLYLDWORK(yr, 15, e) = Commons.ConvergeOverTime(DeclareVars.HLYLDWORK(yr, 15, e),
+                                DeclareVars.HLYLDWORK(yr, 15, e) = DeclareVars.HLYLDWORK(yr, 15, e) + Commons.ConvergeOverTime(Population.agedst(aye, yr, e) * YLDtoPOPratio(yr, e),
                                                                   Population.agedst(aye, yr, e) * YLDtoPOPratio(yr, e) *
                                                                   DeclareVars.hlmorbm, DeclareVars.hlmorbconv + 1)
                             Else
-                                DeclareVars.HLYLDWORK(yr, 15, e) = Population.agedst(aye, yr, e) * YLDtoPOPratio(yr, e) *
+                                DeclareVars.HLYLDWORK(yr, 15, e) = DeclareVars.HLYLDWORK(yr, 15, e) + Population.agedst(aye, yr, e) * YLDtoPOPratio(yr, e) *
                                                          DeclareVars.hlmorbm
                             End If
+                        Else
+                            DeclareVars.HLYLDWORK(yr, 15, e) = DeclareVars.HLYLDWORK(yr, 15, e) + Population.agedst(aye, yr, e) * YLDtoPOPratio(yr, e)
                         End If
                     Next e
                 End If
@@ -1212,7 +1215,8 @@ Partial Public Module HealthMod
         Next aye
 
         If Commons.MultiThreading Then
-            Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMorDet(modmordstdet, mortGroups, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1))
+            Dim mordetCopy = CopyOfArray(modmordstdet), mordetYear = Commons.IY + Commons.FirstYear - 1
+            Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMorDet(mordetCopy, mortGroups, Commons.NCohorts, Commons.NR, mordetYear))
         Else
             Commons.ifsPopWorkDB.BulkInsertMorDet(modmordstdet, mortGroups, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1)
         End If
@@ -1283,7 +1287,8 @@ Partial Public Module HealthMod
         Next reg
 
         If Commons.MultiThreading Then
-            Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMorbDet(modmorbdstdet, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1))
+            Dim morbdetCopy = CopyOfArray(modmorbdstdet), morbdetYear = Commons.IY + Commons.FirstYear - 1
+            Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMorbDet(morbdetCopy, Commons.NCohorts, Commons.NR, morbdetYear))
         Else
             Commons.ifsPopWorkDB.BulkInsertMorbDet(modmorbdstdet, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1)
         End If
