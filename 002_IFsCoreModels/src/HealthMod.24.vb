@@ -32,8 +32,8 @@ Partial Module HealthMod
                         For i = 0 To cntx.NCohorts
                             ' A region missing from agedstM or agedstF adds 0, and a null total
                             ' counts as 0.
-                            agedstWHOM(iWHO, i) = agedstWHOM(iWHO, i).GetValueOrDefault + If(agedstM.ContainsKey(w.Value), agedstM(w.Value).Item("Cohort" & CStr(i)), 0)
-                            agedstWHOF(iWHO, i) = agedstWHOF(iWHO, i).GetValueOrDefault + If(agedstF.ContainsKey(w.Value), agedstF(w.Value).Item("Cohort" & CStr(i)), 0)
+                            agedstWHOM(iWHO, i) = agedstWHOM(iWHO, i).GetValueOrDefault + If(agedstM.ContainsKey(w.Value), agedstM(w.Value).Item("Cohort" & CStr(i)).GetValueOrDefault, 0)
+                            agedstWHOF(iWHO, i) = agedstWHOF(iWHO, i).GetValueOrDefault + If(agedstF.ContainsKey(w.Value), agedstF(w.Value).Item("Cohort" & CStr(i)).GetValueOrDefault, 0)
                         Next
                     Next
                 End Using
@@ -116,12 +116,12 @@ Partial Module HealthMod
             Dim adjusted = (TargetLE - LifeExp) / LifeExp
             If Math.Abs(adjusted) < 0.001 Then
                 Return mFactorMid
-            ElseIf mFactorMin >= mFactorMax Then
+            ElseIf mFactorMin >= mFactorMax OrElse mFactorMid <= mFactorMin OrElse mFactorMid >= mFactorMax Then
                 If Not bCancelMsg Then
                     Debug.WriteLine("Not possible to find matching factor between Mortality And Life Expectancy for " & RegionName & "- Matching Mort. And Lif. Exp.")
                     bCancelMsg = True
                 End If
-                If mFactorMin = mFactorMax Then Return mFactorMin Else Return 1
+                If mFactorMin > mFactorMax Then Return 1 Else Return mFactorMid
             ElseIf adjusted > 0 Then
                 Return matchMortWLifeExp(MortDist, RegionName, TargetLE, mFactorMin, mFactorMid, bCancelMsg, cntx, INFMORdata, CHILDDTHRData)
             Else
