@@ -385,14 +385,15 @@ Partial Public Module HealthMod
                             ' Rows with a YLL total of zero or less are left out, so no
                             ' country ratio divides by zero and those keys keep their GBD
                             ' value. Causes 1–15 here are CauseID values of the country
-                            ' tables, not indices into t. There is no grouping, so each
-                            ' matching country adds its own row under its NewRegion.
+                            ' tables, not indices into t. Matching countries are grouped, so
+                            ' each NewRegion gets one row from its summed YLD and YLL totals.
                             sql = "INSERT INTO TMPHealthRatioYLDYLLRegion " &
-                                    "SELECT RegionalizationFull.NewRegion as RegionId, " & v.ToString & " AS Code, HealthGBDCtryYLD.sex as Gender, [HealthGBDCtryYLD].[Total]/[HealthGBDCtryYLL].[Total] AS RatioYLDYLL " &
+                                    "SELECT RegionalizationFull.NewRegion as RegionId, " & v.ToString & " AS Code, HealthGBDCtryYLD.sex as Gender, SUM([HealthGBDCtryYLD].[Total])/SUM([HealthGBDCtryYLL].[Total]) AS RatioYLDYLL " &
                                     "FROM HealthGBDCtryYLD, HealthGBDCtryYLL, RegionalizationFull " &
                                     "WHERE HealthGBDCtryYLD.CauseID = HealthGBDCtryYLL.CauseID AND (HealthGBDCtryYLD.sex = HealthGBDCtryYLL.sex) AND (HealthGBDCtryYLD.Country = HealthGBDCtryYLL.Country) " &
                                     "AND HealthGBDCtryYLL.Country = RegionalizationFull.Country AND " &
                                     "(((HealthGBDCtryYLD.sex) = " & s.ToString & ") And ((HealthGBDCtryYLD.CauseId) = " & v.ToString & "))  AND [HealthGBDCtryYLL].[Total] > 0 " &
+                                    "GROUP BY RegionalizationFull.NewRegion, HealthGBDCtryYLD.sex " &
                                     "ORDER BY RegionalizationFull.NewRegion"
 
                             cmdthe.CommandText = sql
