@@ -130,9 +130,12 @@ Partial Public Module HealthMod
         B = -9999!
         If jx > 1 Then
             ' Math.Exp overflows Double to infinity just above 709, so a coefficient of 700 or
-            ' more in magnitude leaves the -9999 markers in place.
+            ' more in magnitude leaves the -9999 markers in place. A result beyond the Single range
+            ' leaves them in place too.
             If Math.Abs(LSQX(0)) < 700 And Math.Abs(LSQX(1)) < 700 Then
-                A = Math.Exp(LSQX(0)) : B = Math.Exp(LSQX(1))
+                If Math.Exp(LSQX(0)) <= Single.MaxValue AndAlso Math.Exp(LSQX(1)) <= Single.MaxValue Then
+                    A = Math.Exp(LSQX(0)) : B = Math.Exp(LSQX(1))
+                End If
             End If
         End If
 
