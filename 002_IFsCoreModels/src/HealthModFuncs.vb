@@ -24,8 +24,8 @@ Partial Public Module HealthMod
                 Dim gender As Integer = row.Sex
                 Dim typeId = row.TypeId
 
-                LowMortLimit(0, typeId, gender) = CSng(row.Deaths2 / row.Pop2)
-                LowMortLimit(1, typeId, gender) = CSng(row.Deaths3 / row.Pop3)
+                LowMortLimit(0, typeId, gender) = CSng(row.Deaths2 / row.Pop2 * 1000)
+                LowMortLimit(1, typeId, gender) = CSng(row.Deaths3 / row.Pop3 * 1000)
 
                 For h = 2 To NCohorts - 1
                     Dim deathsPop = row.DeathPop(h + 5)
