@@ -30,6 +30,7 @@ Partial Public Module Economy
 			Loop
 			baseYearFirst = years(iBase)
 			Dim yrFirst As Short = years(0)
+			Dim baseYearFlow As Short = baseYearFirst
 
 			CXDYADMIGRANTYRS = New Dictionary(Of String, Dictionary(Of String, Single?()))
 			CDYADMIGVOLYRS = New Dictionary(Of String, Dictionary(Of String, Single?()))
@@ -114,7 +115,7 @@ Partial Public Module Economy
 				' the flow series.
 				CDYADMIGRANTFORCED(orgn).Add(migr, d(p.Key)(iBase))
 
-				Dim sngFF(xFF) As Single?
+				Dim sngFF(x) As Single?
 				If Not CDYADMIGRANTFORCEDYRS(orgn).ContainsKey(migr) Then CDYADMIGRANTFORCEDYRS(orgn).Add(migr, sngFF)
 
 				' Puts the forced series onto the flow series' year slots, so the same j means the
@@ -156,7 +157,7 @@ Partial Public Module Economy
 				migr = p.Key.Split(";"c)(1)
 				CDYADMIGRANTFORCEDRETURN(orgn).Add(migr, d(p.Key)(iBase))
 
-				Dim sngFF(xFR) As Single?
+				Dim sngFF(x) As Single?
 				If Not CDYADMIGRANTFORCEDRETURNYRS(orgn).ContainsKey(migr) Then CDYADMIGRANTFORCEDRETURNYRS(orgn).Add(
 					migr, sngFF)
 
@@ -360,8 +361,8 @@ Partial Public Module Economy
 									orgnOUTMF(k1)(j) += CXDYADMIGRANTYRS(k1)(k2)(j).Value
 									mkplusff(k1)(k2)(j) = CXDYADMIGRANTYRS(k1)(k2)(j)
 
-									mkplusff("Total")(k2)(j) += CXDYADMIGRANTYRS(k1)(k2)(j)
-									mkplusff(k1)("Total")(j) += CXDYADMIGRANTYRS(k1)(k2)(j)
+									mkplusff("Total")(k2)(j) = mkplusff("Total")(k2)(j).GetValueOrDefault() + CXDYADMIGRANTYRS(k1)(k2)(j)
+									mkplusff(k1)("Total")(j) = mkplusff(k1)("Total")(j).GetValueOrDefault() + CXDYADMIGRANTYRS(k1)(k2)(j)
 								End If
 							Next
 						End If
@@ -386,9 +387,9 @@ Partial Public Module Economy
 
 			years = cntx.GetYears(cntx.MigrantsTbl).OrderBy(Function(y) y).ToArray()
 			Dim dice = cntx.GetDice(cntx.MigrantsTbl, years)
-			' baseYearFirst here holds the value last set from the SeriesMigrationForcedReturn
-			' series, not the one from the flow series, so iBase points at that year in the
-			' migrants table.
+			' baseYearFirst is set back to the base year of the flow series, so iBase points at
+			' that year in the migrants table.
+			baseYearFirst = baseYearFlow
 			iBase = getYearIdx(years, baseYearFirst)
 
 			Dim pop1 As Single?
@@ -793,10 +794,10 @@ Partial Public Module Economy
 					CDyadPreHighVol(OrgnIn).Add(DstIn, sngaMFm)
 
 					' Pairs with no data get empty arrays, so the scans below can index every
-					' pair. Forced arrays are sized by xFF and voluntary arrays by x.
+					' pair. Forced and voluntary arrays are both sized by x.
 					If Not CDYADMIGRANTFORCEDYRS(OrgnIn).ContainsKey(DstIn) Then
 						Dim sngaFFlowraw As Single?()
-						sngaFFlowraw = New Single?(xFF) {}
+						sngaFFlowraw = New Single?(x) {}
 						CDYADMIGRANTFORCEDYRS(OrgnIn).Add(DstIn, sngaFFlowraw)
 					End If
 
@@ -840,9 +841,11 @@ Partial Public Module Economy
 						If (j2 > 0 And j2 < 3) Then
 							'fill the value for missing year
 							For j = j2 + 1 To 3
-								' Slots with no chosen year are set to -1 in the two flow arrays.
+								' Slots with no chosen year are set to -1 in the two flow arrays
+								' and in the forced percentage array.
 								CDyadPreLowForced(OrgnIn)(DstIn)(j) = -1
 								CDyadPreHighVol(OrgnIn)(DstIn)(j) = -1
+								CDyadPreForcedMigPct(OrgnIn)(DstIn)(j) = -1
 							Next
 						ElseIf j2 = 0 Then 'search all non-origin to origin for non-null value
 							' Fallback when no year passed the filter. This pass keeps the three
