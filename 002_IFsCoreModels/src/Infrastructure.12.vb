@@ -54,7 +54,7 @@ Partial Public Module Infrastructure
                                                        ByVal shrlowrcost As Single(,,),
                                                        ByVal InvestByLocationCap As Single(,,),
                                                         ByVal INFRAINVESTExtraPUBSector As Double, 'Investmnet (extra) received for this sector
-                        ByVal INFRAINVESTNEWPUBSector As Single,
+                        ByRef INFRAINVESTNEWPUBSector As Single,
                         ByRef INFRAINVESTNEWTOTSector As Single,
                         ByVal ExtraFundTotalAvailable As Double,
                         ByVal TotalDemandFromCandidateSectors As Double,
@@ -193,9 +193,9 @@ Partial Public Module Infrastructure
             TotalCatLocSecExtraInvest = TotalCatLocSecExtraInvest + (AccessHHIncrease(locat) * UnitCostDoll(locat))
 
         Next
-        ' INFRAINVESTNEWPUBSector is ByVal here, so this sum only feeds the total below. The
-        ' caller's public figure is left as it was, and only INFRAINVESTNEWTOTSector and
-        ' ExtraFundUsedUpSoFar go back.
+        ' INFRAINVESTNEWPUBSector is ByRef here, so this sum goes back to the caller and also
+        ' feeds the total below, together with INFRAINVESTNEWTOTSector and
+        ' ExtraFundUsedUpSoFar.
         INFRAINVESTNEWPUBSector = INFRAINVESTNEWPUBSector + TotalCatLocSecExtraInvest
         'Sector Total (Public + Private) INVESTMENT in New Physical Infra is now increased:
         INFRAINVESTNEWTOTSector = INFRAINVESTNEWPUBSector + PrivInvstSectorOnly
