@@ -250,7 +250,11 @@ Partial Public Module Infrastructure
 
         ' Spreads the budget left after guaranteed allocations over the remaining shortfalls pro
         ' rata. The factor can exceed 1; the per-type ratio below is capped at 1.
-        InfraBudgetImpact = ToBeAllocatedInfra2 / CalcInfraShortage2
+        If CalcInfraShortage2 > 0 Then
+            InfraBudgetImpact = ToBeAllocatedInfra2 / CalcInfraShortage2
+        Else
+            InfraBudgetImpact = 0
+        End If
         Shortage_Infra_New_perType(16) = 0
         Shortage_Infra_Maint_perType(16) = 0
         For V = 1 To NInfraType
