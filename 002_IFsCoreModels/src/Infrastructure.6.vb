@@ -135,7 +135,6 @@ Partial Public Module Infrastructure
         Array.Copy(ICTMOBIL, iICTMOBIL, NR + 1)
         Array.Copy(ICTBROAD, iICTBroad, NR + 1)
         Array.Copy(ICTBROADMOBIL, iICTBROADMOBIL, NR + 1)
-        Array.Copy(INFRAELECACC, iINFRAElecACC, INFRAELECACC.Length)
         Array.Copy(INFRAROAD, InfraRoadBF, NR + 1)
         Array.Copy(INFRAROADPAVEDPCNT, InfraRoadPavedPcntBF, NR + 1)
         Array.Copy(INFRAROADRAI, INFRAROADRAIBF, NR + 1)
@@ -144,9 +143,6 @@ Partial Public Module Infrastructure
         Array.Copy(INFRAROADRAI, sInfraRoadRAIBF, Nr + 1)
         Array.Copy(INFRAELECGENCAP, InfraElecGenCapBF, NR + 1)
         Array.Copy(INFRAELECGENCAP, sInfraElecGenCapBF, NR + 1)
-        Array.Copy(sInfraElecGenCapTot, sInfraElecGenCapTotBF, NR + 1)
-        Array.Copy(INFRAELECACC, infraelecaccbf, INFRAELECACC.Length)
-        Array.Copy(INFRAELECACC, sINFRAELECACCBF, INFRAELECACC.Length)
         Array.Copy(EnElecShrEnDemGR, EnElecShrEnDemGRBF, NR + 1)
         Array.Copy(ENELECSHRENDEM, EnElecShrEnDemBF, NR + 1)
         Array.Copy(ICTMOBIL, ICTMobilBF, NR + 1)
@@ -328,6 +324,10 @@ Partial Public Module Infrastructure
         ' This copy runs after the loop so that INFRAELECACCDEM also gets the total access in
         ' column 3, which the loop computes for each region.
         Array.Copy(INFRAELECACC, INFRAELECACCDEM, INFRAELECACC.Length)
+        Array.Copy(INFRAELECACC, iINFRAElecACC, INFRAELECACC.Length)
+        Array.Copy(sInfraElecGenCapTot, sInfraElecGenCapTotBF, NR + 1)
+        Array.Copy(INFRAELECACC, infraelecaccbf, INFRAELECACC.Length)
+        Array.Copy(INFRAELECACC, sINFRAELECACCBF, INFRAELECACC.Length)
         ' The all-years setup runs only after the first-year values above exist.
         Call SubAllYearsForIFsInfra(context)
     End Sub
