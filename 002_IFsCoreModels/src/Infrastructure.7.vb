@@ -25,11 +25,12 @@ Partial Public Module Infrastructure
 
             ' Fuel indices 1–3 count as fossil and 4 and 6 as non-fossil, so index 5 is in
             ' neither. A zero ENDEMSH makes both shares non-finite.
-            iFossilshare(NR) = (ENP(NR, 1) + ENP(NR, 2) + ENP(NR, 3)) / ENDEMSH(NR)
-            iNonFossilshare(NR) = (ENP(NR, 4) + ENP(NR, 6)) / ENDEMSH(NR)
+            iFossilshare(NR) = AMAX((ENP(NR, 1) + ENP(NR, 2) + ENP(NR, 3)) / ENDEMSH(NR), 0.0001!)
+            iNonFossilshare(NR) = AMAX((ENP(NR, 4) + ENP(NR, 6)) / ENDEMSH(NR), 0.0001!)
 
-            ' This is a log-linear fit rounded to 6 decimals. Log needs GDP per capita, access and
-            ' both fuel shares above zero.
+            ' This is a log-linear fit rounded to 6 decimals. Log needs GDP per capita and access
+            ' above zero; both fuel shares are floored at 0.0001 above, for this fit and the
+            ' yearly ones that reuse them.
             Prediction = Round(Exp(-0.021399000 +
             0.27534830 * Log(GDPPCP(NR)) +
             0.49238440 * Log(INFRAELECACC(NR, 3)) -
