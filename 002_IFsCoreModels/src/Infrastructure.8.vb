@@ -216,9 +216,9 @@ Partial Public Module Infrastructure
             Dim INFRAROADPAVEDPCNTNEW As Single
             If infraroadraitrgtyr(k) > 0 Or infraroadraisetar(k) <> 0 Then
                 Xelectot = InfraRoadBF(k) ^ 0.2669518
-                predictionBF = 100 / (1 + 2.77860387967124 * INFRAROADPAVEDPCNTTemp * AREAROADPAVEDTemp * sINFRAROADPAVEDPCNTTemp * Xelectot)
+                predictionBF = ComputePavePcnt(GDPPCP(k), POP(k), LANDAREA(k), InfraRoadBF(k), 0, 0, 0)
                 Xelectot = INFRAROAD(k) ^ 0.2669518
-                INFRAROADPAVEDPCNTNEW = 100 / (1 + 2.77860387967124 * INFRAROADPAVEDPCNTTemp * AREAROADPAVEDTemp * sINFRAROADPAVEDPCNTTemp * Xelectot)
+                INFRAROADPAVEDPCNTNEW = ComputePavePcnt(GDPPCP(k), POP(k), LANDAREA(k), INFRAROAD(k), 0, 0, 0)
                 INFRAROADPAVEDPCNT(k) = Commons.Amin(100, Commons.AMAX(1, INFRAROADPAVEDPCNT(k) + INFRAROADPAVEDPCNTNEW - predictionBF))
             End If
             CalcInfraUnitCost(k, 13, 3, infraroadpavedcostupper, infraroadpavedcostlower, sGDPPCP(k), INFRAROADPAVEDCOST(k), True)                        ' Call to compute infra costs
@@ -387,6 +387,7 @@ Partial Public Module Infrastructure
             ' infraelecaccm(k,3) overrides the urban multiplier whenever it differs from 1.
             INFRAELECACC(k, 1) = INFRAELECACC(k, 1) * If(infraelecaccm(k, 3) <> 1, infraelecaccm(k, 3), infraelecaccm(k, 1))
             INFRAELECACC(k, 1) = Commons.AMAX(1, Commons.Amin(100, INFRAELECACC(k, 1)))
+            INFRAELECACCDEM(k, 1) = INFRAELECACC(k, 1)
             ' With all multipliers at least 1 and no negative set target, urban access never
             ' falls.
             If infraelecaccm(k, 3) >= 1 And infraelecaccm(k, 1) >= 1 And infraelecaccsetar(k) >= 0 Then INFRAELECACC(k, 1) = Commons.AMAX(sINFRAELECACC(k, 1), INFRAELECACC(k, 1))
@@ -550,7 +551,7 @@ Partial Public Module Infrastructure
             elecSharePrevBF = Math.Exp(-0.021399 + 0.2753483 * Math.Log(sGDPPCP(k)) + 0.4923844 * Math.Log(sDesiredINFRAELECACCTotalBF(k)) - 0.077159 * Math.Log(iFossilshare(k)) + 0.1227198 * Math.Log(iNonFossilshare(k)))
             ' Updated only after the previous-year base prediction has read it.
             sDesiredINFRAELECACCTotalBF(k) = infraelecaccbf(k, 3)
-            EnElecShrEnDemGRBF(k) = CalcExtrapolativeGR(EnElecShrEnDemGRBF(k), iextmafuncenelecshr(k), extmaposnenelecshr, PreMultEnElecShrEnDem(k), predictionBF, elecSharePrevBF, iextmaposnconvtimeenelecshr(k), True, False, True)
+            EnElecShrEnDemGRBF(k) = CalcExtrapolativeGR(EnElecShrEnDemGRBF(k), iextmafuncenelecshr(k), extmaposnenelecshr, EnElecShrEnDemBF(k), predictionBF, elecSharePrevBF, iextmaposnconvtimeenelecshr(k), True, False, True)
             EnElecShrEnDemBF(k) = Commons.AMAX(0.001, Commons.Amin(100, EnElecShrEnDemBF(k) * (1 + EnElecShrEnDemGRBF(k))))
             infraElecBFBase = EnElecShrEnDemBF(k) * ENDEM(k) * enDemFactor * 17000 / Commons.AMAX(0.000001, POP(k))
             infraElecBFCalc = Commons.ConvergeOverTime(infraElecBFBase * InfraElecRI(k), infraElecBFBase, 40)
