@@ -279,7 +279,7 @@ Partial Public Module Infrastructure
             slandirareaequip(r) = LANDIRAREAEQUIP(r)
             sHHSIZE(r) = HHSIZE(r)
             SEnDem(r) = ENDEM(r)
-            sENDEMSH(r) = ENDEMSH(NR)
+            sENDEMSH(r) = ENDEMSH(r)
 
             For geo = 1 To NLocation
                 ' Same two-step shift as for SINFRATELE, applied to each location.
