@@ -87,8 +87,8 @@ Partial Public Module Population
                GrowthOverride = ConvergeOverTime(AGEOFMARRIAGEGR(i, j), SumG, 10)
 
                AGEOFMARRIAGE(i, j) = sAGEOFMARRIAGE(i, j) * (1 + GrowthOverride)
-               sAGEOFMARRIAGE(i, j) = AGEOFMARRIAGE(i, j)
             End If
+            sAGEOFMARRIAGE(i, j) = AGEOFMARRIAGE(i, j)
 #Disable Warning BC42016 ' Conversion from 'Single' to 'Integer' may cause loss of precision.
             ' The age multiplier is applied last, and the result is clamped to 12-50 years.
             AGEOFMARRIAGE(i, j) = Amin(50, AMAX(12, AGEOFMARRIAGE(i, j) * ageofmarriagem(i, j)))
