@@ -514,7 +514,7 @@ Partial Public Module Population
 
             ' CBR * POP is births times 1000, so every death term is scaled by 1000. This
             ' makes CDR come out per thousand.
-            deaths = CBR(i) * POP(i) * (msf * BasMordst(0, i, 1) + msm * BasMordst(0, i, 2))
+            deaths = CBR(i) * POP(i) * (birthmshr * msf * BasMordst(0, i, 1) + birthfshr * msm * BasMordst(0, i, 2))
 
             For j = 1 To NCohorts
                 deaths += (agedst(j, i, 1) * BasMordst(j, i, 1) * msf * 1000)
