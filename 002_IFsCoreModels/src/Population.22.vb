@@ -75,9 +75,9 @@ Partial Public Module Population
             ' stored.
             Select Case seriesName
                 Case "UNPAIDLABOR_Male"
-                    cntx.Store("UNPAIDLABOR _Male", interrim)
+                    cntx.Store("UNPAIDLABOR_Male", interrim)
                 Case "UNPAIDLABOR_Female"
-                    cntx.Store("UNPAIDLABOR _Female", interrim)
+                    cntx.Store("UNPAIDLABOR_Female", interrim)
             End Select
 
             Return interrim
