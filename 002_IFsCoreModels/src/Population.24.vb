@@ -21,7 +21,7 @@ Partial Public Module Population
                 If seriesName = "FOODINSECURITY_Male" Then
                     ' Inner join: a country missing from either slice is dropped, and a country
                     ' still null after the fallback counts as 0 rather than being left out.
-                    For Each pair In From s In cntx.GetSlice(seriesName, "Earliest") Join s2 In cntx.GetSlice("FOODINSECURITY_Male", "Earliest") On s.Key Equals s2.Key Select New With {s.Key, .Value = If(s.Value, s2.Value)}
+                    For Each pair In From s In cntx.GetSlice(seriesName, "Earliest") Join s2 In cntx.GetSlice("FOODINSECURITY_Female", "Earliest") On s.Key Equals s2.Key Select New With {s.Key, .Value = If(s.Value, s2.Value)}
                         wX.Add(pair.Key, pair.Value)
                         If Not wX(pair.Key).HasValue Then wX(pair.Key) = 0
                     Next
@@ -37,7 +37,7 @@ Partial Public Module Population
                 If seriesName = "FOODINSECURITY_Male" Then
                     ' Outside historic mode the first year is read under the default policy
                     ' instead of the earliest value.
-                    For Each pair In From s In cntx.GetSlice(seriesName, cntx.FirstYear, Commons.DefaultPolicy) Join s2 In cntx.GetSlice("FOODINSECURITY_Male", cntx.FirstYear, Commons.DefaultPolicy) On s.Key Equals s2.Key Select New With {s.Key, .Value = If(s.Value, s2.Value)}
+                    For Each pair In From s In cntx.GetSlice(seriesName, cntx.FirstYear, Commons.DefaultPolicy) Join s2 In cntx.GetSlice("FOODINSECURITY_Female", cntx.FirstYear, Commons.DefaultPolicy) On s.Key Equals s2.Key Select New With {s.Key, .Value = If(s.Value, s2.Value)}
                         wX.Add(pair.Key, pair.Value)
                         If Not wX(pair.Key).HasValue Then wX(pair.Key) = 0
                     Next
