@@ -106,11 +106,11 @@ Partial Public Module Population
 
                 '---CORRECT cachedHIVINCR for those already after Peak
                 For Each y In cntx.Regionalization.Keys
-                    ' Null comparisons count as false here. The ratio peak/AMAX(peak, rate) is at
+                    ' Null comparisons count as false here. The ratio AMIN(peak, rate)/peak is at
                     ' most 1, so this post-peak growth is never positive.
                     If cachedPeakYear.Item(y) < cntx.FirstYear AndAlso cachedHIVINCR.Item(y) >= 0 Then
                         cachedHIVINCR.Remove(y)
-                        cachedHIVINCR.Add(y, CSng((cachedPeakRate.Item(y) / AMAX(cachedPeakRate.Item(y), cachedRate.Item(y))) ^ (1 / (cntx.FirstYear - cachedPeakYear.Item(y))) - 1))
+                        cachedHIVINCR.Add(y, CSng((AMIN(cachedPeakRate.Item(y), cachedRate.Item(y)) / cachedPeakRate.Item(y)) ^ (1 / (cntx.FirstYear - cachedPeakYear.Item(y))) - 1))
                     End If
                     If cachedHIVINCR.Item(y) >= 0 Then
                         If cachedPeakYear.Item(y) > cntx.FirstYear AndAlso cachedPeakYear.Item(y) < 2100 Then
