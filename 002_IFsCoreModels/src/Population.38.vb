@@ -573,11 +573,11 @@ Partial Public Module Population
             Using A As New StreamReader(Cn)
                 sLine = A.ReadLine()
 
-                Do While sLine <> Nothing
+                Do While sLine IsNot Nothing
 
-                    ' Substring(1, 9) skips the first character and needs every line to hold at
-                    ' least ten characters, or it throws. The match ignores case.
-                    If sLine.Substring(1, 9).ToUpper = "MIGRATER," Then
+                    ' Substring(1, 9) skips the first character and needs every non-blank line to
+                    ' hold at least ten characters, or it throws. The match ignores case.
+                    If sLine.Length > 0 AndAlso sLine.Substring(1, 9).ToUpper = "MIGRATER," Then
                         ' A WORLD entry consumes the rest of the file so the loop ends, and
                         ' bIsWorld then skips writing the supplemental file.
                         If sLine.ToUpper.Contains("""WORLD""") Then
@@ -629,6 +629,7 @@ Partial Public Module Population
                 Else
                     wfp = New StreamWriter(cntx.PutDataFileDir & cntx.SupplementalDataFile, False)
                 End If
+                Try
                 'open the dedicated file for writing
 
                 ' Loop through the regions without a migration rate entry
@@ -680,14 +681,16 @@ Partial Public Module Population
                         bh = r.ReadLine()
 
                         ' Copy all lines
-                        Do While bh <> Nothing
+                        Do While bh IsNot Nothing
                             wfp.WriteLine(bh)
                             bh = r.ReadLine
                         Loop
                     End Using
                 End If
 
-                wfp.Close()
+                Finally
+                    wfp.Close()
+                End Try
             End If
 
             cntx.Store("CPOPFOREIGN", cachedMIGRANTSTOCKS)
