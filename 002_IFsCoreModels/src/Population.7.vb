@@ -189,6 +189,7 @@ Partial Public Module Population
             End If
 
 
+            Ageofmstrcessation = 0
             If (IY > 1 AndAlso hltfrpeaklevel(iyl) > 0) Then
 
 
@@ -198,6 +199,10 @@ Partial Public Module Population
                 If hltfrconv + 1 > IY Then
 
                     rawpkfbr = 0
+                    _startmstrcnt = 0
+                    stopmstrcnt = 0
+                    rawageofmstrfr = 0
+                    rawmstrhrf = 0
                     For iykv11 As Integer = 0 To NCohorts
                         ' Cohort index k stands for ages from (k - 1) * 5, so index 4 is 15 and
                         ' index 0 is -5. The rebuild loop below uses the same mapping.
@@ -813,7 +818,7 @@ Partial Public Module Population
                 POP25ANDABOVE(iyl, iykv13) = 0
                 For iykv25 As Integer = 5 To NCohorts
                     POP15ANDABOVE(iyl, iykv13) = POP15ANDABOVE(iyl, iykv13) + agedst(iykv25, iyl, iykv13)
-                    POP25ANDABOVE(iyl, iykv13) = POP25ANDABOVE(iyl, iykv13) + agedst(iykv25, iyl, iykv13)
+                    If iykv25 > 5 Then POP25ANDABOVE(iyl, iykv13) = POP25ANDABOVE(iyl, iykv13) + agedst(iykv25, iyl, iykv13)
                 Next
             Next
 
@@ -889,15 +894,17 @@ Partial Public Module Population
             Next
         Next
         If MultiThreading Then
-            ' The posted lambda reads agedst, NCohorts, NR, IY and FirstYear when the buffer runs
-            ' it, not when it is posted.
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertPop(agedst, NCohorts, NR, CType((IY + FirstYear), Short) - 1))
+            ' The posted lambda runs later, so it gets the year and a copy of agedst as they are
+            ' now.
+            Dim popCopy = DirectCast(agedst.Clone(), Double(,,)), popYear = CType((IY + FirstYear), Short) - 1
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertPop(popCopy, NCohorts, NR, popYear))
         Else
 
             ifsPopWorkDB.BulkInsertPop(agedst, NCohorts, NR, CType((IY + FirstYear), Short) - 1)
         End If
         If MultiThreading Then
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertFer(modFERDST, NCohorts, NR, CType((IY + FirstYear), Short) - 1))
+            Dim ferCopy = DirectCast(modFERDST.Clone(), Double(,)), ferYear = CType((IY + FirstYear), Short) - 1
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertFer(ferCopy, NCohorts, NR, ferYear))
         Else
 
             ifsPopWorkDB.BulkInsertFer(modFERDST, NCohorts, NR, CType((IY + FirstYear), Short) - 1)
@@ -909,7 +916,8 @@ Partial Public Module Population
         If hlmodelsw <> 1 OrElse (IY <= 1 AndAlso NCohorts <= 21) Then
 
             If MultiThreading Then
-                ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertMor(modmordst, NCohorts, NR, CType((IY + FirstYear), Short) - 1))
+                Dim morCopy = DirectCast(modmordst.Clone(), Double(,,)), morYear = CType((IY + FirstYear), Short) - 1
+                ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertMor(morCopy, NCohorts, NR, morYear))
 
             Else
 
