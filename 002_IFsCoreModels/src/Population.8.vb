@@ -312,7 +312,7 @@ Partial Public Module Population
                     ' malnconv) for every region.
                     malnpoppcalc = ((malnpoppi(r) * ratio1 * (malnconv - frag1)) + (eq9 * frag1)) / malnconv
                     If MALNPOPP(r) < (0.001) AndAlso MALNCHP(r) > 0.01 Then MALNPOPP(r) = CSng(0.1 * MALNCHP(r))
-                    intervention = CSng((agedst(1, r, 1) + agedst(2, r, 1)) - MALNCHIL(r))
+                    intervention = CSng((agedst(1, r, 1) + agedst(1, r, 2)) - MALNCHIL(r))
                     If POP(r) > 0.0F Then
                         ' Caps the population share at 100 minus the share of POP that
                         ' intervention holds; when POP is zero the cap is 100.
