@@ -31,7 +31,7 @@ Partial Public Module Population
           ' Takes the value from the year closest to FirstYear within HistDist, and falls back
           ' to the estimator when none is found.
           Dim val = Commons.getClosestYrVal(cData, conYrs, key, cntx.FirstYear, Commons.HistDist, 0)
-          ndic.Add(key, Commons.ApplyLimits(If(val, estimator(key)), 1, 90))
+          ndic.Add(key, Commons.ApplyLimits(If(val, estimator(key)), 0, 100))
         Next
 
       Else
