@@ -552,7 +552,7 @@ Partial Public Module SocioPol
                 End If
             Next
 
-            qy1 = If(cntx.HistoricMode, "2000", CStr(cntx.BaseYear))
+            qy1 = If(cntx.HistoricMode, CStr(cntx.BaseYear), "2000")
 
             Dim embedYears As Short() = Nothing
             Dim unnorm4 As IDictionary(Of String, Single?()) = Nothing
@@ -584,7 +584,7 @@ Partial Public Module SocioPol
                         ' uncompounded.
                         CEmbeddednessGR(s.Key) = CType(-9999, Single?)
                     Else
-                        ' Outside historic mode, qy1 is the base year, and the value is compounded
+                        ' Outside historic mode, qy1 is 2000, and the value is compounded
                         ' by the growth rate over BaseYear − 2000 years. Example: base year 2019,
                         ' value 10 and rate 0.01 give 10·1.01^19 ≈ 12.08.
                         CEmbeddedness(s.Key) = CType(CEmbeddedness(s.Key) * (1 + CEmbeddednessGR(s.Key)) ^ (CType(cntx.BaseYear - 2000, Double)), Single?)
