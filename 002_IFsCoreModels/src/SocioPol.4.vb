@@ -76,7 +76,7 @@ Partial Public Module SocioPol
             AnalFunc("State Failure from Internal War, year 1", {GDPPCP(i), DEMOC, nonsysadj, rNPDI, educ15term}, ValAid, {"GDPPCP", "POLITY", "INFMOR", "tradeopen", "Educ25"}, context)
             ValAid = AMAX(0.001, ValAid)
 
-            AnalFunc("State Failure from Internal War, all years", {GDPPCP(i), DEMOC, INFMOR(i), rNPDI, educ15term}, ValAid, {"GDPPCP", "POLITY", "INFMOR", "tradeopen", "Educ25"}, context)
+            AnalFunc("State Failure from Internal War, all years", {GDPPCP(i), DEMOC, nonsysadj, rNPDI, educ15term}, ValAid, {"GDPPCP", "POLITY", "INFMOR", "tradeopen", "Educ25"}, context)
             ValAid = AMAX(0.001, ValAid)
 
             ContiguityIntlWarAddI(i) = ContiguityIntlWarAdd(i)
@@ -334,7 +334,7 @@ Partial Public Module SocioPol
             ' The divisor is capped at 53, but SelfHarmEstimate below keeps the uncapped value.
             SelfHarmShift(i) = SVDTHSSELFHARM(i) / Commons.Amin(Commons.AMAX(Selfharmecolog, 0.0000001), 53)
 
-            ConflictEstimate(i) = Commons.Amin(Commons.AMAX(Math.Exp(Conflictbeforeadding), 0.000001), 636)
+            ConflictEstimate(i) = Commons.Amin(Commons.AMAX(Conflictbeforeadding, 0.000001), 636)
             HomicideEstimate(i) = Commons.Amin(Commons.AMAX(Math.Exp(Homicidebeforeadding), 0.000001), 208)
             WomenandChilEstimate(i) = Commons.Amin(Commons.AMAX(Math.Exp(Womenandchilbeforeadding), 0.000001), 21)
             PoliceEstimate(i) = Commons.Amin(Commons.AMAX(Math.Exp(Policebeforeadding), 0.000001), 2)
@@ -366,7 +366,7 @@ Partial Public Module SocioPol
             SVDTHSSELFHARM(i) = AMAX(SVDTHSSELFHARMTOT(i) / poptotalterm * 100000, 0)
             SOCIETALVIOLENCEDEATHS(i) = AMAX(SVDTHSSOCIETALVIOLENCETOT(i) / poptotalterm * 100000, 0)
 
-            Homicideindex(i) = ((SVDTHSCONFLICTTOT(i) * svindexm(i, 2)) + (SVDTHSOTHERINTERTOT(i) * svindexm(i, 5)) + (SVDTHSWOMENTOT(i) * svindexm(i, 4)) + (SVDTHSCHILTOT(i) * svindexm(i, 4)) + (SVDTHSPOLICSTOT(i) * svindexm(i, 3)) / (svindexm(i, 5) + svindexm(i, 2) + svindexm(i, 3) + svindexm(i, 4))) / POP(i)
+            Homicideindex(i) = (((SVDTHSCONFLICTTOT(i) * svindexm(i, 2)) + (SVDTHSOTHERINTERTOT(i) * svindexm(i, 5)) + (SVDTHSWOMENTOT(i) * svindexm(i, 4)) + (SVDTHSCHILTOT(i) * svindexm(i, 4)) + (SVDTHSPOLICSTOT(i) * svindexm(i, 3))) / (svindexm(i, 5) + svindexm(i, 2) + svindexm(i, 3) + svindexm(i, 4))) / POP(i)
 
             ' MaxHomicides must be nonzero here.
             Homicideindex(i) = Homicideindex(i) / MaxHomicides
