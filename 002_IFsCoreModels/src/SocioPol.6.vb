@@ -112,7 +112,7 @@ Partial Public Module SocioPol
       End If
 
       AnalFunc("State Failure from Internal War, all years",
-               {GDPPCP(iloc), polity, INFMOR(iloc), tradeopen, educ15term},
+               {GDPPCP(iloc), polity, infmorg, tradeopen, educ15term},
                indc, {"GDPPCP", "POLITY", "INFMOR", "tradeopen", "Educ25"}, context)
       indc = AMAX(0.001, indc)
       ' Unlike instability, war is shifted additively by the country term, not multiplied by a
