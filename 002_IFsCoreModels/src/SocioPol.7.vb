@@ -451,7 +451,7 @@ Partial Public Module SocioPol
 			DrugOpiateEst(i) = AMAX(0.002, Amin(100 * (Math.Exp(Zopiate) / (1 + Math.Exp(Zopiate))), 4.0))
 			AnalFunc("Prescription Drug Use prevalence versus health expenditure", {100 * (GDS(i, 2) + HLEXPENDPRIV(i)) / GDP(i)}, Zpresopioid, {"Healthexpenditure"}, context)
             DrugPrescriptionOpioidEst(i) = AMAX(0.002, Amin(100 * (Math.Exp(Zpresopioid) / (1 + Math.Exp(Zpresopioid))), 5.5))
-            DrugEstTot(i) = 100 * Math.Exp(-3.498 + 0.508 * Math.Log(sc(i) / POP(i)) + 1.245 * Math.Log(YTHBULGE(i))) / (1 + Math.Exp(-3.498 + 0.508 * Math.Log(C(i) / POP(i)) + 1.245 * Math.Log(YTHBULGE(i))))
+            DrugEstTot(i) = 100 * Math.Exp(-3.498 + 0.508 * Math.Log(C(i) / POP(i)) + 1.245 * Math.Log(YTHBULGE(i))) / (1 + Math.Exp(-3.498 + 0.508 * Math.Log(C(i) / POP(i)) + 1.245 * Math.Log(YTHBULGE(i))))
 			SDRUGUSEAMPHETAMINE(i) = DRUGUSEAMPHETAMINE(i)
 			SDRUGUSECOCAINE(i) = DRUGUSECOCAINE(i)
 			SDRUGUSEOPIATES(i) = DRUGUSEOPIATES(i)
