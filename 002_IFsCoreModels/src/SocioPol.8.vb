@@ -294,7 +294,7 @@ Partial Public Module SocioPol
             End If
             ' The table R&D value is scaled by the country multiplier.
             predrandd *= randdexpm(q)
-            gkcomp(7) = gk(q, 7)
+            gkcomp(7) = igk(q, 7)
 
             For r = 1 To NGovExp
                 GKShift = ConvergeOverTime(gkri(q, r), 1.0, 75)
@@ -626,7 +626,7 @@ Partial Public Module SocioPol
                     LenWar(r, q) = LenWar(q, r)
                 End If
 
-                If LenWar(q, r) > 0 Then 'War ongoing
+                If LenWar(q, r) > 0 And q <= r Then 'War ongoing
                     If LenWar(q, r) = 1 Then 'last year of war
                         ' A peace period of 1 to 13 years starts in the war's last year.
                         nowarper(q, r) = Convert.ToInt32(Rnd * 12) + 1
@@ -636,7 +636,7 @@ Partial Public Module SocioPol
                     LenWar(r, q) = LenWar(q, r)
                 End If
 
-                If nowarper(q, r) > 0 Then
+                If nowarper(q, r) > 0 And q <= r Then
                     nowarper(q, r) = nowarper(q, r) - 1
                     nowarper(r, q) = nowarper(q, r)
                 End If
