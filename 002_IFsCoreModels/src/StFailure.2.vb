@@ -413,14 +413,17 @@ Partial Public Module StFailure
 
                         For x = 1 To gps
                             yTmp = (baseYrm - 1 + x).ToString.Trim
-                            valInt = SFPITFWarEvarray(c)(CShort(yTmp) - LEW(0)).GetValueOrDefault
+                            valInt = SFPITFWarEvarray(c)(CShort(yTmp) - LEW(0))
                             If Not valInt.HasValue Then
                                 valInt = 0.0
                             Else
                                 stLastM += 1
                             End If
 
-                            valMat = SFPITFGenocideEvarray(c)(CShort(yTmp) - LEG(0)).GetValueOrDefault
+                            valMat = 0.0
+                            If LEG.Contains(CShort(yTmp)) Then
+                                valMat = SFPITFGenocideEvarray(c)(CShort(yTmp) - LEG(0)).GetValueOrDefault
+                            End If
                             valStab = SFPITFRevolWarEvarray(c)(CShort(yTmp) - LER(0)).GetValueOrDefault
 
                             If (valInt + valMat + valStab > 0.01) Then
@@ -585,7 +588,7 @@ Partial Public Module StFailure
                                 cstLastK += 1
                                 valConsM = valConsM + valCsp + valCons
 
-                                tsq = "UPDATE [SeriesSFPITFConsolidatedMag] SET [" & yTmp & "] = " & (valCsp + valCons).Value & " WHERE Country = @country"
+                                tsq = "UPDATE [SeriesSFPITFConsolidatedMag] SET [" & yTmp & "] = " & (valCsp + valCons).Value.ToString(System.Globalization.CultureInfo.InvariantCulture) & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
@@ -822,56 +825,56 @@ Partial Public Module StFailure
 
 
                                 tsq = "UPDATE [SeriesSFPITFInternalWarEvProb] SET [" & yTit & "] = "
-                                If valWar >= 0 Then tsq = tsq & valWar.ToString Else tsq = tsq & " Null"
+                                If valWar >= 0 Then tsq = tsq & valWar.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
                                 tsq = "UPDATE [SeriesSFPITFDomInstabilityEvProb] SET [" & yTit & "] = "
-                                If valNoW >= 0 Then tsq = tsq & valNoW.ToString Else tsq = tsq & " Null"
+                                If valNoW >= 0 Then tsq = tsq & valNoW.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
                                 tsq = "UPDATE [SeriesSFPITFConsolidatedEvProb] SET [" & yTit & "] = "
-                                If valCwar >= 0 Then tsq = tsq & valCwar.ToString Else tsq = tsq & " Null"
+                                If valCwar >= 0 Then tsq = tsq & valCwar.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
                                 tsq = "UPDATE [SeriesSFPITFInternalWarY1Prob] SET [" & yTit & "] = "
-                                If valWarY1 >= 0 Then tsq = tsq & valWarY1.ToString Else tsq = tsq & " Null"
+                                If valWarY1 >= 0 Then tsq = tsq & valWarY1.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
                                 tsq = "UPDATE [SeriesSFPITFDomInstabilityY1Prob] SET [" & yTit & "] = "
-                                If valNoWY1 >= 0 Then tsq = tsq & valNoWY1.ToString Else tsq = tsq & " Null"
+                                If valNoWY1 >= 0 Then tsq = tsq & valNoWY1.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
                                 tsq = "UPDATE [SeriesSFPITFConsolidatedY1Prob] SET [" & yTit & "] = "
-                                If valConY1 >= 0 Then tsq = tsq & valConY1.ToString Else tsq = tsq & " Null"
+                                If valConY1 >= 0 Then tsq = tsq & valConY1.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
 
                                 tsq = "UPDATE [SeriesSFPITFInternalWarMagAvg] SET [" & yTit & "] = "
-                                If valIntS >= 0 Then tsq = tsq & valIntS.ToString Else tsq = tsq & " Null"
+                                If valIntS >= 0 Then tsq = tsq & valIntS.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
                                 tsq = "UPDATE [SeriesSFPITFDomInstabilityMagAvg] SET [" & yTit & "] = "
-                                If valWarT >= 0 Then tsq = tsq & valWarT.ToString Else tsq = tsq & " Null"
+                                If valWarT >= 0 Then tsq = tsq & valWarT.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
                                 tsq = "UPDATE [SeriesSFPITFConsolidatedMagAvg] SET [" & yTit & "] = "
-                                If valConsM >= 0 Then tsq = tsq & valConsM.ToString Else tsq = tsq & " Null"
+                                If valConsM >= 0 Then tsq = tsq & valConsM.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
                                 tsq = tsq & " WHERE Country = @country"
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
@@ -899,6 +902,7 @@ Partial Public Module StFailure
                             valInt = SFPITFWarEvarray(c)(xco)
                             If Not valInt.HasValue Then valInt = 0.0
 
+                            valGenEv = Nothing
                             If LEG.Contains(CShort(yTmp)) Then
                                 xco = getYearIdx(LEG, CShort(yTmp))
                                 valGenEv = SFPITFGenocideEvarray(c)(xco)
@@ -931,6 +935,7 @@ Partial Public Module StFailure
                             valWarM = SFPITFWararray(c)(xco)
                             If Not valWarM.HasValue Then valWarM = 0.0
 
+                            valGenM = Nothing
                             If LMG.Contains(CShort(yTmp)) Then
                                 xco = getYearIdx(LMG, CShort(yTmp))
                                 valGenM = SFPITFGenocidearray(c)(xco)
@@ -947,7 +952,7 @@ Partial Public Module StFailure
 
                             valSumM = valWarM + valGenM + valRevM + valRegM
 
-                            tsq = "UPDATE [SeriesSFPITFConsolidatedMag] SET [" & yTmp & "] = " & valSumM.Value & " WHERE Country = @country"
+                            tsq = "UPDATE [SeriesSFPITFConsolidatedMag] SET [" & yTmp & "] = " & valSumM.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) & " WHERE Country = @country"
 
                             dbcmd.CommandText = tsq
                             dbcmd.ExecuteNonQuery()
