@@ -61,7 +61,8 @@ Partial Public Module Population
 
       Return regionGroups.ToDictionary(Function(grp) grp.RegionId,
                                        Function(grp)
-                                         Dim avg As Single? = grp.Data.Sum(Function(p) p.Value * p.Weight) / grp.TotalWeight
+                                         Dim weight As Single? = grp.Data.Where(Function(p) p.Value.HasValue).Sum(Function(p) p.Weight)
+                                         Dim avg As Single? = If(weight.GetValueOrDefault() > 0, grp.Data.Sum(Function(p) p.Value * p.Weight) / weight, Nothing)
                                          ' A null average stays null instead of being clamped.
                                          If Not avg.HasValue Then Return CType(Nothing, Single?)
                                          ' Clamped to the series range, e.g. a TFR average of 15
