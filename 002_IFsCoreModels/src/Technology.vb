@@ -53,11 +53,11 @@ Public Module Technology
             End If
 
 
-            AITASK(c) = AMAX(Amin(AITASK(c), 10), 0)
-
             ' The rate is a percentage applied to last year's value held in SAITASK. For
             ' example, 4 with a rate of 10 becomes 4.4.
             AITASK(c) = SAITASK(c) * (1 + AITASKGR(c) / 100)
+
+            AITASK(c) = AMAX(Amin(AITASK(c), 10), 0)
 
             ' The new value is stored so that next year's damping and compounding start from
             ' it.
