@@ -525,7 +525,7 @@ Partial Public Module ValuesData
                         Buckets.Count
                     ' historic
                     '-----------------------------
-                    For Each param In From g In db.GlobalParametersMult Where g.ParameterName _
+                    For Each param In From g In db.GlobalParametersMultHist Where g.ParameterName _
                          = "mfpeconints"
                         ' Rows sharing a Dimension2 overwrite each other across all regions and
                         ' years, as in the other region-wide blocks.
