@@ -123,8 +123,10 @@ Partial Public Module Water
                 Debug.WriteLine("Need to fix LANDIRAREAACTUAL > LANDIRAREAEQUIP in Preprocessor for " & GRPS(1, aa) & "- Water Module")
             End If
             slandirareaactual(aa) = LANDIRAREAACTUAL(aa)
-            WatDemAgRatIrAreaI(aa) = WATDEMAND(aa, 3) * 1000000.0F / LANDIRAREAACTUAL(aa)
-            WatDemAgRatIrAreaDrift(aa) = (WATDEMAND(aa, 3) * 1000000.0F) / LANDIRAREAACTUAL(aa)
+            If LANDIRAREAACTUAL(aa) <> 0 Then
+                WatDemAgRatIrAreaI(aa) = WATDEMAND(aa, 3) * 1000000.0F / LANDIRAREAACTUAL(aa)
+                WatDemAgRatIrAreaDrift(aa) = (WATDEMAND(aa, 3) * 1000000.0F) / LANDIRAREAACTUAL(aa)
+            End If
             municipalwatdemandpc(aa) = WATDEMAND(aa, 1) / SPOPURBAN(aa)
             UrbanPercent(aa) = SPOPURBAN(aa) / POP(aa)
             Urbanpercentsmooth(aa) = UrbanPercent(aa)
@@ -212,7 +214,9 @@ Partial Public Module Water
             iwatwithdfossilground(aa) = WATERWITHDRAWAL(aa, 3)
             ' This is the share of treated wastewater that is reused, WASTEWATERSUPPLY column 3
             ' over column 2.
-            ReusedPortionTreated(aa) = WASTEWATERSUPPLY(aa, 3) / WASTEWATERSUPPLY(aa, 2)
+            If WASTEWATERSUPPLY(aa, 2) <> 0 Then
+                ReusedPortionTreated(aa) = WASTEWATERSUPPLY(aa, 3) / WASTEWATERSUPPLY(aa, 2)
+            End If
             sSecondaryWater(aa) = WASTEWATERSUPPLY(aa, 2) - WASTEWATERSUPPLY(aa, 3)
             ' Drawdown starts at 1, and the change in the demand-supply ratio also starts at 1.
             drawdown(aa) = 1
