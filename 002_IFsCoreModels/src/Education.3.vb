@@ -352,6 +352,7 @@ Partial Public Module Education
                         Else
                             TbName = "GDP/Capita (PPP) Versus Tertiary Gross Intake Rate Female (2000)"
                         End If
+                        Commons.XYTABL(TbName, GDPPCP(IREG), RegCoeff, context)
                     Else
                         If igender = 1 Then
                             Commons.AnalFunc("Ter Intake Male versus Sec Grads 20 to 24 Male, GDPPCP(Log) (Most Recent)", New Single() {EDSECPER20TO24(IREG, igender), GDPPCP(IREG)}, RegCoeff, {"EDSECPER20TO24 (Male)", "GDPPCP (Log)"}, context)
@@ -446,9 +447,9 @@ Partial Public Module Education
             Next
             Commons.sErrorSub = "IFsEduc All Years but First Expenditure " & IFUN & " : "
             For IREG = 1 To NR
-                ' The region name is appended, so the error tag ends with the region being
+                ' The region name follows the prefix, so the error tag ends with the region being
                 ' processed.
-                Commons.sErrorSub = Commons.sErrorSub & GRPS(1, IREG)
+                Commons.sErrorSub = "IFsEduc All Years but First Expenditure " & IFUN & " : " & GRPS(1, IREG)
 
                 PerStudentCostCalc(IREG, edexpperPriShift(IREG), sEdPriPTR(IREG), iEDEXPERPRI(IREG), iAS_EDEXPERPRI(IREG), sCostPerDelta(IREG, 1), edexpperSecLowrShift(IREG), iEDEXPERSECLOWR(IREG), iAS_EDEXPERSECLOWR(IREG), sCostPerDelta(IREG, 2), edexpperSecUpprShift(IREG), sedexpperSecUpprShift(IREG), iEDEXPERSECUPPR(IREG), iAS_EDEXPERSECUPPR(IREG), sCostPerDelta(IREG, 3), YrsAhead_USec(IREG), sedexpperTerShift(IREG), edexpperTerShift(IREG), iEDEXPERTER(IREG), iAS_EDEXPERTER(IREG), sCostPerDelta(IREG, 4), YrsAhead_Ter(IREG), context)
             Next
@@ -466,6 +467,7 @@ Partial Public Module Education
                         Else
                             TbName = "GDP/Capita (PPP) Versus Tertiary Gross Intake Rate Female (2000)"
                         End If
+                        Commons.XYTABL(TbName, GDPPCP(IREG), RegCoeff, context)
                     Else
                         If igender = 1 Then
                             Commons.AnalFunc("Ter Intake Male versus Sec Grads 20 to 24 Male, GDPPCP(Log) (Most Recent)", New Single() {sEDSECPER20to24(IREG, igender), GDPPCP(IREG)}, RegCoeff, {"EDSECPER20TO24 (Male)", "GDPPCP (Log)"}, context)
@@ -587,7 +589,7 @@ Partial Public Module Education
 
             Commons.sErrorSub = "IFsEduc All years but First After Budget: Tertiary " & IFUN
             For IREG = 1 To NR
-                Commons.sErrorSub = Commons.sErrorSub & ": " & GRPS(1, IREG)
+                Commons.sErrorSub = "IFsEduc All years but First After Budget: Tertiary " & IFUN & ": " & GRPS(1, IREG)
                 Dim sur2 As Single
                 Dim Chg1 As Single
                 ' With the budget off, intake and graduation keep the values computed above.
@@ -738,7 +740,7 @@ NsxTer:
 
         Commons.sErrorSub = "Education Saving Values : "
         For IREG = 1 To NR
-            Commons.sErrorSub = Commons.sErrorSub & GRPS(1, IREG)
+            Commons.sErrorSub = "Education Saving Values : " & GRPS(1, IREG)
 
             ' Without an active goal, the goal expenditure follows the first-year primary cost.
             If edprigoalexperon(IREG) = 0 Then edprigoalexper(IREG) = EDEXPERPRII(IREG)
