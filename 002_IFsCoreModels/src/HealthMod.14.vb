@@ -961,11 +961,12 @@ Partial Public Module HealthMod
         ' Driver values are recorded only from the second year, stamped with year IY +
         ' FirstYear - 1; IY = 3 gives FirstYear + 2.
         If IY > 1 Then
+            Dim pyear = IY + FirstYear - 1
             If hlmlnsw > 0 Then
                 If MultiThreading Then
-                    ' The queued insert runs later on the buffer and reads the array as it is
-                    ' then. This method does not write malnRecords after posting.
-                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(malnRecords, NR, IY + FirstYear - 1, "MALNCHP"))
+                    ' The queued insert runs later on the buffer, so it gets the year taken now.
+                    ' This method does not write malnRecords after posting.
+                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(malnRecords, NR, pyear, "MALNCHP"))
                 Else
                     ifsPopWorkDB.BulkInsertHLProxDrivers(malnRecords, NR, IY + FirstYear - 1, "MALNCHP")
                 End If
@@ -973,8 +974,9 @@ Partial Public Module HealthMod
 
             If hlobsw > 0 Then
                 If MultiThreading Then
-                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(bmiRecords, NR, IY + FirstYear - 1, "HLBMI", 2))
-                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDriversT(bmiRecords, popgdr, NR, IY + FirstYear - 1, "HLBMI"))
+                    Dim popgdrCopy = CopyOfArray(popgdr)
+                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(bmiRecords, NR, pyear, "HLBMI", 2))
+                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDriversT(bmiRecords, popgdrCopy, NR, pyear, "HLBMI"))
                 Else
                     ifsPopWorkDB.BulkInsertHLProxDrivers(bmiRecords, NR, IY + FirstYear - 1, "HLBMI", 2)
                     ifsPopWorkDB.BulkInsertHLProxDriversT(bmiRecords, popgdr, NR, IY + FirstYear - 1, "HLBMI")
@@ -984,23 +986,25 @@ Partial Public Module HealthMod
             ' Only switch value 1 fills solfuelRecords.
             If hlsolfuelsw = 1 Then
                 If MultiThreading Then
-                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(solfuelRecords, NR, IY + FirstYear - 1, "ENSOLFUEL"))
+                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(solfuelRecords, NR, pyear, "ENSOLFUEL"))
                 Else
                     ifsPopWorkDB.BulkInsertHLProxDrivers(solfuelRecords, NR, IY + FirstYear - 1, "ENSOLFUEL")
                 End If
             End If
             If hlpm2pt5sw > 0 Then
                 If MultiThreading Then
-                    ' SENVPM2PT5DDF and SHLSTUNTCHLDDF are not local, so any write to them
-                    ' before the queued insert runs reaches the database.
-                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(Environment.SENVPM2PT5DDF, NR, IY + FirstYear - 1, "ENVPM2PT5"))
+                    ' SENVPM2PT5DDF and SHLSTUNTCHLDDF are not local, so the queued inserts get
+                    ' copies of them as they are now.
+                    Dim pm25Copy = CopyOfArray(Environment.SENVPM2PT5DDF)
+                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(pm25Copy, NR, pyear, "ENVPM2PT5"))
                 Else
                     ifsPopWorkDB.BulkInsertHLProxDrivers(Environment.SENVPM2PT5DDF, NR, IY + FirstYear - 1, "ENVPM2PT5")
                 End If
             End If
             If hlstuntchlsw > 0 Then
                 If MultiThreading Then
-                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(SHLSTUNTCHLDDF, NR, IY + FirstYear - 1, "HLSTUNTCHL"))
+                    Dim stuntchlCopy = CopyOfArray(SHLSTUNTCHLDDF)
+                    ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(stuntchlCopy, NR, pyear, "HLSTUNTCHL"))
                 Else
                     ifsPopWorkDB.BulkInsertHLProxDrivers(SHLSTUNTCHLDDF, NR, IY + FirstYear - 1, "HLSTUNTCHL")
                 End If
