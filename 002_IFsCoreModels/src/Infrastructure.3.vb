@@ -257,12 +257,13 @@ Partial Public Module Infrastructure
         Next
 
         ' The rows are written for the year before the current one, and only when both switches
-        ' are below 1. The delegates read SANITATION and WATSAFE when they run, not when they are
-        ' posted.
+        ' are below 1. The delegates run later, so they get the year and copies of SANITATION and
+        ' WATSAFE as they are when posted.
         If watsafenewsw < 1 And watsafefwdsw < 1 Then
             If MultiThreading Then
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(SANITATION, NR, CShort(IY + FirstYear) - 1, "SANITATION", 3))
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(WATSAFE, NR, CShort(IY + FirstYear) - 1, "WATSAFE", 3))
+            Dim sanCopy = DirectCast(SANITATION.Clone(), Single(,)), watCopy = DirectCast(WATSAFE.Clone(), Single(,)), proxYear = CShort(IY + FirstYear) - 1
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(sanCopy, NR, proxYear, "SANITATION", 3))
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(watCopy, NR, proxYear, "WATSAFE", 3))
             Else
                 ifsPopWorkDB.BulkInsertHLProxDrivers(SANITATION, NR, CShort(IY + FirstYear) - 1, "SANITATION", 3)
                 ifsPopWorkDB.BulkInsertHLProxDrivers(WATSAFE, NR, CShort(IY + FirstYear) - 1, "WATSAFE", 3)
