@@ -655,12 +655,12 @@ Partial Public Module Infrastructure
         ' Results are queued only when both switches are below 1. A Return from the multiplier
         ' checks inside the loop also skips these posts for the year.
         If DeclareVars.watsafenewsw < 1 And DeclareVars.watsafefwdsw < 1 Then
-            ' The lambdas read DeclareVars.SANITATION, DeclareVars.WATSAFE, NR, IY and FirstYear
-            ' when the buffer's consumer runs them, not when they are posted. Anything that
-            ' changes those before then changes what is stored and under which year.
+            ' The lambdas run later on the buffer's consumer, so they get the year and copies of
+            ' DeclareVars.SANITATION and DeclareVars.WATSAFE as they are when posted.
             If MultiThreading Then
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(DeclareVars.SANITATION, NR, CShort(IY + FirstYear) - 1, "SANITATION", 3))
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(DeclareVars.WATSAFE, NR, CShort(IY + FirstYear) - 1, "WATSAFE", 3))
+            Dim sanCopy = DirectCast(DeclareVars.SANITATION.Clone(), Single(,)), watCopy = DirectCast(DeclareVars.WATSAFE.Clone(), Single(,)), proxYear = CShort(IY + FirstYear) - 1
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(sanCopy, NR, proxYear, "SANITATION", 3))
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(watCopy, NR, proxYear, "WATSAFE", 3))
             Else
                 ifsPopWorkDB.BulkInsertHLProxDrivers(DeclareVars.SANITATION, NR, CShort(IY + FirstYear) - 1, "SANITATION", 3)
                 ifsPopWorkDB.BulkInsertHLProxDrivers(DeclareVars.WATSAFE, NR, CShort(IY + FirstYear) - 1, "WATSAFE", 3)
