@@ -276,11 +276,12 @@ Partial Public Module Infrastructure
 
         ' Bulk inserts to database
         If watsafenewsw > 0 Then
-            ' The posted lambda reads the module arrays when the buffer runs it, not when it is
-            ' posted. The year stored is IY + FirstYear - 1, so IY = 1 writes FirstYear.
+            ' The posted lambda runs later, so it gets the year and copies of the module arrays as
+            ' they are when posted. The year stored is IY + FirstYear - 1, so IY = 1 writes FirstYear.
             If MultiThreading Then
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(SANITATION2, NR, IY + FirstYear - 1, "SANITATION", 3))
-            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(WATSAFE2, NR, IY + FirstYear - 1, "WATSAFE", 3))
+            Dim sanCopy = DirectCast(SANITATION2.Clone(), Single(,)), watCopy = DirectCast(WATSAFE2.Clone(), Single(,)), proxYear = IY + FirstYear - 1
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(sanCopy, NR, proxYear, "SANITATION", 3))
+            ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(watCopy, NR, proxYear, "WATSAFE", 3))
             Else
                 ifsPopWorkDB.BulkInsertHLProxDrivers(SANITATION2, NR, IY + FirstYear - 1, "SANITATION", 3)
                 ifsPopWorkDB.BulkInsertHLProxDrivers(WATSAFE2, NR, IY + FirstYear - 1, "WATSAFE", 3)
