@@ -486,8 +486,8 @@ Partial Public Module SocioPol
             SVDTHSWOMEN(iw) = AMAX(SVDTHSWOMENTOT(iw) / WomenTerm * 100000, 0)
             SVDTHSSELFHARM(iw) = AMAX(SVDTHSSELFHARMTOT(iw) / poptotalterm * 100000, 0)
             SOCIETALVIOLENCEDEATHS(iw) = AMAX(SVDTHSSOCIETALVIOLENCETOT(iw) / poptotalterm * 100000, 0)
-            HOMICIDEINDEX(iw) = (SVDTHSCONFLICTTOT(iw) * svindexm(iw, 2) + SVDTHSOTHERINTERTOT(iw) * svindexm(iw, 5) + SVDTHSWOMENTOT(iw) * svindexm(iw, 4) +
-            SVDTHSCHILTOT(iw) * svindexm(iw, 4) + SVDTHSPOLICSTOT(iw) * svindexm(iw, 3) / (svindexm(iw, 5) + svindexm(iw, 2) + svindexm(iw, 3) + svindexm(iw, 4))) / POP(iw)
+            HOMICIDEINDEX(iw) = ((SVDTHSCONFLICTTOT(iw) * svindexm(iw, 2) + SVDTHSOTHERINTERTOT(iw) * svindexm(iw, 5) + SVDTHSWOMENTOT(iw) * svindexm(iw, 4) +
+            SVDTHSCHILTOT(iw) * svindexm(iw, 4) + SVDTHSPOLICSTOT(iw) * svindexm(iw, 3)) / (svindexm(iw, 5) + svindexm(iw, 2) + svindexm(iw, 3) + svindexm(iw, 4))) / POP(iw)
 
             HOMICIDEINDEX(iw) = HOMICIDEINDEX(iw) / MaxHomicides
 
