@@ -242,8 +242,10 @@ Partial Public Module Water
             watdemandagmc = 0.9 * IrrigAreaDemandTCM + 0.1 * DeclareVars.WATDEMAND(n, 3)
             ' This divides by actual irrigated area. It stays positive only while the stored
             ' actual percent and the area multiplier are above zero.
-            WatDemAgRatIrAreaDrift(n) = watdemandagmc * 1000000 / DeclareVars.LANDIRAREAACTUAL(n)
-            DeclareVars.WATDEMPERHA(n) = DeclareVars.WATDEMAND(n, 3) / DeclareVars.LANDIRAREAACTUAL(n) * 1000000
+            If DeclareVars.LANDIRAREAACTUAL(n) <> 0 Then
+                WatDemAgRatIrAreaDrift(n) = watdemandagmc * 1000000 / DeclareVars.LANDIRAREAACTUAL(n)
+                DeclareVars.WATDEMPERHA(n) = DeclareVars.WATDEMAND(n, 3) / DeclareVars.LANDIRAREAACTUAL(n) * 1000000
+            End If
             swatdemandag(n) = DeclareVars.WATDEMAND(n, 3)
             'v split the difference between previous was demand and irrigarea*bu
             DeclareVars.YLIMPACTWATPRICE(n) = Amin(1.5, AMAX(0.5, 1 + pcref * DeclareVars.watpricetoylelas(n)))
