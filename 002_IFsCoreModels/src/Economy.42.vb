@@ -290,10 +290,10 @@ Partial Public Module Economy
                                 asF2 = cagedstF(key)("Cohort" & (ag - 1).ToString)
                                 Dim asB2 As Single? = asM2 + asF2
 
-                                ' At ag = 16 (the 75_79 group) the population of all cohorts from
-                                ' 16 up to NCohorts is added, so that group's rate is applied to
-                                ' everyone older too.
-                                If ag = AGMax - 2 Then
+                                ' At ag = 17 (the 80 and over group) the population of all cohorts
+                                ' from 17 up to NCohorts is added, so that group's rate is applied
+                                ' to everyone older too.
+                                If ag = AGMax - 1 Then
                                     For aC = ag To NCohorts
                                         asB2 = asB2 + cagedstM(key)("Cohort" & aC.ToString) + cagedstF(key)("Cohort" & aC.ToString)
                                     Next
@@ -306,7 +306,7 @@ Partial Public Module Economy
                                 ' On the band's last group the count becomes a percentage of the
                                 ' band population. Example: 40 people at 10 and 60 at 20 give 4 +
                                 ' 12 = 16; with PopPovArr at 100 that is 16.
-                                If ag - 1 = agEnd(aTS) Or ag = AGMax - 2 Then
+                                If ag - 1 = agEnd(aTS) Or ag = AGMax - 1 Then
                                     PovRateArr(key)(aTS) = CSng(100 * PovRateArr(key)(aTS) / AMAX(0.000001, PopPovArr(key)(aTS)))
                                 End If
                             End If
