@@ -166,12 +166,18 @@ Public Class ProgramTestSuite
 		Assert.All(lines, Sub(l) Assert.InRange(Single.Parse(l(1), Globalization.CultureInfo.InvariantCulture), 3200.0F, 3500.0F))
 		Dim pop = Stored("POP")
 		Assert.NotEqual(pop(2015S, 1S), pop(2017S, 1S))
+		' The AI task scores stay on their scale of 0 to 10, also where the data set starts them
+		' above it.
+		Assert.All(Stored("AITASK").Where(Function(r) r.Key(0) > 2015S), Sub(r) Assert.InRange(r.Value.Value, 0.0F, 10.0F))
 	End Sub
 
 
 	<Fact>
 	Public Sub TestMain_historic()
 		Succeeds("5 2015 -1 false false 0 true")
+		' The first year's particulate concentration is the population-weighted mean of the member
+		' countries' series: India's region holds India alone.
+		Assert.Equal(14.33F, Stored("ENVPM2PT5")(1960S, CShort(Regions()("India"))).Value, 0.01F)
 		Succeeds("5 2015 -1 false false 1 true")
 
 		' One line a year of the history, the world's population growing from the data set's 1960.
