@@ -221,7 +221,7 @@ Partial Public Module Education
         Dim registrationdifference As Single
         Dim CurrentPopY0toNCP_propn As Single
         Dim GradeXOverage As Single
-        Dim tomato As Single
+        Dim postPrimaryAgeWeight As Single
         Dim cumulativeOverageInGr1 As Single
         Dim OverageInGr1Currtot As Single
         Dim FrontLoadingOverage As Single
@@ -333,8 +333,8 @@ Partial Public Module Education
                         If primaryentrants = 0 Then
                             GradeXOverage = 0
                         Else
-                            tomato = Commons.AMAX(0, pristudents(edprilen(R), R, g) - primarydirectentryrate * EDPRICR(R, g) - retention * (pr - (edprilen(R) + 1)))
-                            GradeXOverage = OverageInGr1Currtot * tomato / primaryentrants
+                            postPrimaryAgeWeight = Commons.AMAX(0, pristudents(edprilen(R), R, g) - primarydirectentryrate * EDPRICR(R, g) - retention * (pr - (edprilen(R) + 1)))
+                            GradeXOverage = OverageInGr1Currtot * postPrimaryAgeWeight / primaryentrants
                         End If
                         pristudentsbyage(pr, R, g) = (pristudentsbyage(pr, R, g) + GradeXOverage)    'and add to the number that progress from the grade below
                     Next pr
