@@ -476,12 +476,12 @@ Partial Public Module HealthMod
 
             If (cntx.HistoricMode) Then
                 ' This is a json multi-dimensional table with dimensions years
-                yearss = (From xxx In cntx.GetYears(series) Select xxx Order By xxx).ToArray
+                yearss = (From yr In cntx.GetYears(series) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(series, yearss)
 
-                For Each xxx In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, yearss, xxx, cntx.FirstYear, Commons.HistDist)
-                    CBMIF.Add(xxx, If(top, bmif(xxx)))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, yearss, reg, cntx.FirstYear, Commons.HistDist)
+                    CBMIF.Add(reg, If(top, bmif(reg)))
                 Next
             Else
                 ' endogenize value of BMI in the past given a user-selected slice of past BMI
@@ -500,12 +500,12 @@ Partial Public Module HealthMod
 
             If (cntx.HistoricMode) Then
                 ' This is a json multi-dimensional table with dimensions years
-                yearss = (From xxx In cntx.GetYears(series) Select xxx Order By xxx).ToArray
+                yearss = (From yr In cntx.GetYears(series) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(series, yearss)
 
-                For Each xxx In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, yearss, xxx, cntx.FirstYear, Commons.HistDist)
-                    CBMIM.Add(xxx, If(top, bmif(xxx)))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, yearss, reg, cntx.FirstYear, Commons.HistDist)
+                    CBMIM.Add(reg, If(top, bmif(reg)))
                 Next
             Else
                 ' endogenize value of BMI in the past given a user-selected slice of past BMIs
