@@ -135,12 +135,12 @@ Partial Public Module HealthMod
             ' second parameter
             If (cntx.HistoricMode) Then
                 newSeries = "SeriesIHMEPrevMalariaNumber"
-                years = (From i In cntx.GetYears(newSeries) Select i Order By i).ToArray
+                years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each hhh In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, hhh, cntx.FirstYear, Commons.HistDist)
-                    CHLMALARIAPREV.Add(hhh, If(top Is Nothing, 0, top / 1000000))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
+                    CHLMALARIAPREV.Add(reg, If(top Is Nothing, 0, top / 1000000))
                 Next
 
             Else
@@ -152,13 +152,13 @@ Partial Public Module HealthMod
             ' third parameter
             If (cntx.HistoricMode) Then
                 newSeries = "SeriesIHMEDthsMalar"
-                years = (From j In cntx.GetYears(newSeries) Select j Order By j).ToArray
+                years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each j8 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, j8, cntx.FirstYear, Commons.HistDist)
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
                     ' Deaths are stored unscaled, unlike incidence and prevalence.
-                    CHLMALARIAMORT.Add(j8, If(top, 0))
+                    CHLMALARIAMORT.Add(reg, If(top, 0))
                 Next
             Else
                 For Each [global] In (From s In cntx.GetSlice("SeriesIHMEDthsMalar", CShort(offset), policy) Select s.Key, s.Value)
@@ -169,12 +169,12 @@ Partial Public Module HealthMod
             'first parameter
             If (cntx.HistoricMode) Then
                 newSeries = "SeriesIHMEInciHIVNumber"
-                years = (From k In cntx.GetYears(newSeries) Select k Order By k).ToArray
+                years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each p1 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, p1, cntx.FirstYear, Commons.HistDist)
-                    CHLHIVINC.Add(p1, If(top Is Nothing, 0, top / 1000000))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
+                    CHLHIVINC.Add(reg, If(top Is Nothing, 0, top / 1000000))
                 Next
             Else
                 For Each [global] In (From s In cntx.GetSlice("SeriesIHMEInciHIVNumber", CShort(offset), policy) Select s.Key, s.Value)
@@ -184,12 +184,12 @@ Partial Public Module HealthMod
             ' second parameter
             If (cntx.HistoricMode) Then
                 newSeries = "SeriesIHMEPrevHIVNumber"
-                years = (From i8 In cntx.GetYears(newSeries) Select i8 Order By i8).ToArray
+                years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each i81 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, i81, cntx.FirstYear, Commons.HistDist)
-                    CHLHIVPREV.Add(i81, If(top Is Nothing, 0, top / 1000000))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
+                    CHLHIVPREV.Add(reg, If(top Is Nothing, 0, top / 1000000))
                 Next
             Else
                 Dim c = New With {Key .Key = "", Key .Value = New Single?} ' row of the query below
@@ -201,7 +201,7 @@ Partial Public Module HealthMod
             'third parameter
             If (cntx.HistoricMode) Then
                 newSeries = "SeriesIHMEDthsHIV"
-                years = (From k In cntx.GetYears(newSeries) Select k Order By k).ToArray
+                years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
                 For Each k81 In cntx.Regionalization.Keys
@@ -249,13 +249,13 @@ Partial Public Module HealthMod
                 years = (From t1 In cntx.GetYears(newSeries) Select t1 Order By t1).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each s1 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, s1, cntx.FirstYear, Commons.HistDist)
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
                     ' Both the observed coverage and the regression estimate are fractions here.
                     ' Times 100 gives percent, so 0.45 becomes 45, and the result is then clamped
                     ' to 0–100.
-                    CHLHIVART.Add(s1, If(top, regProj(s1)) * 100)
-                    CHLHIVART(s1) = ApplyBounds(CHLHIVART(s1), 0, 100)
+                    CHLHIVART.Add(reg, If(top, regProj(reg)) * 100)
+                    CHLHIVART(reg) = ApplyBounds(CHLHIVART(reg), 0, 100)
                 Next
             Else
                 For Each k In (From s In cntx.GetSlice("SeriesHealthUNAIDSARTCoverMidEst", CShort(offset), policy) Select s.Key, s.Value)
@@ -281,12 +281,12 @@ Partial Public Module HealthMod
                 years = (From t1 In cntx.GetYears(newSeries) Select t1 Order By t1).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each s1 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, s1, cntx.FirstYear, Commons.HistDist)
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
                     ' Condom use is not multiplied by 100. The observed value or the estimate is
                     ' stored as it comes and then clamped to 0–100.
-                    CHLCONDOMUSE.Add(s1, If(top, regProj(s1)))
-                    CHLCONDOMUSE(s1) = ApplyBounds(CHLCONDOMUSE(s1), 0, 100)
+                    CHLCONDOMUSE.Add(reg, If(top, regProj(reg)))
+                    CHLCONDOMUSE(reg) = ApplyBounds(CHLCONDOMUSE(reg), 0, 100)
                 Next
             Else
                 For Each k In (From s In cntx.GetSlice("SeriesHealthHIVMenCondUse", CShort(offset), policy) Select s.Key, s.Value)
@@ -343,9 +343,9 @@ Partial Public Module HealthMod
                 years = (From t1 In cntx.GetYears(newSeries) Select t1 Order By t1).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each s1 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, s1, cntx.FirstYear, Commons.HistDist)
-                    CHLSMOKINGFEM.Add(s1, If(top, regProj(s1)))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
+                    CHLSMOKINGFEM.Add(reg, If(top, regProj(reg)))
                 Next
             Else
                 For Each k In (From s In cntx.GetSlice("SeriesHealthSmokingFemalesSI", CShort(offset), policy) Select s.Key, s.Value)
@@ -371,9 +371,9 @@ Partial Public Module HealthMod
                 years = (From t1 In cntx.GetYears(newSeries) Select t1 Order By t1).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each s1 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, s1, cntx.FirstYear, Commons.HistDist)
-                    CHLSMOKINGMALE.Add(s1, If(top, regProj(s1)))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
+                    CHLSMOKINGMALE.Add(reg, If(top, regProj(reg)))
                 Next
 
             Else
@@ -389,12 +389,12 @@ Partial Public Module HealthMod
 
             If (cntx.HistoricMode) Then
                 newSeries = "SeriesHealthSmokingTCS"
-                years = (From j In cntx.GetYears(newSeries) Select j Order By j).ToArray
+                years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
                 vals = cntx.GetDice(newSeries, years)
 
-                For Each j8 In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, years, j8, cntx.FirstYear, Commons.HistDist)
-                    CTCS.Add(j8, If(top, 0))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, years, reg, cntx.FirstYear, Commons.HistDist)
+                    CTCS.Add(reg, If(top, 0))
                 Next
             Else
                 For Each g In (From e In cntx.GetSlice("SeriesHealthSmokingTCS", CShort(offset), policy) Select e.Key, e.Value)
@@ -425,9 +425,9 @@ Partial Public Module HealthMod
                 yearss = (From v In cntx.GetYears(series) Select v Order By v).ToArray
                 vals = cntx.GetDice(series, yearss)
 
-                For Each xx In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, yearss, xx, cntx.FirstYear, Commons.HistDist)
-                    CHLOBESITYFEM.Add(xx, If(top, regProj(xx)))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, yearss, reg, cntx.FirstYear, Commons.HistDist)
+                    CHLOBESITYFEM.Add(reg, If(top, regProj(reg)))
                 Next
             Else
                 ' endogenize value of obesity rate in past given a user-selected slice of past obesity rates
@@ -453,9 +453,9 @@ Partial Public Module HealthMod
                 yearss = (From v In cntx.GetYears(series) Select v Order By v).ToArray
                 vals = cntx.GetDice(series, yearss)
 
-                For Each xx In cntx.Regionalization.Keys
-                    top = getClosestYrVal(vals, yearss, xx, cntx.FirstYear, Commons.HistDist)
-                    CHLOBESITYMALE.Add(xx, If(top, regProj(xx)))
+                For Each reg In cntx.Regionalization.Keys
+                    top = getClosestYrVal(vals, yearss, reg, cntx.FirstYear, Commons.HistDist)
+                    CHLOBESITYMALE.Add(reg, If(top, regProj(reg)))
                 Next
             Else
                 ' endogenize value of obesity rate in past given a user-selected slice of past obesity rates
@@ -1463,7 +1463,7 @@ Partial Public Module HealthMod
             historic = cntx.GetSlice("SeriesMalnChilSAMCuredAdmission", "Earliest")
             known = cntx.GetSlice("SeriesMalnChilSAMCuredAdmission", cntx.BaseYear, CoalescePolicy.MostRecent)
             newSeries = "SeriesMalnChilSAMCuredAdmission"
-            years = (From i In cntx.GetYears(newSeries) Select i Order By i).ToArray
+            years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
             vals = cntx.GetDice(newSeries, years)
 
 
@@ -1494,7 +1494,7 @@ Partial Public Module HealthMod
             historic = cntx.GetSlice("SeriesUnder5MortRateIHME", "Earliest")
             known = cntx.GetSlice("SeriesUnder5MortRateIHME", cntx.BaseYear, CoalescePolicy.MostRecent)
             newSeries = "SeriesUnder5MortRateIHME"
-            years = (From i In cntx.GetYears(newSeries) Select i Order By i).ToArray
+            years = (From yr In cntx.GetYears(newSeries) Select yr Order By yr).ToArray
             vals = cntx.GetDice(newSeries, years)
 
             For Each r In cntx.Regionalization.Keys
