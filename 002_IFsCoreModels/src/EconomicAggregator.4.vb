@@ -486,14 +486,14 @@ Partial Public Module Economy
                 ' after all countries.
                 If (cntx.HistoricMode) Then
                     db2.Clear(GetType(IFsIOCoefCalcCountryEnAdjHist))
-                    For Each ccc In cntx.Regionalization.Keys
-                        SaveIntsCtryValsToIFsDb(ccc, FIPSCodes(ccc), cntx, db2.IFsIOCoefCalcCountryEnAdjHist, AxMat)
+                    For Each country In cntx.Regionalization.Keys
+                        SaveIntsCtryValsToIFsDb(country, FIPSCodes(country), cntx, db2.IFsIOCoefCalcCountryEnAdjHist, AxMat)
                     Next
                     db2.Flush()
                 Else
                     db2.Clear(GetType(IFsIOCoefCalcCountryEnAdj))
-                    For Each ccc In cntx.Regionalization.Keys
-                        SaveIntsCtryValsToIFsDb(ccc, FIPSCodes(ccc), cntx, db2.IFsIOCoefCalcCountryEnAdj, AxMat)
+                    For Each country In cntx.Regionalization.Keys
+                        SaveIntsCtryValsToIFsDb(country, FIPSCodes(country), cntx, db2.IFsIOCoefCalcCountryEnAdj, AxMat)
                     Next
                     db2.Flush()
                 End If
@@ -501,10 +501,10 @@ Partial Public Module Economy
 
             ' Element-wise copy, so AMatCountry keeps its own arrays, now holding the capped
             ' coefficients.
-            For Each ccc In cntx.Regionalization.Keys
+            For Each country In cntx.Regionalization.Keys
                 For i = 1 To cntx.NSec()
                     For j = 1 To cntx.NSec()
-                        AMatCountry(ccc)(i, j) = AxMat(ccc)(i, j)
+                        AMatCountry(country)(i, j) = AxMat(country)(i, j)
                     Next
                 Next
             Next
