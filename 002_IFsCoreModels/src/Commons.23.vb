@@ -74,7 +74,7 @@ Partial Public Module Commons
             Dim TMax As Short
             Dim filename As String
             Dim ddoc As Dictionary(Of String, Single)
-            Dim dddims As Dictionary(Of String, Integer)
+            Dim thirdDimIds As Dictionary(Of String, Integer)
             Dim dframes As Dictionary(Of String, IDataframe)
             Dim svc As IStorageService
             Dim store As IStorage
@@ -92,7 +92,7 @@ Partial Public Module Commons
             End If
 
             ddoc = New Dictionary(Of String, Single)
-            dddims = New Dictionary(Of String, Integer)
+            thirdDimIds = New Dictionary(Of String, Integer)
 
             Dim ifs_sqlite_conn As DbConnection
 
@@ -123,7 +123,7 @@ Partial Public Module Commons
                         ' positive values are recorded with their dimension id.
                         If pd.Dim3.HasValue Then
                             If pd.Dim3 > 0 Then
-                                dddims.Add(pd.ParameterName, CInt(pd.Dim3))
+                                thirdDimIds.Add(pd.ParameterName, CInt(pd.Dim3))
                             End If
                         End If
                     Next
@@ -1483,7 +1483,7 @@ Partial Public Module Commons
 
                             ' Parameters without a Dim3 entry are country by country: both
                             ' sides have NR entries and are looked up in list 1.
-                            If Not dddims.ContainsKey(datVarName) Then
+                            If Not thirdDimIds.ContainsKey(datVarName) Then
                                 dim2 = CShort(NR)
                                 dim3 = CShort(NR)
                                 dim1endidx = dim2
@@ -1723,7 +1723,7 @@ Partial Public Module Commons
                                 ' is that Dim3 value.
                                 dim2 = CShort(NR)
                                 dim3 = CShort(NR)
-                                dim4 = CShort(context.GetDimension(dddims(datVarName)).Buckets.Count)
+                                dim4 = CShort(context.GetDimension(thirdDimIds(datVarName)).Buckets.Count)
                                 dim1endidx = dim2
 
                                 cntry = fields(lineStartIdx).Replace("""", "").Trim()
@@ -1879,7 +1879,7 @@ Partial Public Module Commons
                                 ' Dim3 for this parameter.
                                 If Int32.TryParse(pcountry, cntryIdx3) = False Then
                                     dim2dim3totidx = dim4 + 1
-                                    dimId = dddims(datVarName)
+                                    dimId = thirdDimIds(datVarName)
                                     tempthirdcountry = pcountry
 
                                     For grpLoop = 1 To dim2dim3totidx
@@ -1924,7 +1924,7 @@ Partial Public Module Commons
                                 Else
                                     ' A numeric third index is turned back into its name from
                                     ' the parameter's own dimension.
-                                    tempthirdcountry = GRPS(dddims(datVarName), cntryIdx3)
+                                    tempthirdcountry = GRPS(thirdDimIds(datVarName), cntryIdx3)
                                 End If
 
                                 If fields(lineStartIdx).Replace("""", "").Contains(":") Then
