@@ -66,15 +66,15 @@ Partial Public Module Population
                 ' The regression is built only from the countries collected above.
                 CHHSIZE_INTENSITY = cntx.GetRegression("Population Age Ratio Versus Households Intensity (1960)").ToEstimator(CType(THHSIZE_D, IDictionary(Of String, Single?)))
 
-                Dim aaa As Single?
+                Dim intensity As Single?
                 For Each region In cntx.Regionalization.Keys
                     If CHHSIZE.ContainsKey(region) Then
                     Else
                         ' Intensity is households per person, so its reciprocal is the size. For
                         ' example, 0.25 gives 4.0. The series estimator is used when there is no
                         ' age ratio.
-                        If THHSIZE_D(region).HasValue Then aaa = CHHSIZE_INTENSITY.Invoke(region) Else aaa = SHHSIZE.Invoke(region)
-                        CHHSIZE.Add(region, 1 / AMAX(0.000001, aaa))
+                        If THHSIZE_D(region).HasValue Then intensity = CHHSIZE_INTENSITY.Invoke(region) Else intensity = SHHSIZE.Invoke(region)
+                        CHHSIZE.Add(region, 1 / AMAX(0.000001, intensity))
                     End If
                     ' Every country, data-derived or estimated, is held to between 1 and 10
                     ' persons.
@@ -83,16 +83,16 @@ Partial Public Module Population
 
             Else
                 CHHSIZE_INTENSITY = cntx.GetEstimator("HHSIZE_INTENSITY")
-                Dim aaa As Single?
+                Dim intensity As Single?
                 ' The join keeps only countries that also appear in CPOP.
                 For Each kvp In From s In cntx.GetSlice("SeriesHouseholds", cntx.FirstYear, Data.CoalescePolicy.Null) Join w In CPOP On s.Key Equals w.Key
                                 Select s.Key, s.Value, Pop = w.Value
                     If kvp.Value Is Nothing Or kvp.Pop Is Nothing Then
-                        aaa = CHHSIZE_INTENSITY.Invoke(kvp.Key)
+                        intensity = CHHSIZE_INTENSITY.Invoke(kvp.Key)
                         ' If the intensity estimator has no value, fall back to the series
                         ' estimator.
-                        If aaa Is Nothing Then aaa = SHHSIZE.Invoke(kvp.Key)
-                        CHHSIZE.Add(kvp.Key, ApplyLimits(1 / AMAX(aaa, 0.000001), 1, 10))
+                        If intensity Is Nothing Then intensity = SHHSIZE.Invoke(kvp.Key)
+                        CHHSIZE.Add(kvp.Key, ApplyLimits(1 / AMAX(intensity, 0.000001), 1, 10))
                     Else
                         CHHSIZE.Add(kvp.Key, ApplyLimits(kvp.Pop / AMAX(kvp.Value, 0.000001), 1, 10))
                     End If
