@@ -158,8 +158,8 @@ Partial Public Module HealthMod
                     ' Queued actions run later, so they get the year and copies of the driver
                     ' arrays as they are now. NormFactors and Factors are set only here.
                     Dim pyear = IY + FirstYear - 1
-                    Dim malnCopy = CopyOfArray(MALNCHP), bmiCopy = CopyOfArray(HLBMI), popgdrCopy = CopyOfArray(popgdr)
-                    Dim solfuelCopy = CopyOfArray(ENSOLFUEL), pm25Copy = CopyOfArray(ENVPM2PT5), stuntchlCopy = CopyOfArray(HLSTUNTCHL)
+                    Dim malnCopy = DirectCast(MALNCHP.Clone(), Single()), bmiCopy = DirectCast(HLBMI.Clone(), Single(,)), popgdrCopy = DirectCast(popgdr.Clone(), Double(,))
+                    Dim solfuelCopy = DirectCast(ENSOLFUEL.Clone(), Single()), pm25Copy = DirectCast(ENVPM2PT5.Clone(), Single()), stuntchlCopy = DirectCast(HLSTUNTCHL.Clone(), Single())
                     Dim gaction = New Action(Sub() ifsPopWorkDB.BulkInsertMorDetNormFactors(NormFactors, NCohorts, NR))
                     ifs_buffer.Post(gaction)
                     Dim getMortalityDetail = New Action(Sub() ifsPopWorkDB.BulkInsertMorDetFactors(Factors, NCohorts, NR))

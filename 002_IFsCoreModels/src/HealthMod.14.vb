@@ -974,7 +974,7 @@ Partial Public Module HealthMod
 
             If hlobsw > 0 Then
                 If MultiThreading Then
-                    Dim popgdrCopy = CopyOfArray(popgdr)
+                    Dim popgdrCopy = DirectCast(popgdr.Clone(), Double(,))
                     ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(bmiRecords, NR, pyear, "HLBMI", 2))
                     ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDriversT(bmiRecords, popgdrCopy, NR, pyear, "HLBMI"))
                 Else
@@ -995,7 +995,7 @@ Partial Public Module HealthMod
                 If MultiThreading Then
                     ' SENVPM2PT5DDF and SHLSTUNTCHLDDF are not local, so the queued inserts get
                     ' copies of them as they are now.
-                    Dim pm25Copy = CopyOfArray(Environment.SENVPM2PT5DDF)
+                    Dim pm25Copy = DirectCast(Environment.SENVPM2PT5DDF.Clone(), Single())
                     ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(pm25Copy, NR, pyear, "ENVPM2PT5"))
                 Else
                     ifsPopWorkDB.BulkInsertHLProxDrivers(Environment.SENVPM2PT5DDF, NR, IY + FirstYear - 1, "ENVPM2PT5")
@@ -1003,7 +1003,7 @@ Partial Public Module HealthMod
             End If
             If hlstuntchlsw > 0 Then
                 If MultiThreading Then
-                    Dim stuntchlCopy = CopyOfArray(SHLSTUNTCHLDDF)
+                    Dim stuntchlCopy = DirectCast(SHLSTUNTCHLDDF.Clone(), Single())
                     ifs_buffer.Post(Sub() ifsPopWorkDB.BulkInsertHLProxDrivers(stuntchlCopy, NR, pyear, "HLSTUNTCHL"))
                 Else
                     ifsPopWorkDB.BulkInsertHLProxDrivers(SHLSTUNTCHLDDF, NR, IY + FirstYear - 1, "HLSTUNTCHL")

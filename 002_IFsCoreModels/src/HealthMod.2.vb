@@ -981,7 +981,7 @@ Partial Public Module HealthMod
             If Commons.MultiThreading Then
                 ' With multithreading, the write is posted to ifs_buffer and runs later, so it
                 ' takes copies of Population.d and agedst and the year made at posting.
-                Dim dCopy = CopyOfArray(Population.d), agedstCopy = CopyOfArray(Population.agedst), morYear = Commons.IY + Commons.FirstYear - 1
+                Dim dCopy = DirectCast(Population.d.Clone(), Double(,,)), agedstCopy = DirectCast(Population.agedst.Clone(), Double(,,)), morYear = Commons.IY + Commons.FirstYear - 1
                 Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMor(dCopy, agedstCopy, Commons.NCohorts, Commons.NR, morYear))
             Else
                 Commons.ifsPopWorkDB.BulkInsertMor(Population.d, Population.agedst, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1)
@@ -1215,7 +1215,7 @@ Partial Public Module HealthMod
         Next aye
 
         If Commons.MultiThreading Then
-            Dim mordetCopy = CopyOfArray(modmordstdet), mordetYear = Commons.IY + Commons.FirstYear - 1
+            Dim mordetCopy = DirectCast(modmordstdet.Clone(), Double(,,)), mordetYear = Commons.IY + Commons.FirstYear - 1
             Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMorDet(mordetCopy, mortGroups, Commons.NCohorts, Commons.NR, mordetYear))
         Else
             Commons.ifsPopWorkDB.BulkInsertMorDet(modmordstdet, mortGroups, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1)
@@ -1287,7 +1287,7 @@ Partial Public Module HealthMod
         Next reg
 
         If Commons.MultiThreading Then
-            Dim morbdetCopy = CopyOfArray(modmorbdstdet), morbdetYear = Commons.IY + Commons.FirstYear - 1
+            Dim morbdetCopy = DirectCast(modmorbdstdet.Clone(), Double(,,)), morbdetYear = Commons.IY + Commons.FirstYear - 1
             Commons.ifs_buffer.Post(Sub() Commons.ifsPopWorkDB.BulkInsertMorbDet(morbdetCopy, Commons.NCohorts, Commons.NR, morbdetYear))
         Else
             Commons.ifsPopWorkDB.BulkInsertMorbDet(modmorbdstdet, Commons.NCohorts, Commons.NR, Commons.IY + Commons.FirstYear - 1)

@@ -101,7 +101,7 @@ Partial Public Module HealthMod
             ' Year 1 results are queued here, and later years are queued at the end, so each year
             ' is stored once.
             If MultiThreading Then
-                Dim stuntCopy = CopyOfArray(StuntingByAge)
+                Dim stuntCopy = DirectCast(StuntingByAge.Clone(), Double(,,))
                 Dim stuntYear = IY + FirstYear - 1
                 ifs_buffer.Post(Sub()
                                     ifsPopWorkDB.BulkInsertStunt(stuntCopy, NCohorts, NR, stuntYear)
@@ -246,7 +246,7 @@ Partial Public Module HealthMod
         Next L
         If IY > 1 Then
             If MultiThreading Then
-                Dim stuntCopy = CopyOfArray(StuntingByAge)
+                Dim stuntCopy = DirectCast(StuntingByAge.Clone(), Double(,,))
                 Dim stuntYear = IY + FirstYear - 1
                 ifs_buffer.Post(Sub()
                                     ifsPopWorkDB.BulkInsertStunt(stuntCopy, NCohorts, NR, stuntYear)
@@ -286,9 +286,6 @@ Partial Public Module HealthMod
         StdAgeDst(21) = 0.00005
 
     End Sub
-    Private Function CopyOfArray(Of T As Class)(ByVal source As T) As T
-        Return DirectCast(DirectCast(CObj(source), Array).Clone(), T)
-    End Function
     Private Function getRRTableName() As String
         ' A switch of 0, or an ID with no match, falls back to the default table. SingleOrDefault
         ' throws if more than one row matches.
