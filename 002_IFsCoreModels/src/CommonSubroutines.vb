@@ -310,21 +310,16 @@ Partial Public Module Commons
                     ' Rows arrive sorted by uppercased region name, and i only moves forward.
                     ' Buckets must be in the same order, or later rows match nothing. Slots passed
                     ' over are set to Nothing.
-                    Dim j As Integer = i
+                    If Not context.GetDimension(1).Buckets.Any(Function(b) b.Key > i AndAlso b.Value = Row.RegName) Then Continue For
                     Do
-                        j = j + 1
-                    Loop Until j > context.GetDimension(1).Buckets.Count OrElse Row.RegName = context.GetDimension(1).Buckets(j)
-                    If j <= context.GetDimension(1).Buckets.Count Then
-                        Do
-                            i = i + 1
-                            ' Vals is indexed from 1 to Buckets.Count, so it needs at least
-                            ' Buckets.Count + 1 elements.
-                            Vals(i) = Nothing
-                        Loop Until i = j
+                        i = i + 1
+                        ' Vals is indexed from 1 to Buckets.Count, so it needs at least
+                        ' Buckets.Count + 1 elements.
+                        Vals(i) = Nothing
+                    Loop Until Row.RegName = context.GetDimension(1).Buckets(i) Or i = context.GetDimension(1).Buckets.Count
 
-                        If CInt(Row.GrowthRate) > -9999 Then
-                            Vals(i) = Row.GrowthRate
-                        End If
+                    If CInt(Row.GrowthRate) > -9999 Then
+                        Vals(i) = Row.GrowthRate
                     End If
 
                 Next
@@ -334,19 +329,14 @@ Partial Public Module Commons
                                 And If(g.GrowthRate, -9999) > -9999 _
                                 Order By g.RegName.ToUpper
 
-                    Dim j As Integer = i
+                    If Not context.GetDimension(1).Buckets.Any(Function(b) b.Key > i AndAlso b.Value = Row.RegName) Then Continue For
                     Do
-                        j = j + 1
-                    Loop Until j > context.GetDimension(1).Buckets.Count OrElse Row.RegName = context.GetDimension(1).Buckets(j)
-                    If j <= context.GetDimension(1).Buckets.Count Then
-                        Do
-                            i = i + 1
-                            Vals(i) = Nothing
-                        Loop Until i = j
+                        i = i + 1
+                        Vals(i) = Nothing
+                    Loop Until Row.RegName = context.GetDimension(1).Buckets(i) Or i = context.GetDimension(1).Buckets.Count
 
-                        If CInt(Row.GrowthRate) > -9999 Then
-                            Vals(i) = Row.GrowthRate
-                        End If
+                    If CInt(Row.GrowthRate) > -9999 Then
+                        Vals(i) = Row.GrowthRate
                     End If
 
                 Next
