@@ -414,7 +414,7 @@ Partial Public Module Commons
                                     ' from this field and the next.
                                     For grpIdx As Integer = 1 To dim2Diff
                                         ' Process Total here first.
-                                        If tempfirstcountry = "Total" And Not GRPS(firstyr, dim2Diff - 1) = "Total" Then
+                                        If tempfirstcountry = "Total" And Not GRPS(firstyr, dim2Diff) = "Total" Then
                                             cntryIdx = 1
                                             Exit For
                                         ElseIf tempfirstcountry.ToUpper() = GRPS(firstyr, grpIdx).ToUpper() Then
@@ -474,6 +474,8 @@ Partial Public Module Commons
                                     Next
 
                                 Else
+                                    bOKCty = True
+                                    tempfirstcountry = cntry
                                     ' Remove the leading blanks and the index from the line.
                                     Do Until aline.Substring(0, 1) <> " "
                                         aline = aline.Substring(1)
@@ -781,6 +783,7 @@ Partial Public Module Commons
                                     Next
 
                                 Else
+                                    firstcountry = cntry
                                     Do Until aline.Substring(0, 1) <> " "
                                         aline = aline.Substring(1)
                                     Loop
@@ -915,7 +918,7 @@ Partial Public Module Commons
                                     If bCommonTarget Then
                                         For kk As Integer = 1 To gGroupTot
                                             lconidx = gCountryGroupIdx(kk)
-                                            idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(lconidx), dim2, 0, 1, 0, 1)
+                                            idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(lconidx), dim2, CShort(cntryIdx2), dim3, 0, 1)
 
                                             If year < lcongrpidx Then
                                                 If year >= sYr Then         ' only for years in the window, not before sYr
@@ -993,6 +996,7 @@ Partial Public Module Commons
                                         idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(kk), dim2, CShort(cntryIdx2), dim3, 0, 1)
                                         IFsResults(datVarName).Item(idx) = procval
                                     Next
+                                    gGroupTot = 0
 
                                 ElseIf cntryIdx2 = dim3Diff Then
 
@@ -1022,6 +1026,7 @@ Partial Public Module Commons
                                             Next
                                         Next
                                     End If
+                                    gGroupTot = 0
 
                                 Else
                                     If gGroupTot = 0 Then
@@ -1039,7 +1044,7 @@ Partial Public Module Commons
                                         End If
 
                                         If cntryIdx = 1 And firstcountry = "Total" Then
-                                            For kk As Integer = 2 To dim2dim3totidx - 1
+                                            For kk As Integer = 2 To dim2Diff - 1
                                                 idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(kk), dim2, CShort(cntryIdx2), dim3, 0, 1)
                                                 IFsResults(datVarName).Item(idx) = procval
                                             Next
@@ -1087,9 +1092,9 @@ Partial Public Module Commons
                                     dimId = variable.Dimensions(1)
                                     firstcountry = cntry
 
-                                    ' The loop runs to dim2 + 1, so the total entry of the
-                                    ' list can also be matched by name.
-                                    For grpIdx As Integer = 1 To dim2dim3totidx
+                                    ' The loop runs over the dim2 list entries, and a name not
+                                    ' among them is tried as a group on the last one.
+                                    For grpIdx As Integer = 1 To dim2dim3totidx - 1
                                         If firstcountry.ToUpper() = GRPS(dimId, grpIdx).ToUpper() Then
                                             cntryIdx = grpIdx
                                             cntry = cntryIdx.ToString
@@ -1126,9 +1131,12 @@ Partial Public Module Commons
                                         End If
 
                                         ' The dimension may be a group. Process if so, otherwise, warn the user.
-                                        If grpIdx >= dim2dim3totidx Then
+                                        If grpIdx >= dim2dim3totidx - 1 Then
                                             gLoadCountries(firstcountry)
-                                            If gGroupTot > 0 Then cntryIdx = gCountryGroupIdx(1)
+                                            If gGroupTot > 0 Then
+                                                cntryIdx = gCountryGroupIdx(1)
+                                                cntry = cntryIdx.ToString
+                                            End If
 
                                             If Not Integer.TryParse(cntry, cntryIdx) Then
                                                 msg = firstcountry & " not found among valid dimensions."
@@ -1156,7 +1164,7 @@ Partial Public Module Commons
                                     dimId = variable.Dimensions(2)
                                     tempsecondcountry = cntry12
 
-                                    For grpIdx As Integer = 1 To dim2dim3totidx
+                                    For grpIdx As Integer = 1 To dim2dim3totidx - 1
                                         If tempsecondcountry = "Total" And Not GRPS(dimId, dim2dim3totidx - 1) = "Total" Then
                                             cntryIdx2 = 1
                                             cntry12 = cntryIdx2.ToString
@@ -1194,7 +1202,7 @@ Partial Public Module Commons
                                             End If
                                         End If
 
-                                        If grpIdx >= dim2dim3totidx Then
+                                        If grpIdx >= dim2dim3totidx - 1 Then
                                             gLoadCountries(tempsecondcountry)
 
                                             If gGroupTot > 0 Then
@@ -1218,14 +1226,14 @@ Partial Public Module Commons
                                 Loop
                                 aline = aline.Substring(pcountry.Length + 1)
 
-                                ' The third item is looked up in list Dimensions(3) with dim4
-                                ' + 1 entries, which also allows a match on its total entry.
+                                ' The third item is looked up in the dim4 entries of list
+                                ' Dimensions(3), and then tried as a group.
                                 If Int32.TryParse(pcountry, cntryIdx3) = False Then
                                     dim2dim3totidx = dim4 + 1
                                     dimId = variable.Dimensions(3)
                                     tempthirdcountry = pcountry
 
-                                    For grpIdx As Integer = 1 To dim2dim3totidx
+                                    For grpIdx As Integer = 1 To dim2dim3totidx - 1
                                         If tempthirdcountry.ToUpper() = GRPS(dimId, grpIdx).ToUpper() Then
                                             cntryIdx3 = grpIdx
                                             pcountry = cntryIdx3.ToString
@@ -1251,8 +1259,8 @@ Partial Public Module Commons
                                             End If
                                         End If
 
-                                        If grpIdx >= dim2dim3totidx Then
-                                            gLoadCountries(firstcountry)
+                                        If grpIdx >= dim2dim3totidx - 1 Then
+                                            gLoadCountries(tempthirdcountry)
 
                                             If gGroupTot > 0 Then
                                                 cntryIdx3 = gCountryGroupIdx(1)
@@ -1292,7 +1300,7 @@ Partial Public Module Commons
                                         FindCommonTargetVars(lcongrpidx, lcongrpval, sYr, savestr)
 
                                         ' The window rule is the same again. Base values are
-                                        ' read with the second and third indices at 0.
+                                        ' read at the line's second and third indices.
                                         If year >= sYr And year < lcongrpidx Then
                                             If year = sYr Then ' get from the actual input file the geometric value
                                                 If Not dframes.ContainsKey(datVarName) Then
@@ -1303,7 +1311,7 @@ Partial Public Module Commons
 
                                             For countryGroupIdx As Integer = 1 To gGroupTot
                                                 geometricVals(countryGroupIdx) = getSingleValue(variable, dframes(datVarName), CShort(year + FirstYear - 1),
-                                                                context, CShort(gCountryGroupIdx(countryGroupIdx)), 0, 0)
+                                                                context, CShort(gCountryGroupIdx(countryGroupIdx)), CShort(cntryIdx2), CShort(cntryIdx3))
                                             Next
                                         End If
 
@@ -1324,14 +1332,12 @@ Partial Public Module Commons
                                     If bCommonTarget Then
                                         For kk As Integer = 1 To gGroupTot
                                             lconidx = gCountryGroupIdx(kk)
-                                            idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(lconidx), dim2, 1, dim3, 1, dim4)
+                                            idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(lconidx), dim2, CShort(cntryIdx2), dim3, CShort(cntryIdx3), dim4)
 
                                             If year < lcongrpidx Then
                                                 If year >= sYr Then ' Only in the window, not before
-                                                    ' This is the same interpolation as above. Only the
-                                                    ' cell with second and third indices 1 is written
-                                                    ' for each member, because the idx above is built
-                                                    ' with 1 for both.
+                                                    ' This is the same interpolation as above, on the
+                                                    ' cell at the line's second and third indices.
                                                     IFsResults(datVarName).Item(idx) = geometricVals(kk) + (lcongrpval - geometricVals(kk)) /
                                                                     (lcongrpidx - sYr + 1) * (year - sYr + 1)
                                                 End If
@@ -1362,7 +1368,8 @@ Partial Public Module Commons
                                                 If aggType = "SUM" Then
                                                     IFsResults(datVarName).Item(idx) = IFsResults(datVarName).Item(idx) * gdp3
                                                     If cntryIdx2 = 1 And tempsecondcountry = "Total" Then
-                                                        For stridx As Integer = 2 To dim2dim3totidx - 1
+                                                        For stridx As Integer = 2 To dim3Diff - 1
+                                                            idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(lconidx), dim2, CShort(stridx), dim3, CShort(cntryIdx3), dim4)
                                                             IFsResults(datVarName).Item(idx) = IFsResults(datVarName).Item(idx) * gdp3
                                                         Next
                                                     End If
@@ -1371,7 +1378,7 @@ Partial Public Module Commons
                                                     ' added across all second buckets of each member.
                                                     IFsResults(datVarName).Item(idx) = IFsResults(datVarName).Item(idx) + gdp3
                                                     If cntryIdx2 = 1 And tempsecondcountry = "Total" Then
-                                                        For stridx As Integer = 2 To dim2dim3totidx - 1
+                                                        For stridx As Integer = 2 To dim3Diff - 1
                                                             idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(lconidx), dim2, CShort(stridx), dim3, CShort(cntryIdx3), dim4)
                                                             IFsResults(datVarName).Item(idx) = IFsResults(datVarName).Item(idx) + gdp3
                                                         Next
@@ -1393,6 +1400,7 @@ Partial Public Module Commons
                                         idx = getDataFrameIdxFromDims(CShort(year + FirstYear - 1), FirstYear, CShort(kk), dim2, CShort(cntryIdx2), dim3, CShort(cntryIdx3), dim4)
                                         IFsResults(datVarName).Item(idx) = procval
                                     Next
+                                    gGroupTot = 0
 
                                 ElseIf cntryIdx2 = dim3Diff Then
 
@@ -1423,6 +1431,7 @@ Partial Public Module Commons
                                             Next
                                         Next
                                     End If
+                                    gGroupTot = 0
 
                                 ElseIf cntryIdx3 = dim4Diff Then
 
@@ -1453,6 +1462,7 @@ Partial Public Module Commons
                                             Next
                                         Next
                                     End If
+                                    gGroupTot = 0
 
                                 Else
                                     If gGroupTot = 0 Then
@@ -1575,6 +1585,7 @@ Partial Public Module Commons
                                     Next
 
                                 Else
+                                    firstcountry = GRPS(1, cntryIdx)
                                     Do Until aline.Substring(0, 1) <> " "
                                         aline = aline.Substring(1)
                                     Loop
@@ -1623,7 +1634,7 @@ Partial Public Module Commons
                                             End If
                                         End If
 
-                                        If grpIdx >= dim2dim3totidx Then
+                                        If grpIdx >= dim3 Then
                                             gLoadCountries(tempsecondcountry)
 
                                             If gGroupTot > 0 Then
@@ -1797,6 +1808,7 @@ Partial Public Module Commons
                                     End If
 
                                 Else
+                                    firstcountry = GRPS(1, cntryIdx)
                                     Do Until aline.Substring(0, 1) <> " "
                                         aline = aline.Substring(1)
                                     Loop
@@ -1882,7 +1894,7 @@ Partial Public Module Commons
                                     dimId = thirdDimIds(datVarName)
                                     tempthirdcountry = pcountry
 
-                                    For grpLoop = 1 To dim2dim3totidx
+                                    For grpLoop = 1 To dim2dim3totidx - 1
                                         If tempthirdcountry.ToUpper() = GRPS(dimId, grpLoop).ToUpper() Then
                                             cntryIdx3 = grpLoop
                                             pcountry = cntryIdx3.ToString
@@ -1908,8 +1920,8 @@ Partial Public Module Commons
                                             End If
                                         End If
 
-                                        If grpLoop >= dim2dim3totidx Then
-                                            gLoadCountries(firstcountry)
+                                        If grpLoop >= dim2dim3totidx - 1 Then
+                                            gLoadCountries(tempthirdcountry)
                                             If gGroupTot > 0 Then
                                                 cntryIdx3 = gCountryGroupIdx(1)
                                                 pcountry = cntryIdx3.ToString
