@@ -4,7 +4,8 @@ Imports System.Console
 
 ''' <summary>
 ''' Builds per-country carbon estimates once and averages them per region, weighting each country by
-''' its own estimate. For example, countries at 2 and 6 give (2*2 + 6*6) / 8 = 5.
+''' its population. For example, countries at 2 and 6 with populations 30 and 10 give
+''' (2*30 + 6*10) / 40 = 3.
 ''' </summary>
 Friend Class CCARANNAggregator
     Inherits Commons.DefaultSumAggregator
@@ -101,7 +102,7 @@ done:
 
         'and then use Enumerable.Sum() and GroupBy method
         result = (From s In estimates Join r In cntx.Regionalization On s.Key Equals r.Key
-                  Join w In CCARANN On s.Key Equals w.Key
+                  Join w In weightSeries On s.Key Equals w.Key
                   Group Value = s.Value, Weight = w.Value By RegionId = r.Value Into Data = Group, TotalWeight = Sum(Weight)
         ).ToDictionary(Function(grp) grp.RegionId, Function(grp) (grp.Data.Sum(Function(v) v.Value * v.Weight)) / grp.TotalWeight)
         Return result

@@ -124,11 +124,11 @@ Partial Public Module Infrastructure
                 INFRAINDTRADCOMPMEANI(4) += CLNCompPerPop.Item(r)(4)
                 INFRAINDTRADCOMPMEANI(5) += CLNCompPerPop.Item(r)(5)
 
-                CLNCompPerPop.Item(r)(4) = Math.Log(AMAX(0.0001, CWATSAFE3.Item(r)) / 100)         '' 'C: water safety norms by piped water (wSafeIFs) (in % of total pop)     - IFs
-                INFRAINDTRADCOMPMEANI(4) += CLNCompPerPop.Item(r)(4)
+                'CLNCompPerPop.Item(r)(4) = Math.Log(AMAX(0.0001, CWATSAFE3.Item(r)) / 100)         '' 'C: water safety norms by piped water (wSafeIFs) (in % of total pop)     - IFs
+                'INFRAINDTRADCOMPMEANI(4) += CLNCompPerPop.Item(r)(4)
 
-                CLNCompPerPop.Item(r)(5) = Math.Log(AMAX(0.0001, CSANITATION3.Item(r)) / 100)      '' 'D: sanitation level norms (sanitmod000) (in % of total pop)            - IFs
-                INFRAINDTRADCOMPMEANI(5) += CLNCompPerPop.Item(r)(5)
+                'CLNCompPerPop.Item(r)(5) = Math.Log(AMAX(0.0001, CSANITATION3.Item(r)) / 100)      '' 'D: sanitation level norms (sanitmod000) (in % of total pop)            - IFs
+                'INFRAINDTRADCOMPMEANI(5) += CLNCompPerPop.Item(r)(5)
 
                 'INFRA_IND_TRAD_COMP_i(6)
                 CLNCompPerPop.Item(r)(6) = Math.Log(AMAX(0.0001, CTeleDens.Item(r)) / 100)          'E: teledensity (in % of population)                                    - ITU

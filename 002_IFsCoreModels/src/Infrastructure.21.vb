@@ -266,7 +266,7 @@ Partial Public Module Infrastructure
 		newDataFrame06 = Dataframe.Create("INFRAINDTRANCOMPSDI", Context, Context.FirstYear, Context.LastYear)
 		Dim newDataFrame07 As Dataframe
 		newDataFrame07 = Dataframe.Create("INFRAINDTRANCOMPMEANI", Context, Context.FirstYear, Context.LastYear)
-		For i As Integer = 1 To DirectCast(Context, IRebuildFacade).NInfraIndElecComp
+		For i As Integer = 1 To DirectCast(Context, IRebuildFacade).NInfraIndTranComp
 			For n As Short = FirstYear To LastYear
 				newDataFrame06(getDataFrameIdxFromDims(n, FirstYear, CShort(i), 4, 0, 1, 0, 1)) = INFRAINDTRANCOMPSDI(i)
 				newDataFrame07(getDataFrameIdxFromDims(n, FirstYear, CShort(i), 4, 0, 1, 0, 1)) = INFRAINDTRANCOMPMEANI(i)

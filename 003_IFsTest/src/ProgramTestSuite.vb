@@ -151,6 +151,11 @@ Public Class ProgramTestSuite
 		Assert.Contains("Processing Time Series", IO.File.ReadAllText(Path.Combine(run.Root, "RUNFILES", "progress.txt")))
 		' The base year holds the data set's population of 2015, in millions: 1310 for India.
 		Assert.Equal(1310.0F, Stored("POP")(2015S, CShort(Regions()("India"))).Value, 0.5F)
+		' China's region holds China, Korea and Taiwan: their carbon of 2015 (55.25, 3.06, 1.44)
+		' averaged by their population (1300, 51, 24).
+		Assert.Equal(52.37F, Stored("CARANN")(2015S, CShort(Regions()("China"))).Value, 0.01F)
+		' The safe-water component of the infrastructure index enters its mean once per country.
+		Assert.Equal(-2.99F, Stored("INFRAINDTRADCOMPMEANI")(2015S, 4S).Value, 0.01F)
 	End Sub
 
 
