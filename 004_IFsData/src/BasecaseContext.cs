@@ -52,7 +52,8 @@ namespace IFs.Data {
 
         /// <summary>
         /// The connection EF Core manages, used directly by the bulk writers so each insert skips
-        /// change tracking.
+        /// change tracking. A writer joins the transaction Enter leaves open, and opens its own only
+        /// when none is open.
         /// </summary>
         private SqliteConnection conn { get { return this.Database.GetDbConnection() as SqliteConnection; } }
 
@@ -61,10 +62,10 @@ namespace IFs.Data {
         /// loop's row order has no effect on the result.
         /// </summary>
         public void BulkInsert(IEnumerable<PopBasecase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
-                    cmd.CommandText = @"INSERT INTO [PopBaseCase] (
+                    cmd.CommandText = @"INSERT INTO [pop_base_case] (
                         [TimeId],
                         [RegionId],
                         [CohortId],
@@ -93,15 +94,15 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
         public void BulkInsert(IEnumerable<FerBasecase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
-                    cmd.CommandText = @"INSERT INTO [FerBaseCase] (
+                    cmd.CommandText = @"INSERT INTO [fer_base_case] (
                         [TimeId],
                         [RegionId],
                         [CohortId],
@@ -126,16 +127,16 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsert(IEnumerable<MorBasecase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
-                    cmd.CommandText = @"INSERT INTO [MorBaseCase] (
+                    cmd.CommandText = @"INSERT INTO [mor_base_case] (
                         [TimeId],
                         [RegionId],
                         [CohortId],
@@ -164,16 +165,16 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsert(IEnumerable<MorDetBaseCase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
-                    cmd.CommandText = @"INSERT INTO [MorDetBaseCase] (
+                    cmd.CommandText = @"INSERT INTO [mor_det_base_case] (
                         [TimeId],
                         [RegionId], 
                         [CohortId], 
@@ -338,16 +339,16 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsert(IEnumerable<MorbDetBaseCase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
-                    cmd.CommandText = @"INSERT INTO [MorbDetBaseCase] (
+                    cmd.CommandText = @"INSERT INTO [morb_det_base_case] (
                         [TimeId],
                         [RegionId], 
                         [CohortId], 
@@ -512,16 +513,16 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsert(IEnumerable<MorDetFactors> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
-                    cmd.CommandText = @"INSERT INTO [MorDetFactors] (
+                    cmd.CommandText = @"INSERT INTO [mor_det_factors] (
                         [CohortId], 
                         [RegionId], 
                         [MortPerMalesComDis],
@@ -650,16 +651,16 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsert(IEnumerable<MorDetNormFactors> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
-                    cmd.CommandText = @"INSERT INTO [MorDetNormFactors] (
+                    cmd.CommandText = @"INSERT INTO [mor_det_norm_factors] (
                         [CohortId],
                         [RegionId],
                         [Males],
@@ -684,12 +685,12 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
         public void BulkInsert(IEnumerable<StuntingByAge> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [StuntingByAge] (
@@ -721,12 +722,12 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
         public void BulkInsert(IEnumerable<EdnGradsBaseCase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [EdnGradsBaseCase] (
@@ -774,13 +775,13 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsert(IEnumerable<EdnYears25BaseCase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [EdnYears25BaseCase] (
@@ -816,13 +817,13 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsert(IEnumerable<EdnYears15BaseCase> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [EdnYears15BaseCase] (
@@ -864,12 +865,12 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
         public void BulkInsert(IEnumerable<HLPROXIMATEDRIVERS> bulk) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [HLPROXIMATEDRIVERS] (
@@ -905,7 +906,7 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -915,7 +916,7 @@ namespace IFs.Data {
         /// is never read. Sex index 1 is male and 2 is female, matching the seeded gender buckets.
         /// </summary>
         public void BulkInsertPop(double[,,] bulk, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [pop_base_case] (
@@ -949,7 +950,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -959,7 +960,7 @@ namespace IFs.Data {
         /// LastYear is ignored.
         /// </summary>
         public void BulkDeletePop(int FirstYear, int LastYear, bool HistoricMode) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     if (HistoricMode) {
                         cmd.CommandText = @"DELETE FROM [pop_base_case] WHERE [TimeId] >= $TimeId AND [TimeId] < $TimeId2";
@@ -977,12 +978,12 @@ namespace IFs.Data {
                     if (HistoricMode) cmd.Parameters[1].Value = LastYear;
                     cmd.ExecuteNonQuery();
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
         public void BulkInsertFer(double[,] bulk, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [fer_base_case] (
@@ -1012,13 +1013,13 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsertMor(double[,,] bulk, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [mor_base_case] (
@@ -1052,7 +1053,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1062,7 +1063,7 @@ namespace IFs.Data {
         /// as 5. Both arrays must share the same [cohort, region, sex] layout.
         /// </summary>
         public void BulkInsertMor(double[,,] bulk, double[,,] bulkP, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [mor_base_case] (
@@ -1107,7 +1108,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1118,7 +1119,7 @@ namespace IFs.Data {
         /// shares.
         /// </summary>
         public void BulkInsertEdGrads(float[,,] bulk, float[,,] bulk2, float[,,] bulk3, double[,,] bulkP, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [EdnGradsBaseCase] (
@@ -1174,13 +1175,13 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsertEdYrs15(float[,,] bulk, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [EdnYears15BaseCase] (
@@ -1214,13 +1215,13 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
 
         public void BulkInsertEdYrs25(float[,,] bulk, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [EdnYears25BaseCase] (
@@ -1254,7 +1255,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
@@ -1266,7 +1267,7 @@ namespace IFs.Data {
         /// groups. The communicable-disease total is summed here.
         /// </summary>
         public void BulkInsertMorDet(double[,,] bulk, double[,,] bulkC, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [mor_det_base_case] (
@@ -1442,7 +1443,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1451,7 +1452,7 @@ namespace IFs.Data {
         /// from bulk. There is no second array.
         /// </summary>
         public void BulkInsertMorbDet(double[,,] bulk, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [morb_det_base_case] (
@@ -1629,7 +1630,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1638,7 +1639,7 @@ namespace IFs.Data {
         /// column receives TimeId. This follows the table key of Years, NCohorts and Region.
         /// </summary>
         public void BulkInsertStunt(double[,,] bulk, int NCohorts, int NR, int TimeId) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [StuntingByAge] (
@@ -1672,7 +1673,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
 
         }
@@ -1682,7 +1683,7 @@ namespace IFs.Data {
         /// set twice collides on the key.
         /// </summary>
         public void BulkInsertMorDetNormFactors(double[,,] bulk, int NCohorts, int NR) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [mor_det_norm_factors] (
@@ -1712,7 +1713,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1722,7 +1723,7 @@ namespace IFs.Data {
         /// Diarrhea through MentalHealth.
         /// </summary>
         public void BulkInsertMorDetFactors(double[,,] bulk, int NCohorts, int NR) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [mor_det_factors] (
@@ -1856,7 +1857,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1865,7 +1866,7 @@ namespace IFs.Data {
         /// breakdown. bulk[0] is never read.
         /// </summary>
         public void BulkInsertHLProxDrivers(float[] bulk, int NR, int TimeId, string VarName) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [HLPROXIMATEDRIVERS] (
@@ -1901,7 +1902,7 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1911,7 +1912,7 @@ namespace IFs.Data {
         /// Dim2+1].
         /// </summary>
         public void BulkInsertHLProxDrivers(float[,] bulk, int NR, int TimeId, string VarName, int Dim2) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [HLPROXIMATEDRIVERS] (
@@ -1949,7 +1950,7 @@ namespace IFs.Data {
                         }
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -1959,7 +1960,7 @@ namespace IFs.Data {
         /// 6000) / 400 = 17.5.
         /// </summary>
         public void BulkInsertHLProxDriversT(float[,] bulk, double[,] bulkP, int NR, int TimeId, string VarName) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [HLPROXIMATEDRIVERS] (
@@ -1998,7 +1999,7 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 
@@ -2007,7 +2008,7 @@ namespace IFs.Data {
         /// read per region like the other drivers.
         /// </summary>
         public void BulkInsertHLProxDrivers(float bulk, int NR, int TimeId, string VarName) {
-            using (var trx = conn.BeginTransaction()) {
+            using (var trx = Database.CurrentTransaction == null ? conn.BeginTransaction() : null) {
                 using (var cmd = conn.CreateCommand()) {
                     // we are not validating total columns
                     cmd.CommandText = @"INSERT INTO [HLPROXIMATEDRIVERS] (
@@ -2043,7 +2044,7 @@ namespace IFs.Data {
                         cmd.ExecuteNonQuery();
                     }
                 }
-                trx.Commit();
+                trx?.Commit();
             }
         }
 

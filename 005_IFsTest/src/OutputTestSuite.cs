@@ -3,6 +3,8 @@ using System.IO;
 using System.Linq;
 using IFs.Data;
 using Microsoft.EntityFrameworkCore;
+using Microsoft.EntityFrameworkCore.Infrastructure;
+using Microsoft.EntityFrameworkCore.Migrations;
 using Xunit;
 
 [CollectionAttribute("IFs.Test.Data")]
@@ -151,5 +153,33 @@ public class OutputTestSuite
         using IContextService contextService = new ContextService();
         using var context = contextService.ForRebuild(ContextMode.Future);
         using var basecase = BasecaseContext.Open(true, context, "");
+    }
+
+    [Fact]
+    public void TestBasecaseService_bulk_writers()
+    {
+        using IContextService contextService = new ContextService();
+        using var context = contextService.ForRebuild(ContextMode.Future);
+        using (var basecase = (BasecaseContext)BasecaseContext.Open(true, context, ""))
+        {
+            // Regions 1 and 2, cohorts 0 and 1, of one year; Dispose commits the open transaction.
+            basecase.BulkInsertPop(new double[2, 3, 3], 1, 2, 2015);
+            basecase.BulkInsertPop(new double[2, 3, 3], 1, 2, 2016);
+            basecase.BulkDeletePop(2016, 2016, false);
+        }
+        using var reopened = new BasecaseContext("");
+        Assert.Equal(4, reopened.PopBasecase.Count());
+    }
+
+    [Fact]
+    public void TestBasecase_initial_migration_rollback()
+    {
+        using var basecase = new BasecaseContext("rollback.db");
+        basecase.Database.EnsureDeleted();
+        var migrator = basecase.GetService<IMigrator>();
+        migrator.Migrate("20181219173746_InitialMigration");
+        migrator.Migrate("0");
+        Assert.Empty(basecase.Database.SqlQueryRaw<string>(
+            "SELECT name AS Value FROM sqlite_master WHERE type = 'table' AND name NOT LIKE '\\_\\_EF%' ESCAPE '\\'").ToList());
     }
 }

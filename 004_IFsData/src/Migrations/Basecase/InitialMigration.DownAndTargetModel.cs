@@ -8,8 +8,8 @@ namespace IFs.Data.Migrations.Basecase
     public partial class InitialMigration : Migration
     {
         /// <summary>
-        /// Reverses the schema by dropping all five tables; no foreign keys are declared in the
-        /// target model, so the drop order carries no dependency.
+        /// Reverses the schema by dropping all sixteen tables that Up creates; none declares a
+        /// foreign key, so the drop order carries no dependency.
         /// </summary>
         protected override void Down(MigrationBuilder migrationBuilder)
         {
@@ -27,6 +27,39 @@ namespace IFs.Data.Migrations.Basecase
 
             migrationBuilder.DropTable(
                 name: "pop_base_case");
+
+            migrationBuilder.DropTable(
+                name: "fer_base_case");
+
+            migrationBuilder.DropTable(
+                name: "mor_base_case");
+
+            migrationBuilder.DropTable(
+                name: "mor_det_base_case");
+
+            migrationBuilder.DropTable(
+                name: "morb_det_base_case");
+
+            migrationBuilder.DropTable(
+                name: "mor_det_factors");
+
+            migrationBuilder.DropTable(
+                name: "mor_det_norm_factors");
+
+            migrationBuilder.DropTable(
+                name: "EdnGradsBaseCase");
+
+            migrationBuilder.DropTable(
+                name: "EdnYears25BaseCase");
+
+            migrationBuilder.DropTable(
+                name: "EdnYears15BaseCase");
+
+            migrationBuilder.DropTable(
+                name: "HLPROXIMATEDRIVERS");
+
+            migrationBuilder.DropTable(
+                name: "StuntingByAge");
         }
 
         /// <summary>

@@ -40,8 +40,9 @@ namespace IFs.Data.Migrations.Basecase
         }
 
         /// <summary>
-        /// Drops both tables with all their rows; neither table references the other, so the drop
-        /// order has no effect.
+        /// Drops these two tables and the two EdnYears tables that the EdnYears part of this
+        /// migration creates, with all their rows; no table references another, so the drop order
+        /// has no effect.
         /// </summary>
         protected override void Down(MigrationBuilder migrationBuilder)
         {
@@ -50,6 +51,12 @@ namespace IFs.Data.Migrations.Basecase
 
             migrationBuilder.DropTable(
                 name: "EdnGradsBaseCase");
+
+            migrationBuilder.DropTable(
+                name: "EdnYears25BaseCase");
+
+            migrationBuilder.DropTable(
+                name: "EdnYears15BaseCase");
         }
     }
 }
