@@ -325,6 +325,7 @@ Partial Public Module Economy
                 ErrMSG = ErrMSG & " " & ex.Message
                 Debug.Print(ErrMSG)
                 Debugger.Break()
+                Throw New Exception(ErrMSG, ex)
             End Try
 
             ' Record table update in progress file
@@ -332,8 +333,8 @@ Partial Public Module Economy
             fs1.WriteLine("Table Functions were updated - Need to Restart")
             fs1.Close()
 
-            ' This is reached both on success and after a caught error, so the method always
-            ' ends in an exception unless it left through the early Return.
+            ' Only success reaches this, since a caught error is thrown on with its cause. The
+            ' method always ends in an exception unless it left through the early Return.
             Throw New Exception()
 
         End Sub

@@ -93,10 +93,10 @@ Partial Public Module Economy
                         Ecohort = ""
                 End Select
 
-                ' A missing rate ends the whole method, so this band and every later one,
-                ' including 60 and over, leave their groups as they were.
+                ' A missing rate skips only this band. The later bands, including 60 and
+                ' over, are still read.
                 If Not Povrte.HasValue Then
-                    Return
+                    Continue For
                 End If
 
                 For j = 1 To 10
@@ -417,10 +417,9 @@ Partial Public Module Economy
                         Ecohort = ""
                 End Select
 
-                ' A missing rate ends the whole method, so later bands leave their groups as
-                ' they were.
+                ' A missing rate skips only this band. The later bands are still read.
                 If Not Povrte.HasValue Then
-                    Return
+                    Continue For
                 End If
 
                 For j = 1 To 10

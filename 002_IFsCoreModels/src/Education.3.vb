@@ -290,11 +290,23 @@ Partial Public Module Education
             Using contextIFs As IFs2Context = New IFs2Context()
 
                 EducAttainRead(EdAttnNoEduc, 21, contextIFs.EducAttainNoEducMaleRegion, 1, 0.0001)
-                EducAttainRead(EdAttnPriInc, 21, contextIFs.EducAttainNoEducFemaleRegion, 2, 0.0001)
-                EducAttainRead(EdAttnPriCom, 21, contextIFs.EducAttainNoEducTotalRegion, 3, 0.0001)
-                EducAttainRead(EdAttnSecLowr, 21, contextIFs.EducAttainPriIncompleteMaleRegion, 1, 0.0001)
-                EducAttainRead(EdAttnSecUppr, 21, contextIFs.EducAttainPriIncompleteFemaleRegion, 2, 0.0001)
-                EducAttainRead(EdAttnTer, 21, contextIFs.EducAttainPriIncompleteTotalRegion, 3, 0.0001)
+                EducAttainRead(EdAttnNoEduc, 21, contextIFs.EducAttainNoEducFemaleRegion, 2, 0.0001)
+                EducAttainRead(EdAttnNoEduc, 21, contextIFs.EducAttainNoEducTotalRegion, 3, 0.0001)
+                EducAttainRead(EdAttnPriInc, 21, contextIFs.EducAttainPriIncompleteMaleRegion, 1, 0.0001)
+                EducAttainRead(EdAttnPriInc, 21, contextIFs.EducAttainPriIncompleteFemaleRegion, 2, 0.0001)
+                EducAttainRead(EdAttnPriInc, 21, contextIFs.EducAttainPriIncompleteTotalRegion, 3, 0.0001)
+                EducAttainRead(EdAttnPriCom, 21, contextIFs.EducAttainPriCompleteMaleRegion, 1, 0.0001)
+                EducAttainRead(EdAttnPriCom, 21, contextIFs.EducAttainPriCompleteFemaleRegion, 2, 0.0001)
+                EducAttainRead(EdAttnPriCom, 21, contextIFs.EducAttainPriCompleteTotalRegion, 3, 0.0001)
+                EducAttainRead(EdAttnSecLowr, 21, contextIFs.EducAttainSecLowerMaleRegion, 1, 0.0001)
+                EducAttainRead(EdAttnSecLowr, 21, contextIFs.EducAttainSecLowerFemaleRegion, 2, 0.0001)
+                EducAttainRead(EdAttnSecLowr, 21, contextIFs.EducAttainSecLowerTotalRegion, 3, 0.0001)
+                EducAttainRead(EdAttnSecUppr, 21, contextIFs.EducAttainSecUpperMaleRegion, 1, 0.0001)
+                EducAttainRead(EdAttnSecUppr, 21, contextIFs.EducAttainSecUpperFemaleRegion, 2, 0.0001)
+                EducAttainRead(EdAttnSecUppr, 21, contextIFs.EducAttainSecUpperTotalRegion, 3, 0.0001)
+                EducAttainRead(EdAttnTer, 21, contextIFs.EducAttainTertiaryMaleRegion, 1, 0.0001)
+                EducAttainRead(EdAttnTer, 21, contextIFs.EducAttainTertiaryFemaleRegion, 2, 0.0001)
+                EducAttainRead(EdAttnTer, 21, contextIFs.EducAttainTertiaryTotalRegion, 3, 0.0001)
             End Using
             For IREG = 1 To NR
                 For igender = 1 To NGender - 1

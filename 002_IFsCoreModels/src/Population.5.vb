@@ -1025,6 +1025,9 @@ Public Partial Module Population
                 End If
             End If 'bDyadicUpdates
         Catch e As Exception
+            Dim sw As New IO.StreamWriter(PutFdrvRun & "ErrorSce.txt", True)
+            sw.WriteLine(e.Message)
+            sw.Close()
         End Try
 
     End Sub

@@ -245,6 +245,8 @@ Partial Public Module SocioPol
             If (context.HistoricMode) Then
                 XYTABL("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)", GDPPCP(shm), freedomCurrentEst, context)
                 XYTABL("GDP/Capita (PPP) Versus Freedom -Logged and Inverted (Earliest)", GDPPCIP(shm), freedomInitialEst, context)
+                educ15fterm = sedyrsag15fem(shm)
+                educ15ftermi = EDYRSAG15FemI(shm)
             Else
                 educ15term = sedyrsag15(shm)
                 educ15fterm = sedyrsag15fem(shm)

@@ -822,7 +822,7 @@ Partial Public Module StFailure
                                 CSFINSTABY1.Add(c, valNoWY1)
                                 CSFCONSOLIDATEDY1.Add(c, valConY1)
                                 CSFCIVILWARUCDP.Add(c, AMAX(0.001, valCspT))
-
+                            End If
 
                                 tsq = "UPDATE [SeriesSFPITFInternalWarEvProb] SET [" & yTit & "] = "
                                 If valWar >= 0 Then tsq = tsq & valWar.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) Else tsq = tsq & " Null"
@@ -879,7 +879,6 @@ Partial Public Module StFailure
                                 dbcmd.CommandText = tsq
                                 dbcmd.ExecuteNonQuery()
 
-                            End If
                         Next
 
                     Next

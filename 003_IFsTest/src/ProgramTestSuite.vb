@@ -151,6 +151,14 @@ Public Class ProgramTestSuite
 		Assert.Contains("Processing Time Series", IO.File.ReadAllText(Path.Combine(run.Root, "RUNFILES", "progress.txt")))
 		' The base year holds the data set's population of 2015, in millions: 1310 for India.
 		Assert.Equal(1310.0F, Stored("POP")(2015S, CShort(Regions()("India"))).Value, 0.5F)
+		' The state-failure probabilities are written for each time window, not only the 20 years.
+		Using conn As New Microsoft.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(run.Root, "RUNFILES", "ifsHistSeries.db"))
+			conn.Open()
+			Using cmd = conn.CreateCommand()
+				cmd.CommandText = "SELECT COUNT(*) FROM SeriesSFPITFInternalWarEvProb WHERE [Last 10 Years] IS NULL OR [Last 30 Years] IS NULL OR [All Years] IS NULL"
+				Assert.Equal(0L, CLng(cmd.ExecuteScalar()))
+			End Using
+		End Using
 		' China's region holds China, Korea and Taiwan: their carbon of 2015 (55.25, 3.06, 1.44)
 		' averaged by their population (1300, 51, 24).
 		Assert.Equal(52.37F, Stored("CARANN")(2015S, CShort(Regions()("China"))).Value, 0.01F)
