@@ -549,7 +549,7 @@ Partial Public Module Commons
                                             ' of 0, which leads to the even-share or plain-shift
                                             ' path.
                                             If IFsPreResults.ContainsKey(datVarName) Then
-                                                If (variable.Aggregation.ToUpper() = "NONE" Or variable.Aggregation = "") And year = StartYear Then Debug.Print("The aggregation rule for " & variable.Name & " is """ & variable.Aggregation & """. There could be problems setting parameters for groups.")
+                                                If (UCase(variable.Aggregation) = "NONE" Or variable.Aggregation = "") And year = StartYear Then Debug.Print("The aggregation rule for " & variable.Name & " is """ & variable.Aggregation & """. There could be problems setting parameters for groups.")
                                                 grpVal = getGroupValue(variable, IFsResults(datVarName), CShort(year + FirstYear - 1), context, gf, 0, 0)
                                             Else
                                                 grpVal = 0
@@ -908,7 +908,7 @@ Partial Public Module Commons
                                         If variable.Dimensions(2) = 1 Then
                                             grpVal2 = getGroupXGroupValue(variable, IFsResults(datVarName), CShort(year + FirstYear - 1), context, gf, firstcountry, tempsecondcountry, 0)
                                         Else
-                                            If (variable.Aggregation.ToUpper() = "NONE" Or variable.Aggregation = "") And year = StartYear Then Debug.Print("The aggregation rule for " & variable.Name & " is """ & variable.Aggregation & """. There could be problems setting parameters for groups.")
+                                            If (UCase(variable.Aggregation) = "NONE" Or variable.Aggregation = "") And year = StartYear Then Debug.Print("The aggregation rule for " & variable.Name & " is """ & variable.Aggregation & """. There could be problems setting parameters for groups.")
                                             grpVal2 = getGroupValue(variable, IFsResults(datVarName), CShort(year + FirstYear - 1), context, gf, CShort(cntryIdx2), 0)
                                         End If
                                     End If
@@ -1118,10 +1118,10 @@ Partial Public Module Commons
 
                                                 If firstcountry.ToUpper = GRPS(dimId, grpIdx).ToUpper Then
                                                     cntryIdx = grpIdx
-                                                    cntry = cntryIdx.ToString
                                                     aline = aline.Replace("""" & firstcountry & """,", "")
                                                     cntry12 = pcountry
                                                     pcountry = cntry
+                                                    cntry = cntryIdx.ToString
                                                     Exit For
                                                 Else
                                                     firstcountry = firstcountry.Replace(", " & cntry12, "")
@@ -1191,9 +1191,9 @@ Partial Public Module Commons
 
                                                 If tempsecondcountry.ToUpper = GRPS(dimId, grpIdx).ToUpper Then
                                                     cntryIdx2 = grpIdx
+                                                    pcountry = cntry12
                                                     cntry12 = cntryIdx2.ToString
                                                     aline = aline.Replace("""" & tempsecondcountry & """,", "")
-                                                    pcountry = cntry12
                                                     Exit For
                                                 Else
                                                     tempsecondcountry = tempsecondcountry.Replace(", " & pcountry, "")
@@ -1319,7 +1319,7 @@ Partial Public Module Commons
                                         ' The warning is printed only on the first step,
                                         ' because group allocation relies on an aggregation
                                         ' rule.
-                                        If (variable.Aggregation.ToUpper() = "NONE" Or variable.Aggregation = "") And year = StartYear Then Debug.Print("The aggregation rule for " &
+                                        If (UCase(variable.Aggregation) = "NONE" Or variable.Aggregation = "") And year = StartYear Then Debug.Print("The aggregation rule for " &
                                                                                  variable.Name & " is """ & variable.Aggregation &
                                                                                  """. There could be problems setting parameters for groups.")
                                         grpVal3 = getGroupValue(variable, IFsResults(datVarName), CShort(year + FirstYear - 1), context, gf, CShort(cntryIdx2), CShort(cntryIdx3))
@@ -1778,10 +1778,10 @@ Partial Public Module Commons
 
                                                 If firstcountry.ToUpper = GRPS(dimId, grpLoop).ToUpper Then
                                                     cntryIdx = grpLoop
-                                                    cntry = cntryIdx.ToString
                                                     aline = aline.Replace("""" & firstcountry & """,", "")
                                                     cntry12 = pcountry
                                                     pcountry = cntry
+                                                    cntry = cntryIdx.ToString
                                                     Exit For
                                                 Else
                                                     firstcountry = firstcountry.Replace(", " & cntry12, "")
@@ -1851,9 +1851,9 @@ Partial Public Module Commons
 
                                                 If tempsecondcountry.ToUpper = GRPS(dimId, grpLoop).ToUpper Then
                                                     cntryIdx2 = grpLoop
+                                                    pcountry = cntry12
                                                     cntry12 = cntryIdx2.ToString
                                                     aline = aline.Replace("""" & tempsecondcountry & """,", "")
-                                                    pcountry = cntry12
                                                     Exit For
                                                 Else
                                                     tempsecondcountry = tempsecondcountry.Replace(", " & pcountry, "")
